@@ -1,0 +1,5 @@
+Option Strict On
+Option Explicit On
+
+Partial Public Class Admin_Admin_site_config
+End Class

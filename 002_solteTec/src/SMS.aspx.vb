@@ -1,0 +1,7 @@
+Imports solteTec.DBMS
+Imports solteTec.AppFun
+
+Public MustInherit Class ManageSmsPage ' "管理频道"的基类
+    Inherits SmsPage
+
+End Class

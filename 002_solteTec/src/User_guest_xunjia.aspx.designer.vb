@@ -1,0 +1,2 @@
+Partial Public Class user_User_guest_xunjia
+End Class

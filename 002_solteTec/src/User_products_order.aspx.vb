@@ -1,0 +1,26 @@
+Imports btBase.Data.ADOConfig
+Imports btBase.Data
+Imports btBase.String
+Imports btBase.Cookies
+Imports btBase.Math
+Imports ADODB
+
+
+Public Class user_User_products_order
+    Inherits MemberLoginPage
+    Protected rs As Recordset
+    Protected lngPage As Int32
+    Sub Page_Load(sender As Object, e As EventArgs) Handles Me.Load
+        Rs = DBMS.Execute("select * from Sql_OrderFrom where UserName='" & CookieUserID & "' order by ID desc", CursorTypeEnum.adOpenKeyset, LockTypeEnum.adLockReadOnly)
+        lngPage = IsNull(Request("page"), 1)
+        Rs.PageSize = 20
+        If Rs.EOF = False Then
+            Rs.AbsolutePage = lngPage
+        End If
+    End Sub
+    Protected Sub Page_Loaded()
+        Rs.Close()
+        Rs = Nothing
+        DBMS.Close()
+    End Sub
+End Class

@@ -1,0 +1,3 @@
+Public Class shopping_sendform
+    Inherits ChannelPage
+End Class
