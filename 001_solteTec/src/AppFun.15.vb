@@ -123,10 +123,10 @@ Partial Public Class AppFun
         Dim scale
         Dim thumbImage As Image
         Dim callbackData As IntPtr
-        If InStr(sourceFile, ":") = 0 AndAlso InStr(sourceFile, "/") > 0 Then
+        If InStr(sourceFile, ":") = 0 AndAlso InStr(sourceFile, "/") > 0 AndAlso Not sourceFile.StartsWith(HttpRuntime.AppDomainAppPath) Then
             sourceFile = HttpContext.Current.Server.MapPath(sourceFile)
         End If
-        If InStr(saveFile, ":") = 0 AndAlso InStr(saveFile, "/") > 0 Then
+        If InStr(saveFile, ":") = 0 AndAlso InStr(saveFile, "/") > 0 AndAlso Not saveFile.StartsWith(HttpRuntime.AppDomainAppPath) Then
             saveFile = HttpContext.Current.Server.MapPath(saveFile)
         End If
         sourceImage = Image.FromFile(sourceFile)

@@ -155,6 +155,8 @@ partial public Class AppFun
         ' Without an assembly-qualified name, Type.GetType only searches the calling assembly and
         ' mscorlib, so T_Type must hold a name resolvable from here.
         Dim ts As Type = Type.GetType(CStr(tag))
+        ' Mono cannot parse a non-ASCII assembly name followed by ", Version=…" (b2b.ST_版权信息): retry without them
+        If ts Is Nothing Then ts = Type.GetType(Split(CStr(tag), ", Version=")(0))
         If ts Is Nothing Then Return tagName & "(" & args & ")"
         Dim dynTag As DynamicTag
         Try

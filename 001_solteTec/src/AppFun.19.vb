@@ -40,7 +40,7 @@ Partial Public Class AppFun
                 Next
             End If
             Dim mailClient As New SmtpClient(rs("C_emailserver").Value)
-            mailClient.Credentials = New System.Net.NetworkCredential(rs("C_emailuser").Value, rs("C_emailpass").Value)
+            mailClient.Credentials = New System.Net.NetworkCredential(CStr(rs("C_emailuser").Value), CStr(rs("C_emailpass").Value))
             mailClient.Send(mailMsg)
             Return True
         Catch ex As Exception

@@ -223,15 +223,15 @@ Partial Public Class AppFun
         strText = CStr(strText)
         If strLen < 4 Then strLen = 4
         strText = strText.Replace("&nbsp;", " ").Replace("&quot;", """").Replace("&gt;", ">").Replace("&lt;", "<")
-        CByt = (System.Text.Encoding.Default.GetBytes(strText))
+        CByt = (System.Text.Encoding.GetEncoding(936).GetBytes(strText))
         If CByt.Length > strLen Then
-            strLen = strLen - System.Text.Encoding.Default.GetByteCount(omitSign)
+            strLen = strLen - System.Text.Encoding.GetEncoding(936).GetByteCount(omitSign)
             intLen = 0
             For intI = 0 To strLen - 1
                 If CByt(intI) > 127 Then intLen = intLen + 1
             Next
             If intLen Mod 2 <> 0 Then strLen = strLen - 1
-            strText = System.Text.Encoding.Default.GetString(CByt, 0, strLen) & omitSign
+            strText = System.Text.Encoding.GetEncoding(936).GetString(CByt, 0, strLen) & omitSign
         End If
         strText = OutputHtml(strText)
         Return strText

@@ -121,7 +121,7 @@ Partial Public Class AppFun
         If Err.Number <> 0 Then Return Nothing
         Dim res As System.Net.HttpWebResponse = CType(req.GetResponse(), System.Net.HttpWebResponse)
         Dim stream As System.IO.Stream = res.GetResponseStream
-        Dim reader As System.IO.StreamReader = New System.IO.StreamReader(stream, System.Text.Encoding.GetEncoding("gb2312"))
+        Dim reader As System.IO.StreamReader = New System.IO.StreamReader(stream, System.Text.Encoding.UTF8)
         Dim Contents As String = reader.ReadToEnd()
         reader.Close()
         reader.Dispose()
@@ -398,7 +398,7 @@ Partial Public Class AppFun
             files = IO.Directory.GetFiles(oldp, pattern)
             If Not files Is Nothing AndAlso files.Length > 0 Then
                 For i As Integer = 0 To files.Length - 1
-                    Dim filePath As String = newp & "\" & IO.Path.GetFileName(files(i))
+                    Dim filePath As String = newp & "/" & IO.Path.GetFileName(files(i))
                     If IO.File.Exists(filePath) Then
                         Dim finfo As New IO.FileInfo(filePath)
                         finfo.IsReadOnly = False
@@ -411,7 +411,7 @@ Partial Public Class AppFun
         Dim dirs() As String = IO.Directory.GetDirectories(oldp)
         If Not dirs Is Nothing AndAlso dirs.Length > 0 Then
             For i As Integer = 0 To dirs.Length - 1
-                Dim newc As String = newp & "\" & IO.Path.GetFileName(dirs(i))
+                Dim newc As String = newp & "/" & IO.Path.GetFileName(dirs(i))
                 If Not IO.Directory.Exists(newc) Then
                     IO.Directory.CreateDirectory(newc)
                 End If

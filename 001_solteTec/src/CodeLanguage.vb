@@ -10,4 +10,10 @@ Public Enum CodeLanguage
     CSharp = 2
     CSharpCode = Code Or CSharp
     CShartAspx = Aspx Or CSharp
+    ' Names the three sample tags (003, 004, 006) return from Language. Each is VbAspx plus a
+    ' bit of its own, so DynamicTag compiles them as VB from ASPX-style sources and ToString
+    ' gives the name back when Admin_SQLTag stores it in T_Language.
+    文章内容 = 64 Or VbAspx
+    SQL = 128 Or VbAspx
+    NETVB = 256 Or VbAspx
 End Enum

@@ -54,7 +54,9 @@ Public MustInherit Class DynamicTag
         Dim strSQLSFile As String = Path.Combine(strPath, "b2b." & strClassName & ".sql")
         Dim strHtmlFile As String = Path.Combine(strPath, "b2b." & strClassName & ".html")
         If Not generateInMemory Then
-            objParams.OutputAssembly = strFile
+            ' Mono unloads the application (aborting this request) as soon as a dll lands in bin, before the
+            ' page has saved the tag: compile into bin/TEMP and move the dll into bin afterwards.
+            objParams.OutputAssembly = Path.Combine(strPath, Path.GetFileName(strFile))
             AppFun.WriteTextFile(strSQLSFile, sqlselect)
             AppFun.WriteTextFile(strHtmlFile, html)
             ' Add resource
@@ -72,6 +74,7 @@ Public MustInherit Class DynamicTag
         End If
 
         If Not objResult.Errors.HasErrors Then
+            If Not generateInMemory Then PublishLater(objParams.OutputAssembly, strFile)
             Return objResult
         End If
         Dim str As New StringBuilder()
@@ -81,6 +84,24 @@ Public MustInherit Class DynamicTag
         Debug.WriteLine(str.ToString())
         Throw New Exception("编译错误: " & str.ToString())
     End Function
+
+    ''' <summary>Moves the compiled dll into bin a second later, or when the application unloads first.</summary>
+    Private Shared Sub PublishLater(ByVal tempFile As String, ByVal binFile As String)
+        Dim publish As EventHandler = Sub(sender, e)
+                                          SyncLock GetType(DynamicTag)
+                                              Try
+                                                  If File.Exists(tempFile) AndAlso Not File.Exists(binFile) Then File.Move(tempFile, binFile)
+                                              Catch ex As Exception
+                                                  AppFun.WriteException(ex)
+                                              End Try
+                                          End SyncLock
+                                      End Sub
+        AddHandler AppDomain.CurrentDomain.DomainUnload, publish
+        Threading.ThreadPool.QueueUserWorkItem(Sub(state)
+                                                   Threading.Thread.Sleep(1000)
+                                                   publish(Nothing, EventArgs.Empty)
+                                               End Sub)
+    End Sub
 
     Private Shared Function ConvertScript(ByVal strScript As String, ByVal lng As CodeLanguage) As String
         If (lng And CodeLanguage.VbAspx) = CodeLanguage.VbAspx Then

@@ -386,6 +386,16 @@ Public Class MakeHtml
         End SyncLock
     End Sub
 
+    ''' <summary>Clears the suspended state of every queued task and starts the queue again.</summary>
+    Public Shared Sub ResumeAll()
+        SyncLock makingTask
+            For Each t As MakeTask In makingTask
+                t.ResumeTask(False)
+            Next
+        End SyncLock
+        StartupMakeHtml()
+    End Sub
+
     Public Shared Sub SetActive(ByVal active As Boolean)
         AppConst.SetValue("MakeHtmlActive", active, False)
     End Sub

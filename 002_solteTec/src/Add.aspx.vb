@@ -2,7 +2,7 @@ Imports System.Reflection
 Imports System.Xml
 Imports System.IO
 
-Partial Class Admin_PageTags_Add
+Partial Public Class Admin_PageTags_Add
     Inherits AdminPurviewPage
 
     Protected channelName As String
@@ -40,7 +40,7 @@ Partial Class Admin_PageTags_Add
         Dim assName As Object = GetType(AppFun).Assembly.GetName().Name
         ' Parameter help comes from the XML documentation file named after the AppFun assembly in
         ' Bin. If that file is missing, both panels keep their previous content.
-        Dim xmlFilePath As String = Path.Combine(AppConst.SiteRootPath, CStr("Bin\" & assName & ".xml"))
+        Dim xmlFilePath As String = Path.Combine(AppConst.SiteRootPath, CStr("bin/" & assName & ".xml"))
         If Not File.Exists(xmlFilePath) Then
             Exit Sub
         End If
@@ -164,7 +164,7 @@ Partial Class Admin_PageTags_Add
                 If param.ParameterType.Equals(GetType(Boolean)) Then
 
                     ' The checked state follows the method's own default, not the XML default.
-                    If CBool(param.RawDefaultValue) Then
+                    If AppFun.IsTrue(param.RawDefaultValue) Then
                         html &= "<input type='checkbox' id='" & paramId & "' checked='" & paramDefault & "' onchange='setTagScript();' />" & vbCrLf
                     Else
                         html += "<input type='checkbox' id='" + paramId + "' onchange='setTagScript();' />" + vbCrLf

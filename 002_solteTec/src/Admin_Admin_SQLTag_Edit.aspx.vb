@@ -48,7 +48,7 @@ Public Class Admin_Admin_SQLTag_Edit
             Try
                 System.Web.HttpRuntime.UnloadAppDomain()
                 type = type.Split(",")(1).Trim() & ".dll"
-                type = Path.Combine(AppConst.SiteRootPath, "bin\" & type)
+                type = Path.Combine(AppConst.SiteRootPath, "bin/" & type)
                 If File.Exists(type) Then File.Delete(type)
             Catch ex As Exception
 

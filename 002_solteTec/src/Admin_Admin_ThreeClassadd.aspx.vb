@@ -8,6 +8,6 @@ Public Class Admin_Admin_ThreeClassadd
         End Get
     End Property
     Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
-        num = DBMS.ExecScalar("select MAX(Numorder) + 1 from Asean_ThreeClass")
+        num = AppFun.IsNull(DBMS.ExecScalar("select MAX(Numorder) + 1 from Asean_ThreeClass"), 1)
     End Sub
 End Class

@@ -36,7 +36,7 @@ Public Class Admin_Channel_action
             ' Moving up adds 1 to ordernum and moving down subtracts 1. Only this row changes, so
             ' two channels can end up with the same ordernum.
             DBMS.ExecNonQuery("UPDATE Asean_channel SET ordernum = ordernum + 1 Where Id=" & Val(ID), ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockReadOnly)
-            Me.Response.Redirect("Channel_Manage.aspx", True)
+            Me.Response.Redirect("channel_manage.aspx", True)
         End If
     End Sub
     Sub down()
@@ -46,7 +46,7 @@ Public Class Admin_Channel_action
             AppFun.ShowAlertMessage("找不到相应记录！", "channel_manage.aspx", True)
         Else
             DBMS.ExecNonQuery("UPDATE Asean_channel SET ordernum = ordernum - 1 Where Id=" & Val(ID), ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockReadOnly)
-            Me.Response.Redirect("Channel_Manage.aspx", True)
+            Me.Response.Redirect("channel_manage.aspx", True)
         End If
     End Sub
     Sub Isdisabled()
@@ -58,7 +58,7 @@ Public Class Admin_Channel_action
             DBMS.ExecNonQuery("UPDATE Asean_channel SET Isdisabled=1 Where Id=" & Val(ID), ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockReadOnly)
             ' This replaces the top-level window rather than this frame, so the whole admin index
             ' reloads.
-            Response.Write("<script type='text/javascript'>top.location = 'admin_index.aspx';</script>")
+            Response.Write("<script type='text/javascript'>top.location = 'Admin_index.aspx';</script>")
             Response.End()
         End If
     End Sub
@@ -69,7 +69,7 @@ Public Class Admin_Channel_action
             AppFun.ShowAlertMessage("找不到相应记录！", "channel_manage.aspx", True)
         Else
             DBMS.ExecNonQuery("UPDATE Asean_channel SET Isdisabled=0 Where Id=" & Val(ID), ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockReadOnly)
-            Response.Write("<script type='text/javascript'>top.location = 'admin_index.aspx';</script>")
+            Response.Write("<script type='text/javascript'>top.location = 'Admin_index.aspx';</script>")
             Response.End()
         End If
     End Sub

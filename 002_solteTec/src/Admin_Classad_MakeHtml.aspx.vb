@@ -43,7 +43,7 @@ Public Class Admin_Classad_MakeHtml
         Dim id As Integer, filepath As String
         id = Rs.Fields("adid").Value
         filepath = MakeHtml.GetDetailHtml(id, Nothing)
-        filepath = IO.Path.Combine(AppConst.SiteRootPath, "Classad\" & filepath)
+        filepath = IO.Path.Combine(AppConst.SiteRootPath, "Classad/" & filepath)
         If System.IO.File.Exists(filepath) Then
             Return String.Format("<a href='Admin_MakeHtml.aspx?action=1&channel={0}&id={1}' title='重新生成该企业信息'>生成</a>", "Classad", id)
         Else

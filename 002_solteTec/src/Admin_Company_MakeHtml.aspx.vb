@@ -55,7 +55,7 @@ Public Class Admin_Company_MakeHtml
 		Dim id As Integer, filename As String
 		id = rs("id").value
 		filename = MakeHtml.GetDetailHtml(id, Nothing)
-		filename = System.IO.Path.Combine(AppConst.SiteRootPath, "company\" & filename)
+		filename = System.IO.Path.Combine(AppConst.SiteRootPath, "company/" & filename)
 		' A red link marks a company whose detail page has not yet been written under company\ in
 		' the site root.
 		If System.IO.File.Exists(filename) Then

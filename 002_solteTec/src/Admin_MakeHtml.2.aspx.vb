@@ -57,7 +57,7 @@ Public Class Admin_Info_MakeHtml
         Dim id As Integer, filepath As String, htmlstr As String
         id = CInt(rs("id").Value)
         htmlstr = MakeHtml.GetDetailHtml(id, Nothing)
-        filepath = System.IO.Path.Combine(AppConst.SiteRootPath, "Info\" & htmlstr)
+        filepath = System.IO.Path.Combine(AppConst.SiteRootPath, "Info/" & htmlstr)
 
         If System.IO.File.Exists(filepath) = True Then
             Return String.Format("<a href='Admin_MakeHtml.aspx?action=1&channel={0}&id={1}&bcid={2}&scid={3}' title='重新生成该商机'>重新生成</a>", "info", id, rs("I_bigclassid").Value, rs("I_smallclassid").Value)

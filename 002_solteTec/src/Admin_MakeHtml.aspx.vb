@@ -23,7 +23,7 @@ Public Class Admin_MakeHtml
         End If
         '重新开始
         If AppFun.NotNull(Request.QueryString("resume")) Then
-            MakeHtml.StartupMakeHtml()
+            MakeHtml.ResumeAll()
             Response.Redirect("Admin_MakeHtml.aspx?action=0")
             Return
         End If

@@ -51,6 +51,7 @@ Public Class Admin_Admin_check
 
     Sub Logout()
         Response.Cookies.Clear()
+        Response.Cookies("AdminLogin").Expires = Now.AddDays(-1)
         Response.Redirect("~/index.html")
     End Sub
 End Class

@@ -117,9 +117,9 @@ Partial Class Admin_Admin_site_config
         ' This is read after JtHtml is set above. True copies WebRewrite.config over Web.config,
         ' false copies WebNormal.config.
         If AppConst.JtHtml = True Then
-            sourFileName = Path.Combine(AppConst.SiteRootPath, "App_Data\WebRewrite.config")
+            sourFileName = Path.Combine(AppConst.SiteRootPath, "App_Data/WebRewrite.config")
         Else
-            sourFileName = Path.Combine(AppConst.SiteRootPath, "App_Data\WebNormal.config")
+            sourFileName = Path.Combine(AppConst.SiteRootPath, "App_Data/WebNormal.config")
         End If
         ' File.Copy with overwrite fails on a read-only destination, so the attribute is cleared
         ' first.
@@ -127,7 +127,7 @@ Partial Class Admin_Admin_site_config
         File.Copy(sourFileName, destFileName, True)
 
         AppFun.ShowAlertMessage("网站配置保存成功")
-        Response.Write("<script type='text/javascript'>top.location = 'admin_index.aspx';</script>")
+        Response.Write("<script type='text/javascript'>top.location = 'Admin_index.aspx';</script>")
         ' The current request still completes, so the alert and redirect reach the browser. The
         ' restart then reloads every setting saved above.
         HttpRuntime.UnloadAppDomain()

@@ -22,7 +22,7 @@ Public Class Article_make_index : Inherits AdminPurviewPage
         ' The live page is fetched over HTTP, so its rendered output is saved; channel "news"
         ' gives news\index.html under the site root.
         url = AppConst.SiteUrl & "/" & channelPath & "/index.aspx"
-        DestPath = Request.MapPath("~/") & channelPath & "\index.html"
+        DestPath = Request.MapPath("~/") & channelPath & "/index.html"
         Content = AppFun.GetRequestContent(url)
         AppFun.WriteTextFile(DestPath, Content)
         Msg = AppFun.GetChannelName(channelPath) & "首页生成成功！"

@@ -101,7 +101,7 @@ Public Class Admin_Channel_edit
         path1 = System.IO.Path.Combine(AppConst.TempletDir, oldc_dir)
         AppFun.CopyFolder(path, path1)
 
-        Response.Redirect("Channel_Manage.aspx")
+        Response.Redirect("channel_manage.aspx")
     End Sub
 
     Protected Sub Page_Loaded()

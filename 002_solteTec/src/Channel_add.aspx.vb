@@ -146,7 +146,7 @@ Public Class Admin_Channel_add
             AppFun.CopyFolder(path, newsFolder)
 
             '跳转页面
-            Response.Redirect("Channel_Manage.aspx", True)
+            Response.Redirect("channel_manage.aspx", True)
         End If
     End Sub
 

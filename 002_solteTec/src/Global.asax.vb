@@ -13,6 +13,7 @@ Public Class Global_asax
     End Sub
 
     Sub Application_BeginRequest(ByVal sender As Object, ByVal e As EventArgs)
+        Response.Charset = "utf-8"
 
     End Sub
 

@@ -3,7 +3,7 @@ Public Class Include_online
     Inherits SafePage
     Public Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Dim rs, statedes
-        Dim userid = Request.Item("Aseanec_userid")
+        Dim userid = AppFun.IsNull(Request.Item("Aseanec_userid"), Request.Item("Dallerio_userid"))
         rs = DBMS.Execute("select M_online from Asean_Member where M_userid='" & Replace(userid, "'", "''") & "'", ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockReadOnly)
         If Not rs.eof Then
             Dim userParam = Replace(UrlEncode(userid), "'", "%27")
@@ -28,7 +28,7 @@ Public Class Include_online_style1
 
     Public Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Dim userid As Object, _state As Object
-        userid = Trim(Request.Item("Aseanec_userid"))
+        userid = Trim(AppFun.IsNull(Request.Item("Aseanec_userid"), Request.Item("Dallerio_userid")))
         _state = DBMS.ExecScalar("select M_online from Asean_Member where M_userid='" & Replace(userid, "'", "''") & "'")
         Dim userParam = Replace(UrlEncode(userid), "'", "%27")
         Dim htmlstr = "<div>"

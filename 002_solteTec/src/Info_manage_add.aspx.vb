@@ -45,7 +45,7 @@ Public Class Admin_Info_manage_add
         Dim p4=AppFun.IsNull(Request.Form("s2"),0)
         ' Empty keyword fields still leave their commas, e.g. "pump,,valve".
         Dim p5=trim(Request.Form("I_Keyword")) & "," & trim(Request.Form("I_KeywordB")) & "," & trim(Request.Form("I_KeywordC"))
-        Dim p6=CLng(Request.Form("I_JzTime"))
+        Dim p6 As Object=CLng(Request.Form("I_JzTime"))
         ' I_JzTime counts days from now; 30 gives an expiry 30 days after this request.
         p6=DateAdd("d",p6,Now)
         Dim p7=Request.Form("I_explain")

@@ -62,7 +62,7 @@ End Sub
         Response.Write("    </tr>" & vbNewLine)
         Response.Write("    <tr class='tdbg'>" & vbNewLine)
         Response.Write("      <td align='center'><textarea name='License' cols='120' rows='30' id='License' readonly>")
-        Response.WriteFile(Server.MapPath("License.txt"))
+        Response.WriteFile(Server.MapPath("License.txt"), True)
         Response.Write("</textarea></td>" & vbNewLine)
         Response.Write("    </tr>" & vbNewLine)
         Response.Write("    <tr class='tdbg'>" & vbNewLine)
@@ -161,7 +161,7 @@ End Sub
             rs.Update()
             rs.Close()
             rs = Nothing
-            Response.Redirect("install.aspx")
+            Response.Redirect("Install.aspx")
         End If
     End Sub
 

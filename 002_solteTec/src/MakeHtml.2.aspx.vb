@@ -43,7 +43,7 @@ Public Class Admin_shopping_MakeHtml
 
         ' The link is red when the product's static page under shopping has not been generated
         ' yet.
-        FileName = Path.Combine(AppConst.SiteRootPath, "shopping\" & FileName)
+        FileName = Path.Combine(AppConst.SiteRootPath, "shopping/" & FileName)
         If File.Exists(FileName) Then
             Return String.Format("<a href='Admin_MakeHtml.aspx?action=1&channel={0}&id={1}&bcid={2}&scid={3}' title='重新生成该产品信息'>生成</a>", "shopping", id, rs("P_bigclassid").Value, rs("P_smallclassid").Value)
         Else

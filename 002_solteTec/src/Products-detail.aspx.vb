@@ -13,7 +13,7 @@ Public Class Products_detail
     Protected habitus
     Protected p_userid
     Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        rslist = Server.CreateObject("adodb.recordset")
+        rslist = New ADODB.Recordset()
         rslist = DBMS.Execute("select P_name,P_pattern,P_smallPic,p_hits,P_BigClassID,p_smallclassID,P_from,P_Explain,P_pic,Aldano_Productscn.id,Aldano_Productscn.Isprice,Aldano_Productscn.P_Price,P_Userid,Aldano_Company.C_name,Aldano_Company.c_ceo,Aldano_Company.C_logo,Aldano_Company.C_cy,Aldano_Company.C_CreateTime from Aldano_Productscn left join Aldano_Company on(Aldano_Company.C_userid=Aldano_Productscn.P_userid) where Aldano_Productscn.id=" & DetailId, CursorTypeEnum.adOpenKeyset, LockTypeEnum.adLockPessimistic)
 
         SetVariable("BigClassId", rslist.Fields("P_BigClassID").Value)

@@ -3,7 +3,7 @@ Public Class Products_search
     Protected rslist As ADODB.Recordset
     Public Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Dim rowcount, postTime, province, city
-        Dim strKeyword=Request("keyword")
+        Dim strKeyword=IsNull(Request("keyword"), "")
         strKeyword=strKeyword.Replace("%","").Replace("_","").Replace("[","").Replace("]","")
         Dim arrKeyword
         Dim sql
@@ -17,7 +17,7 @@ Public Class Products_search
         Next
         rowcount = IsNull(Request("Dinfo"), 0)
         postTime = IsNull(Request("posttime"), 520)
-        rslist = Server.CreateObject("adodb.recordset")
+        rslist = New ADODB.Recordset()
         sql = "select P_name,P_from,P_userid,P_BigClassID,P_Explain,P_pic,P_smallpic,Asean_Productscn.id,Asean_Productscn.Isprice,Asean_Productscn.P_price,Asean_Company.C_name,Asean_Company.id As C_id,Asean_Company.C_url,Asean_Company.C_mb,Asean_Member.M_province,Asean_Member.M_city,M_Habitus from Asean_Productscn inner join Asean_Company on Asean_Company.C_userid=Asean_Productscn.P_userid inner join Asean_Member on Asean_Productscn.p_userid=Asean_Member.M_userid "
         sql &= "where Isprice=" & IIf(GetChannel(Nothing) = "shopping", 1, 0)
         sql &= strSearch

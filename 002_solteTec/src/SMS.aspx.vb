@@ -2,6 +2,6 @@ Imports solteTec.DBMS
 Imports solteTec.AppFun
 
 Public MustInherit Class ManageSmsPage ' "管理频道"的基类
-    Inherits SmsPage
+    Inherits MemberSmsPage
 
 End Class

@@ -92,7 +92,7 @@ Public Class shopping_ShoppingCart
     End Property
 
     Protected Sub Page_Loaded()
-        rs.Close()
+        If rs IsNot Nothing Then rs.Close()
         rs = Nothing
         rs_date.Close()
         rs_date = Nothing

@@ -16,11 +16,11 @@ Public Class user_User_info_paixu
     Sub paixu()
         Check
         ExecNonQuery("update Asean_info Set I_paixu=5 where I_userid='" & CookieUserID & "' and id=" & Val(request("id")))
-        ShowAlertMessage("商机推荐设置成功", "user_info_list.aspx")
+        ShowAlertMessage("商机推荐设置成功", "User_info_list.aspx")
     End Sub
     Sub cancel()
         ExecNonQuery("update Asean_info Set I_paixu=0 where I_userid='" & CookieUserID & "' and id=" & Val(request("id")))
-        ShowAlertMessage("商机推荐取消成功", "user_info_list.aspx")
+        ShowAlertMessage("商机推荐取消成功", "User_info_list.aspx")
     End Sub
 
 

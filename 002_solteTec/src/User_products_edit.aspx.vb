@@ -73,6 +73,7 @@ Public Class user_User_products_edit
         If P_safe = "" Then P_safe = 0
 
         Dim Rs: Rs = DBMS.Execute("Select * From Asean_Productscn Where P_Userid='" & Replace(CStr(AppConst.CookieUserID), "'", "''") & "' And Id=" & ID, ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockOptimistic)
+        If Rs.EOF Then Rs.AddNew()
         Rs.Fields("P_name").Value = P_classname
         Rs.Fields("P_pattern").Value = P_pattern
         Rs.Fields("P_from").Value = P_from

@@ -1,5 +1,5 @@
 Imports System.DateTime
-Class user_User_system_updata
+Public Class user_User_system_updata
     Inherits MemberLoginPage
     Protected mRs As ADODB.Recordset
     Protected cRs As ADODB.Recordset

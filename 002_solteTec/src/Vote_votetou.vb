@@ -29,7 +29,7 @@ Public Class Vote_votetou
             End If
         End If
         con.close()
-        If InStr(Request.Cookies("cardnumber").Value, "|" & Request("classid") & "|") <> 0 Then
+        If InStr(AppFun.GetCookie("cardnumber"), "|" & Request("classid") & "|") <> 0 Then
             Response.Write("<script>alert('这个项目你已经投过了。');</script>")
             show()
         End If
@@ -42,7 +42,7 @@ Public Class Vote_votetou
         For i = 0 To rchuo.Length-1
             DBMS.ExecNonQuery("UPDATE Asean_votelist SET count=IsNull(count, 0) + 1 WHERE id=" & CLng(Val(rchuo(i))), ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockReadOnly)
         Next
-        Response.Cookies("cardnumber").Value = Request.Cookies("cardnumber").Value & Request("classid") & "|"
+        Response.Cookies("cardnumber").Value = AppFun.IsNull(AppFun.GetCookie("cardnumber"), "|") & Request("classid") & "|"
         Response.Cookies("cardnumber").Expires = Today.AddDays(365)
         show()
     End Sub

@@ -47,7 +47,7 @@ Public Class Admin_channel_manage
                     End If
                 End If
                 AppFun.ShowAlertMessage("频道删除成功！")
-                Response.Write("<script type='text/javascript'>top.location = 'admin_index.aspx';</script>")
+                Response.Write("<script type='text/javascript'>top.location = 'Admin_index.aspx';</script>")
             ' Ends here so the channel list is not built after a delete.
             Response.End()
 		End If

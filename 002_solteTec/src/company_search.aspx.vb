@@ -9,7 +9,7 @@ Inherits TempletPage
     Protected rslist As ADODB.Recordset
     Sub Page_Load(sender As Object, e As EventArgs) Handles Me.Load
         Dim k, Condition, sArray
-        k = Request("keyword")
+        k = IsNull(Request("keyword"), "")
         k = k.Replace("%", "").Replace("_", "").Replace("[", "").Replace("]", "")
         Condition = " AND 1=1"
         sArray = k.Split(" "c, "+"c, ","c)

@@ -30,10 +30,8 @@ Public Class Info_detail
         ' A null hit count counts as 0, so the first view stores 1 and a count of 41 becomes 42.
         ' Every load is counted, reloads included.
         hits = AppFun.IsNull(rslist.Fields("I_hits").Value, 0) + 1
-        rslist.Fields("I_hits").Value = hits
-        ' Passing Missing.Value for both arguments saves the field value already set on the
-        ' current row.
-        rslist.Update(System.Reflection.Missing.Value, System.Reflection.Missing.Value)
+        ' SQL_Info is a view, which SQLite cannot write through, so the hit goes to Asean_info.
+        DBMS.ExecNonQuery("update Asean_info set I_hits=" & hits & " where id=" & infoId)
 
         I_type = AppFun.IsNull(rslist.Fields("I_type").Value, 0)
         I_userid = rslist.Fields("I_userid").Value

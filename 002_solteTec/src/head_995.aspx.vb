@@ -10,7 +10,7 @@ Public Class Head_995
         Dim PagePath, i, temp
         ' Split on "/" leaves an empty first item, so index 1 is the first path folder, e.g.
         ' "/products/list.aspx" gives "products".
-        PagePath = Split(Request.ServerVariables("PATH_INFO"), "/")
+        PagePath = Split(Request.FilePath, "/")
         temp = PagePath(1)
         ' Section names are matched ignoring case; "top1.gif" with white text marks the
         ' highlighted tab.

@@ -6,7 +6,7 @@ Imports System.Web.UI
 ''' <summary>
 ''' Admin start page; Page_Load is empty, so only the markup is shown.
 ''' </summary>
-Class Admin_Index
+Public Class Admin_Index
     Inherits SafePage
    
     Public Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load

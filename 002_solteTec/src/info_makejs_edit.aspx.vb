@@ -8,7 +8,7 @@ Imports ADODB
 ''' Edit page for one Asean_infojs row, picked by the id request value; it requires the "Info"
 ''' purview.
 ''' </summary>
-Class Admin_info_editjs
+Public Class Admin_info_editjs
     Inherits AdminPurviewPage
     Protected rs3
     Public Overrides ReadOnly Property PurviewLevel() As String

@@ -31,7 +31,7 @@ Public Class Producsts_list
                 order = " Asean_Productscn.datatime desc"
             Case "hits"
                 order = " P_hits desc"
-            Case "Price"
+            Case "price"
                 order = " P_price desc"
             Case Else
                 order = " Asean_Member.M_Habitus desc,Asean_Productscn.datatime desc"

@@ -40,7 +40,7 @@ Public Class Admin_products_makehtml : Inherits AdminPurviewPage
         Dim id As Integer = rs("id").value
         Dim fileName As String = MakeHtml.GetDetailHtml(id, Nothing)
 
-        fileName = System.IO.Path.Combine(AppConst.SiteRootPath, "products\" & fileName)
+        fileName = System.IO.Path.Combine(AppConst.SiteRootPath, "products/" & fileName)
 
         ' Red marks a product whose static detail page does not exist yet; both links point to the
         ' same generator.

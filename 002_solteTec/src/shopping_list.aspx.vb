@@ -18,7 +18,7 @@ Public Class shopping_list
             Case "layer" : viewOrder = " Asean_Member.M_Habitus desc,Asean_Productscn.datatime desc"
             Case "date" : viewOrder = " Asean_Productscn.datatime desc"
             Case "hits" : viewOrder = " P_hits desc"
-            Case "Price" : viewOrder = " P_price desc"
+            Case "price" : viewOrder = " P_price desc"
             Case Else
                 viewOrder = " Asean_Member.M_Habitus desc,Asean_Productscn.datatime desc"
         End Select

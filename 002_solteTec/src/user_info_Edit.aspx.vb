@@ -71,7 +71,7 @@ Public Class user_user_info_Edit
         rs("I_pic_2").Value = I_pic_2
         rs("I_pic_3").Value = I_pic_3
         rs.Update()
-        ShowAlertMessage("您的供求商机修改成功!", "user_info_list.aspx?page=" & Request.Form("page") & "")
+        ShowAlertMessage("您的供求商机修改成功!", "User_info_list.aspx?page=" & Request.Form("page") & "")
     End Sub
     Sub ModAsean_memberpic(ByVal FileName As Object)
         If FileName <> "" Then

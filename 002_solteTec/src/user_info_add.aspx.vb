@@ -140,7 +140,7 @@ Public Class user_user_info_add
         RS2.Update()
         ' The mail is sent only after the listing row is saved.
         SendInfoMail()
-        Call ShowAlertMessage("您的供求商机已成功发布，我们会在24小时内审核后您的信息，审核后将正式对外公布!相关信息已发送到您的邮箱，请注意查收！", "user_info_list.aspx", True)
+        Call ShowAlertMessage("您的供求商机已成功发布，我们会在24小时内审核后您的信息，审核后将正式对外公布!相关信息已发送到您的邮箱，请注意查收！", "User_info_list.aspx", True)
     End Sub
     Public Sub ModAsean_memberpic(ByVal FileName)
         If FileName <> "" Then

@@ -98,7 +98,7 @@ Public Class user_rega
         Con1.update()
         Con1.close()
         Con1 = Nothing
-        Response.Redirect("" & SiteUrl & "/" & UserPath & "/Regb.aspx?strmd5=s4f5g8gff59g64k48t89g2&M_user=" & M_Type & "&M_email=" & J_z_Z_Email & "")
+        Response.Redirect("" & SiteUrl & "/" & UserPath & "/Regb.aspx?strmd5=s4f5g8gff59g64k48t89g2&M_user=" & J_z_Z_Habitus & "&M_email=" & J_z_Z_Email & "")
     End Sub
 
     Sub SendInformMail()

@@ -1,4 +1,4 @@
-Partial Class user_user_company_modi
+Partial Public Class user_user_company_modi
     Inherits MemberLoginPage
     Protected Rs, Strclass, sRs, rs_power
     Protected Sub Page_Load(sender As Object, e As EventArgs) Handles Me.Load

@@ -1,0 +1,16 @@
+<%@ Page Language="VB" AutoEventWireup="false" Inherits="solteTec.Admin_Article_BigClassEdit" %>
+<html>
+<head><title>修改<%= C_sortname %>栏目</title></head>
+<body>
+<form method="post" action="Article_bigclassedit.aspx?channelid=<%= channelid %>&ID=<%= eRs("ID").Value %>">
+<input type="hidden" name="Send" value="ok" />
+<table>
+<tr><td>栏目名称</td><td><input type="text" name="ClassName" value="<%= Server.HtmlEncode(Convert.ToString(eRs("ClassName").Value)) %>" /></td></tr>
+<tr><td>导航显示</td><td><input type="text" name="nav" value="<%= eRs("nav").Value %>" /></td></tr>
+<tr><td>说明</td><td><textarea name="Content" rows="4" cols="60"><%= Server.HtmlEncode(Convert.ToString(eRs("Content").Value)) %></textarea></td></tr>
+<tr><td></td><td><input type="submit" value="保存" /> <a href="Article_classmanage.aspx?channelid=<%= channelid %>">栏目管理</a></td></tr>
+</table>
+</form>
+</body>
+</html>
+<% Page_Loaded() %>

@@ -1,0 +1,2 @@
+<%@ Page Language="VB" AutoEventWireup="false" Inherits="solteTec.Admin_Channel_action" %>
+<% Page_Loaded() %>

@@ -1,0 +1,2 @@
+<%@ Page Language="VB" %>
+<% Response.Redirect("" & Request.QueryString("url")) %>

@@ -1,0 +1,1 @@
+ShoppingForm.aspx

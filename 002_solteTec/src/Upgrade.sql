@@ -1,0 +1,1243 @@
+-- Database schema of the portal for SQLite (used by start.sh on a fresh file and by Upgrade.aspx).
+-- One statement per batch; batches are separated by GO lines. Every statement can run again safely.
+-- Text columns are TEXT COLLATE NOCASE (SQL Server compares text without case). Datetime columns are
+-- TEXT holding yyyy-MM-dd HH:mm:ss. Ids are INTEGER PRIMARY KEY AUTOINCREMENT under the names the code uses.
+-- Tables
+CREATE TABLE IF NOT EXISTS Asean_Member (
+  id INTEGER PRIMARY KEY AUTOINCREMENT,
+  M_userid TEXT COLLATE NOCASE,
+  M_Password TEXT COLLATE NOCASE,
+  M_Habitus INTEGER DEFAULT 0,
+  M_user INTEGER DEFAULT 0,
+  M_name TEXT COLLATE NOCASE,
+  M_sex TEXT COLLATE NOCASE,
+  M_email TEXT COLLATE NOCASE,
+  M_Tel TEXT COLLATE NOCASE,
+  M_Fax TEXT COLLATE NOCASE,
+  M_Combined TEXT COLLATE NOCASE,
+  M_Country TEXT COLLATE NOCASE,
+  M_Province TEXT COLLATE NOCASE,
+  M_City TEXT COLLATE NOCASE,
+  M_Citycn TEXT COLLATE NOCASE,
+  M_Adder TEXT COLLATE NOCASE,
+  M_Zipcode TEXT COLLATE NOCASE,
+  M_Question TEXT COLLATE NOCASE,
+  M_Key TEXT COLLATE NOCASE,
+  M_safepwd TEXT COLLATE NOCASE,
+  M_qm TEXT COLLATE NOCASE,
+  M_old TEXT COLLATE NOCASE,
+  M_Power TEXT COLLATE NOCASE,
+  M_ip TEXT COLLATE NOCASE,
+  M_face TEXT COLLATE NOCASE,
+  M_usertype TEXT COLLATE NOCASE,
+  M_SessionID TEXT COLLATE NOCASE,
+  M_online INTEGER DEFAULT 0,
+  M_SendToMe INTEGER DEFAULT 0,
+  M_star INTEGER DEFAULT 0,
+  M_time TEXT DEFAULT (datetime('now','localtime'))
+);
+GO
+CREATE TABLE IF NOT EXISTS Asean_Company (
+  id INTEGER PRIMARY KEY AUTOINCREMENT,
+  C_userid TEXT COLLATE NOCASE,
+  C_name TEXT COLLATE NOCASE,
+  C_Unit TEXT COLLATE NOCASE,
+  C_tjunit INTEGER DEFAULT 0,
+  C_tjtime TEXT,
+  c_dqtime INTEGER DEFAULT 0,
+  C_ProductsBClas TEXT COLLATE NOCASE,
+  C_ProductsSClas TEXT COLLATE NOCASE,
+  C_PurveyProducts TEXT COLLATE NOCASE,
+  C_BuyProducts TEXT COLLATE NOCASE,
+  C_mb TEXT COLLATE NOCASE DEFAULT 'page1',
+  C_hits INTEGER DEFAULT 0,
+  C_Time TEXT DEFAULT (datetime('now','localtime')),
+  C_CreateTime TEXT COLLATE NOCASE,
+  C_Mode TEXT COLLATE NOCASE,
+  C_CEO TEXT COLLATE NOCASE,
+  C_cy TEXT COLLATE NOCASE,
+  C_RegFund TEXT COLLATE NOCASE,
+  C_PeopleCount TEXT COLLATE NOCASE,
+  C_Turnover TEXT COLLATE NOCASE,
+  C_Certificate TEXT COLLATE NOCASE,
+  C_oem TEXT COLLATE NOCASE,
+  C_output TEXT COLLATE NOCASE,
+  C_workshop TEXT COLLATE NOCASE,
+  C_area TEXT COLLATE NOCASE,
+  C_fm TEXT COLLATE NOCASE,
+  C_jobs TEXT COLLATE NOCASE,
+  C_url TEXT COLLATE NOCASE,
+  C_logo TEXT COLLATE NOCASE,
+  C_info TEXT COLLATE NOCASE,
+  C_webtitle TEXT COLLATE NOCASE,
+  C_webkeyword TEXT COLLATE NOCASE,
+  C_webdescription TEXT COLLATE NOCASE,
+  SMT_midi TEXT COLLATE NOCASE,
+  SMT_color TEXT COLLATE NOCASE,
+  Iyn_name01 TEXT COLLATE NOCASE,
+  Iyn_name02 TEXT COLLATE NOCASE,
+  Iyn_name03 TEXT COLLATE NOCASE,
+  Iyn_name04 TEXT COLLATE NOCASE,
+  Iyn_name05 TEXT COLLATE NOCASE,
+  Iyn_name06 TEXT COLLATE NOCASE,
+  Iyn_name07 TEXT COLLATE NOCASE,
+  Iyn_name08 TEXT COLLATE NOCASE,
+  Iyn_name09 TEXT COLLATE NOCASE,
+  Iyn_name10 TEXT COLLATE NOCASE,
+  IYN_bbs TEXT COLLATE NOCASE,
+  IYN_shopname TEXT COLLATE NOCASE,
+  IYN_c2c TEXT COLLATE NOCASE
+);
+GO
+CREATE TABLE IF NOT EXISTS Asean_admin (
+  id INTEGER PRIMARY KEY AUTOINCREMENT,
+  M_userid TEXT COLLATE NOCASE,
+  M_Password TEXT COLLATE NOCASE,
+  M_Nmae TEXT COLLATE NOCASE,
+  M_Role TEXT COLLATE NOCASE,
+  Purview INTEGER DEFAULT 0,
+  M_LoginCount INTEGER DEFAULT 0,
+  M_LoginIP TEXT COLLATE NOCASE,
+  M_LoginTime TEXT,
+  M_Lock INTEGER DEFAULT 0
+);
+GO
+CREATE TABLE IF NOT EXISTS Asean_info (
+  id INTEGER PRIMARY KEY AUTOINCREMENT,
+  I_userid TEXT COLLATE NOCASE,
+  I_type INTEGER DEFAULT 0,
+  I_unit INTEGER DEFAULT 0,
+  I_BigClassId INTEGER DEFAULT 0,
+  I_SmallClassId INTEGER DEFAULT 0,
+  I_ThreeClassId INTEGER DEFAULT 0,
+  I_title TEXT COLLATE NOCASE,
+  I_Keyword TEXT COLLATE NOCASE,
+  I_FbTime TEXT DEFAULT (datetime('now','localtime')),
+  I_JzTime TEXT,
+  I_tjtime TEXT,
+  I_dqtime INTEGER DEFAULT 0,
+  I_paixu INTEGER DEFAULT 0,
+  I_hits INTEGER DEFAULT 0,
+  I_member INTEGER DEFAULT 0,
+  I_pic TEXT COLLATE NOCASE,
+  I_pic_2 TEXT COLLATE NOCASE,
+  I_pic_3 TEXT COLLATE NOCASE,
+  I_smallpic TEXT COLLATE NOCASE,
+  I_explain TEXT COLLATE NOCASE,
+  I_packageexplain TEXT COLLATE NOCASE,
+  I_specification TEXT COLLATE NOCASE,
+  I_CountNumber TEXT COLLATE NOCASE,
+  I_price TEXT COLLATE NOCASE,
+  I_company TEXT COLLATE NOCASE,
+  I_ip TEXT COLLATE NOCASE
+);
+GO
+CREATE TABLE IF NOT EXISTS Asean_Productscn (
+  id INTEGER PRIMARY KEY AUTOINCREMENT,
+  P_userid TEXT COLLATE NOCASE,
+  Isprice INTEGER DEFAULT 0,
+  P_unit INTEGER DEFAULT 0,
+  P_unitb INTEGER DEFAULT 0,
+  P_safe INTEGER DEFAULT 0,
+  P_tjunit INTEGER DEFAULT 0,
+  P_mb_tj INTEGER DEFAULT 0,
+  P_BigClassID INTEGER DEFAULT 0,
+  P_SmallClassId INTEGER DEFAULT 0,
+  P_ThreeClassId INTEGER DEFAULT 0,
+  P_MyClassID INTEGER DEFAULT 0,
+  P_name TEXT COLLATE NOCASE,
+  P_Keyword TEXT COLLATE NOCASE,
+  P_price TEXT COLLATE NOCASE,
+  P_pattern TEXT COLLATE NOCASE,
+  P_from TEXT COLLATE NOCASE,
+  P_danwei TEXT COLLATE NOCASE,
+  P_type TEXT COLLATE NOCASE,
+  P_member TEXT COLLATE NOCASE,
+  P_pic TEXT COLLATE NOCASE,
+  P_smallPic TEXT COLLATE NOCASE,
+  P_Explain TEXT COLLATE NOCASE,
+  p_hits INTEGER DEFAULT 0,
+  datatime TEXT DEFAULT (datetime('now','localtime')),
+  p_tjtime TEXT,
+  p_dqtime INTEGER DEFAULT 0
+);
+GO
+CREATE TABLE IF NOT EXISTS Asean_channel (
+  id INTEGER PRIMARY KEY AUTOINCREMENT,
+  C_dir TEXT COLLATE NOCASE,
+  C_name TEXT COLLATE NOCASE,
+  C_sortname TEXT COLLATE NOCASE,
+  C_itemunit TEXT COLLATE NOCASE,
+  C_readme TEXT COLLATE NOCASE,
+  C_keywords TEXT COLLATE NOCASE,
+  C_description TEXT COLLATE NOCASE,
+  nav TEXT COLLATE NOCASE,
+  Channeltype TEXT COLLATE NOCASE,
+  Isdisabled INTEGER DEFAULT 0,
+  ordernum INTEGER DEFAULT 0,
+  Syclass INTEGER DEFAULT 0,
+  NewsListnum INTEGER DEFAULT 0,
+  HitsOfHot INTEGER DEFAULT 0,
+  FileExt_Item TEXT COLLATE NOCASE,
+  FileNameType TEXT COLLATE NOCASE,
+  StructureType TEXT COLLATE NOCASE
+);
+GO
+CREATE TABLE IF NOT EXISTS Asean_Article (
+  id INTEGER PRIMARY KEY AUTOINCREMENT,
+  Title TEXT COLLATE NOCASE,
+  Content TEXT COLLATE NOCASE,
+  Author TEXT COLLATE NOCASE,
+  Source TEXT COLLATE NOCASE,
+  EditAuthor TEXT COLLATE NOCASE,
+  keyword TEXT COLLATE NOCASE,
+  N_keyword TEXT COLLATE NOCASE,
+  BigClassID INTEGER DEFAULT 0,
+  SmlClassid INTEGER DEFAULT 0,
+  Passed INTEGER DEFAULT 0,
+  Deled INTEGER DEFAULT 0,
+  Guding INTEGER DEFAULT 0,
+  Tuijian INTEGER DEFAULT 0,
+  Toutiao INTEGER DEFAULT 0,
+  Binpai INTEGER DEFAULT 0,
+  Isphoto INTEGER DEFAULT 0,
+  Photo TEXT COLLATE NOCASE,
+  Biaoticolor TEXT COLLATE NOCASE,
+  hits INTEGER DEFAULT 0,
+  Rate INTEGER DEFAULT 0,
+  userid TEXT COLLATE NOCASE,
+  inputtime TEXT DEFAULT (datetime('now','localtime')),
+  Channelid INTEGER DEFAULT 0
+);
+GO
+CREATE TABLE IF NOT EXISTS Asean_Articlebigclass (
+  ID INTEGER PRIMARY KEY AUTOINCREMENT,
+  ClassName TEXT COLLATE NOCASE,
+  Content TEXT COLLATE NOCASE,
+  nav INTEGER DEFAULT 0,
+  ordernum INTEGER DEFAULT 0,
+  Channelid INTEGER DEFAULT 0
+);
+GO
+CREATE TABLE IF NOT EXISTS Asean_Articlesmlclass (
+  ID INTEGER PRIMARY KEY AUTOINCREMENT,
+  Smallname TEXT COLLATE NOCASE,
+  Bigclassid INTEGER DEFAULT 0,
+  Content TEXT COLLATE NOCASE,
+  nav INTEGER DEFAULT 0,
+  Channelid INTEGER DEFAULT 0
+);
+GO
+CREATE TABLE IF NOT EXISTS Asean_help (
+  id INTEGER PRIMARY KEY AUTOINCREMENT,
+  Title TEXT COLLATE NOCASE,
+  Content TEXT COLLATE NOCASE,
+  Author TEXT COLLATE NOCASE,
+  Source TEXT COLLATE NOCASE,
+  EditAuthor TEXT COLLATE NOCASE,
+  keyword TEXT COLLATE NOCASE,
+  N_keyword TEXT COLLATE NOCASE,
+  BigClassID INTEGER DEFAULT 0,
+  SmlClassid INTEGER DEFAULT 0,
+  Passed INTEGER DEFAULT 0,
+  Deled INTEGER DEFAULT 0,
+  Guding INTEGER DEFAULT 0,
+  Tuijian INTEGER DEFAULT 0,
+  Toutiao INTEGER DEFAULT 0,
+  Binpai INTEGER DEFAULT 0,
+  Isphoto INTEGER DEFAULT 0,
+  Photo TEXT COLLATE NOCASE,
+  Biaoticolor TEXT COLLATE NOCASE,
+  hits INTEGER DEFAULT 0,
+  Rate INTEGER DEFAULT 0,
+  userid TEXT COLLATE NOCASE,
+  inputtime TEXT DEFAULT (datetime('now','localtime'))
+);
+GO
+CREATE TABLE IF NOT EXISTS Asean_helpbigclass (
+  ID INTEGER PRIMARY KEY AUTOINCREMENT,
+  ClassName TEXT COLLATE NOCASE,
+  Content TEXT COLLATE NOCASE,
+  nav INTEGER DEFAULT 0,
+  ordernum INTEGER DEFAULT 0
+);
+GO
+CREATE TABLE IF NOT EXISTS Asean_helpsmlclass (
+  ID INTEGER PRIMARY KEY AUTOINCREMENT,
+  Smallname TEXT COLLATE NOCASE,
+  Bigclassid INTEGER DEFAULT 0,
+  Content TEXT COLLATE NOCASE,
+  nav INTEGER DEFAULT 0
+);
+GO
+CREATE TABLE IF NOT EXISTS Asean_expo (
+  id INTEGER PRIMARY KEY AUTOINCREMENT,
+  Title TEXT COLLATE NOCASE,
+  Content TEXT COLLATE NOCASE,
+  Author TEXT COLLATE NOCASE,
+  Source TEXT COLLATE NOCASE,
+  EditAuthor TEXT COLLATE NOCASE,
+  keyword TEXT COLLATE NOCASE,
+  N_keyword TEXT COLLATE NOCASE,
+  BigClassID INTEGER DEFAULT 0,
+  SmlClassid INTEGER DEFAULT 0,
+  Passed INTEGER DEFAULT 0,
+  Deled INTEGER DEFAULT 0,
+  Guding INTEGER DEFAULT 0,
+  Tuijian INTEGER DEFAULT 0,
+  Toutiao INTEGER DEFAULT 0,
+  Binpai INTEGER DEFAULT 0,
+  Isphoto INTEGER DEFAULT 0,
+  Photo TEXT COLLATE NOCASE,
+  Biaoticolor TEXT COLLATE NOCASE,
+  hits INTEGER DEFAULT 0,
+  Rate INTEGER DEFAULT 0,
+  userid TEXT COLLATE NOCASE,
+  inputtime TEXT DEFAULT (datetime('now','localtime')),
+  address TEXT COLLATE NOCASE,
+  front TEXT COLLATE NOCASE,
+  undertake TEXT COLLATE NOCASE,
+  linkman TEXT COLLATE NOCASE,
+  linktel TEXT COLLATE NOCASE,
+  linkaddress TEXT COLLATE NOCASE,
+  linkmail TEXT COLLATE NOCASE,
+  linkcode TEXT COLLATE NOCASE,
+  linkmobile TEXT COLLATE NOCASE,
+  Begintime TEXT,
+  endtime TEXT
+);
+GO
+CREATE TABLE IF NOT EXISTS Asean_expobigclass (
+  ID INTEGER PRIMARY KEY AUTOINCREMENT,
+  ClassName TEXT COLLATE NOCASE,
+  Content TEXT COLLATE NOCASE,
+  nav INTEGER DEFAULT 0,
+  ordernum INTEGER DEFAULT 0
+);
+GO
+CREATE TABLE IF NOT EXISTS Asean_exposmlclass (
+  ID INTEGER PRIMARY KEY AUTOINCREMENT,
+  Smallname TEXT COLLATE NOCASE,
+  Bigclassid INTEGER DEFAULT 0,
+  Content TEXT COLLATE NOCASE,
+  nav INTEGER DEFAULT 0
+);
+GO
+CREATE TABLE IF NOT EXISTS Asean_CoNews (
+  id INTEGER PRIMARY KEY AUTOINCREMENT,
+  Title TEXT COLLATE NOCASE,
+  Content TEXT COLLATE NOCASE,
+  Author TEXT COLLATE NOCASE,
+  Source TEXT COLLATE NOCASE,
+  EditAuthor TEXT COLLATE NOCASE,
+  keyword TEXT COLLATE NOCASE,
+  N_keyword TEXT COLLATE NOCASE,
+  BigClassID INTEGER DEFAULT 0,
+  SmlClassid INTEGER DEFAULT 0,
+  Passed INTEGER DEFAULT 0,
+  Deled INTEGER DEFAULT 0,
+  Guding INTEGER DEFAULT 0,
+  Tuijian INTEGER DEFAULT 0,
+  Toutiao INTEGER DEFAULT 0,
+  Binpai INTEGER DEFAULT 0,
+  Isphoto INTEGER DEFAULT 0,
+  Photo TEXT COLLATE NOCASE,
+  Biaoticolor TEXT COLLATE NOCASE,
+  hits INTEGER DEFAULT 0,
+  Rate INTEGER DEFAULT 0,
+  userid TEXT COLLATE NOCASE,
+  inputtime TEXT DEFAULT (datetime('now','localtime'))
+);
+GO
+CREATE TABLE IF NOT EXISTS Asean_CoNewsbigclass (
+  ID INTEGER PRIMARY KEY AUTOINCREMENT,
+  ClassName TEXT COLLATE NOCASE,
+  Content TEXT COLLATE NOCASE,
+  nav INTEGER DEFAULT 0,
+  ordernum INTEGER DEFAULT 0
+);
+GO
+CREATE TABLE IF NOT EXISTS Asean_CoNewssmlclass (
+  ID INTEGER PRIMARY KEY AUTOINCREMENT,
+  Smallname TEXT COLLATE NOCASE,
+  Bigclassid INTEGER DEFAULT 0,
+  Content TEXT COLLATE NOCASE,
+  nav INTEGER DEFAULT 0
+);
+GO
+CREATE TABLE IF NOT EXISTS Asean_Articlejs (
+  id INTEGER PRIMARY KEY AUTOINCREMENT,
+  channelid INTEGER DEFAULT 0
+);
+GO
+CREATE TABLE IF NOT EXISTS Asean_Article_picad (
+  id INTEGER PRIMARY KEY AUTOINCREMENT,
+  channelid INTEGER DEFAULT 0
+);
+GO
+CREATE TABLE IF NOT EXISTS Asean_Article_textad (
+  id INTEGER PRIMARY KEY AUTOINCREMENT,
+  channelid INTEGER DEFAULT 0
+);
+GO
+CREATE TABLE IF NOT EXISTS Asean_Article_Itemplet (
+  id INTEGER PRIMARY KEY AUTOINCREMENT,
+  N_templet TEXT COLLATE NOCASE,
+  N_info TEXT COLLATE NOCASE,
+  N_time TEXT DEFAULT (datetime('now','localtime')),
+  N_channelid INTEGER DEFAULT 0,
+  N_is INTEGER DEFAULT 0
+);
+GO
+CREATE TABLE IF NOT EXISTS Asean_Article_templet (
+  id INTEGER PRIMARY KEY AUTOINCREMENT,
+  NT_title TEXT COLLATE NOCASE,
+  NT_info TEXT COLLATE NOCASE,
+  NT_time TEXT DEFAULT (datetime('now','localtime')),
+  NT_channelid INTEGER DEFAULT 0,
+  NT_true INTEGER DEFAULT 0
+);
+GO
+CREATE TABLE IF NOT EXISTS Asean_BigClass (
+  id INTEGER PRIMARY KEY AUTOINCREMENT,
+  PBC_name TEXT COLLATE NOCASE,
+  PBC_reorder INTEGER DEFAULT 0,
+  PBC_jifeng INTEGER DEFAULT 0
+);
+GO
+CREATE TABLE IF NOT EXISTS Asean_SmallClass (
+  id INTEGER PRIMARY KEY AUTOINCREMENT,
+  PSC_bigid INTEGER DEFAULT 0,
+  PSC_name TEXT COLLATE NOCASE,
+  PSC_reorder INTEGER DEFAULT 0,
+  PSC_jifeng INTEGER DEFAULT 0
+);
+GO
+CREATE TABLE IF NOT EXISTS Asean_ThreeClass (
+  id INTEGER PRIMARY KEY AUTOINCREMENT,
+  SmallClassID INTEGER DEFAULT 0,
+  ClassName TEXT COLLATE NOCASE,
+  Numorder INTEGER DEFAULT 0
+);
+GO
+CREATE TABLE IF NOT EXISTS Asean_MemberClass (
+  id INTEGER PRIMARY KEY AUTOINCREMENT,
+  MC_Userid TEXT COLLATE NOCASE,
+  MC_Name TEXT COLLATE NOCASE,
+  MC_Explain TEXT COLLATE NOCASE,
+  MC_OrderBy INTEGER DEFAULT 0
+);
+GO
+CREATE TABLE IF NOT EXISTS Asean_classad (
+  adid INTEGER PRIMARY KEY AUTOINCREMENT,
+  type TEXT COLLATE NOCASE,
+  title TEXT COLLATE NOCASE,
+  text TEXT COLLATE NOCASE,
+  uid TEXT COLLATE NOCASE,
+  username TEXT COLLATE NOCASE,
+  tel TEXT COLLATE NOCASE,
+  cardid TEXT COLLATE NOCASE,
+  ip TEXT COLLATE NOCASE,
+  color TEXT COLLATE NOCASE,
+  bgcolor1 TEXT COLLATE NOCASE,
+  url TEXT COLLATE NOCASE,
+  pic TEXT COLLATE NOCASE,
+  ispic TEXT COLLATE NOCASE,
+  mark INTEGER DEFAULT 0,
+  shouye INTEGER DEFAULT 0,
+  hot INTEGER DEFAULT 0,
+  cu INTEGER DEFAULT 0,
+  ontop INTEGER DEFAULT 0,
+  money INTEGER DEFAULT 0,
+  hits INTEGER DEFAULT 0,
+  date TEXT DEFAULT (datetime('now','localtime')),
+  time TEXT DEFAULT (datetime('now','localtime')),
+  stop TEXT
+);
+GO
+CREATE TABLE IF NOT EXISTS Asean_classadtype (
+  id INTEGER PRIMARY KEY AUTOINCREMENT,
+  name TEXT COLLATE NOCASE,
+  indexid INTEGER DEFAULT 0,
+  indexshow TEXT COLLATE NOCASE,
+  titlecolor TEXT COLLATE NOCASE,
+  tdcolor TEXT COLLATE NOCASE,
+  trcolor TEXT COLLATE NOCASE,
+  telcolor TEXT COLLATE NOCASE
+);
+GO
+CREATE TABLE IF NOT EXISTS valderix_message (
+  id INTEGER PRIMARY KEY AUTOINCREMENT,
+  adid INTEGER DEFAULT 0
+);
+GO
+CREATE TABLE IF NOT EXISTS Asean_jifeng (
+  id INTEGER PRIMARY KEY AUTOINCREMENT,
+  D_userid TEXT COLLATE NOCASE,
+  D_num INTEGER DEFAULT 0,
+  D_hits INTEGER DEFAULT 0,
+  D_ip TEXT COLLATE NOCASE,
+  D_starttime TEXT DEFAULT (datetime('now','localtime')),
+  D_endtime TEXT
+);
+GO
+CREATE TABLE IF NOT EXISTS Asean_jifengset (
+  id INTEGER PRIMARY KEY AUTOINCREMENT,
+  company_tj INTEGER DEFAULT 0,
+  company_hot INTEGER DEFAULT 0,
+  company_job INTEGER DEFAULT 0,
+  company_info INTEGER DEFAULT 0,
+  company_products INTEGER DEFAULT 0,
+  company_company INTEGER DEFAULT 0,
+  products_tj INTEGER DEFAULT 0,
+  products_hot INTEGER DEFAULT 0,
+  info_tj INTEGER DEFAULT 0,
+  info_hot INTEGER DEFAULT 0,
+  News_left INTEGER DEFAULT 0,
+  News_right INTEGER DEFAULT 0,
+  News_zg INTEGER DEFAULT 0
+);
+GO
+CREATE TABLE IF NOT EXISTS Asean_adtype (
+  id INTEGER PRIMARY KEY AUTOINCREMENT,
+  T_ad_typename TEXT COLLATE NOCASE
+);
+GO
+CREATE TABLE IF NOT EXISTS Asean_adclass (
+  id INTEGER PRIMARY KEY AUTOINCREMENT,
+  S_typeid INTEGER DEFAULT 0,
+  S_sortname TEXT COLLATE NOCASE,
+  S_w INTEGER DEFAULT 0,
+  S_h INTEGER DEFAULT 0,
+  S_num INTEGER DEFAULT 0,
+  S_jifeng INTEGER DEFAULT 0,
+  S_rebate TEXT COLLATE NOCASE,
+  S_remark TEXT COLLATE NOCASE
+);
+GO
+CREATE TABLE IF NOT EXISTS Asean_adlist (
+  id INTEGER PRIMARY KEY AUTOINCREMENT,
+  A_sortid INTEGER DEFAULT 0,
+  A_typeid INTEGER DEFAULT 0,
+  A_userid TEXT COLLATE NOCASE,
+  A_unit INTEGER DEFAULT 0,
+  A_starttime TEXT,
+  A_endtime TEXT,
+  A_pic TEXT COLLATE NOCASE,
+  A_website TEXT COLLATE NOCASE,
+  A_webname TEXT COLLATE NOCASE,
+  A_explain TEXT COLLATE NOCASE,
+  A_jifen INTEGER DEFAULT 0,
+  A_rebate TEXT COLLATE NOCASE
+);
+GO
+CREATE TABLE IF NOT EXISTS Asean_keywordad (
+  id INTEGER PRIMARY KEY AUTOINCREMENT,
+  keyword TEXT COLLATE NOCASE,
+  typeid INTEGER DEFAULT 0,
+  menuid INTEGER DEFAULT 0,
+  Userid TEXT COLLATE NOCASE,
+  pic TEXT COLLATE NOCASE,
+  weburl TEXT COLLATE NOCASE,
+  remark TEXT COLLATE NOCASE,
+  jifeng INTEGER DEFAULT 200,
+  unit INTEGER DEFAULT 0,
+  datatimeD TEXT DEFAULT (datetime('now','localtime')),
+  datatimeT TEXT
+);
+GO
+CREATE TABLE IF NOT EXISTS Asean_membersendad (
+  id INTEGER PRIMARY KEY AUTOINCREMENT,
+  A_userid TEXT COLLATE NOCASE,
+  A_name TEXT COLLATE NOCASE,
+  A_sex TEXT COLLATE NOCASE,
+  A_company TEXT COLLATE NOCASE,
+  A_tel TEXT COLLATE NOCASE,
+  A_mobile TEXT COLLATE NOCASE,
+  A_email TEXT COLLATE NOCASE,
+  A_ad TEXT COLLATE NOCASE
+);
+GO
+CREATE TABLE IF NOT EXISTS Asean_ihdpad (
+  id INTEGER PRIMARY KEY AUTOINCREMENT,
+  picurl01 TEXT COLLATE NOCASE,
+  picurl02 TEXT COLLATE NOCASE,
+  picurl03 TEXT COLLATE NOCASE,
+  picurl04 TEXT COLLATE NOCASE,
+  picurl05 TEXT COLLATE NOCASE,
+  httpurl01 TEXT COLLATE NOCASE,
+  httpurl02 TEXT COLLATE NOCASE,
+  httpurl03 TEXT COLLATE NOCASE,
+  httpurl04 TEXT COLLATE NOCASE,
+  httpurl05 TEXT COLLATE NOCASE,
+  shuomin01 TEXT COLLATE NOCASE,
+  shuomin02 TEXT COLLATE NOCASE,
+  shuomin03 TEXT COLLATE NOCASE,
+  shuomin04 TEXT COLLATE NOCASE,
+  shuomin05 TEXT COLLATE NOCASE,
+  beizhu TEXT COLLATE NOCASE
+);
+GO
+CREATE TABLE IF NOT EXISTS Asean_Iinfo (
+  id INTEGER PRIMARY KEY AUTOINCREMENT,
+  i_title TEXT COLLATE NOCASE,
+  i_turl TEXT COLLATE NOCASE,
+  I_color TEXT COLLATE NOCASE,
+  i_comment TEXT COLLATE NOCASE,
+  i_ontop INTEGER DEFAULT 0,
+  i_datatime TEXT DEFAULT (datetime('now','localtime'))
+);
+GO
+CREATE TABLE IF NOT EXISTS Asean_friendlink (
+  id INTEGER PRIMARY KEY AUTOINCREMENT,
+  L_Name TEXT COLLATE NOCASE,
+  L_Url TEXT COLLATE NOCASE,
+  L_pic TEXT COLLATE NOCASE,
+  L_type INTEGER DEFAULT 0,
+  L_tw INTEGER DEFAULT 0,
+  L_unit INTEGER DEFAULT 0,
+  L_order INTEGER DEFAULT 0
+);
+GO
+CREATE TABLE IF NOT EXISTS Asean_Userfriendlink (
+  id INTEGER PRIMARY KEY AUTOINCREMENT,
+  L_userid TEXT COLLATE NOCASE,
+  L_title TEXT COLLATE NOCASE,
+  L_logo TEXT COLLATE NOCASE,
+  L_comment TEXT COLLATE NOCASE,
+  L_type INTEGER DEFAULT 0,
+  L_unit INTEGER DEFAULT 0
+);
+GO
+CREATE TABLE IF NOT EXISTS Asean_infojs (
+  id INTEGER PRIMARY KEY AUTOINCREMENT,
+  Title TEXT COLLATE NOCASE,
+  Text TEXT COLLATE NOCASE,
+  bigclassid INTEGER DEFAULT 0,
+  smlclassid INTEGER DEFAULT 0,
+  Num INTEGER DEFAULT 0,
+  Hnum INTEGER DEFAULT 0,
+  Strtype TEXT COLLATE NOCASE,
+  showstrtype TEXT COLLATE NOCASE,
+  pictype TEXT COLLATE NOCASE,
+  hot TEXT COLLATE NOCASE,
+  tuijian TEXT COLLATE NOCASE,
+  view TEXT COLLATE NOCASE
+);
+GO
+CREATE TABLE IF NOT EXISTS Asean_tagshopping (
+  id INTEGER PRIMARY KEY AUTOINCREMENT,
+  tagtype TEXT COLLATE NOCASE,
+  Text TEXT COLLATE NOCASE,
+  DateColor TEXT COLLATE NOCASE,
+  NavPic TEXT COLLATE NOCASE,
+  NewsBg TEXT COLLATE NOCASE,
+  Num INTEGER DEFAULT 0,
+  Picwidth INTEGER DEFAULT 0,
+  Picheight INTEGER DEFAULT 0,
+  TDate TEXT COLLATE NOCASE,
+  hotinfo INTEGER DEFAULT 0,
+  tjinfo INTEGER DEFAULT 0
+);
+GO
+CREATE TABLE IF NOT EXISTS Asean_tagproducts (
+  id INTEGER PRIMARY KEY AUTOINCREMENT,
+  tagtype TEXT COLLATE NOCASE,
+  Text TEXT COLLATE NOCASE,
+  DateColor TEXT COLLATE NOCASE,
+  NavPic TEXT COLLATE NOCASE,
+  NewsBg TEXT COLLATE NOCASE,
+  Num INTEGER DEFAULT 0,
+  Picwidth INTEGER DEFAULT 0,
+  Picheight INTEGER DEFAULT 0,
+  TDate TEXT COLLATE NOCASE,
+  hotinfo INTEGER DEFAULT 0,
+  tjinfo INTEGER DEFAULT 0
+);
+GO
+CREATE TABLE IF NOT EXISTS Asean_tagcompany (
+  id INTEGER PRIMARY KEY AUTOINCREMENT,
+  tagtype TEXT COLLATE NOCASE,
+  Text TEXT COLLATE NOCASE,
+  DateColor TEXT COLLATE NOCASE,
+  NavPic TEXT COLLATE NOCASE,
+  NewsBg TEXT COLLATE NOCASE,
+  Num INTEGER DEFAULT 0,
+  Picwidth INTEGER DEFAULT 0,
+  Picheight INTEGER DEFAULT 0,
+  TDate TEXT COLLATE NOCASE,
+  hotinfo INTEGER DEFAULT 0,
+  tjinfo INTEGER DEFAULT 0
+);
+GO
+CREATE TABLE IF NOT EXISTS Asean_taginfo (
+  id INTEGER PRIMARY KEY AUTOINCREMENT,
+  tagtype TEXT COLLATE NOCASE,
+  Text TEXT COLLATE NOCASE,
+  DateColor TEXT COLLATE NOCASE,
+  NavPic TEXT COLLATE NOCASE,
+  NewsBg TEXT COLLATE NOCASE,
+  Num INTEGER DEFAULT 0,
+  Picwidth INTEGER DEFAULT 0,
+  Picheight INTEGER DEFAULT 0,
+  TDate TEXT COLLATE NOCASE,
+  hotinfo INTEGER DEFAULT 0,
+  tjinfo INTEGER DEFAULT 0
+);
+GO
+CREATE TABLE IF NOT EXISTS Asean_tagclassad (
+  id INTEGER PRIMARY KEY AUTOINCREMENT,
+  tagtype TEXT COLLATE NOCASE,
+  Text TEXT COLLATE NOCASE,
+  DateColor TEXT COLLATE NOCASE,
+  NavPic TEXT COLLATE NOCASE,
+  NewsBg TEXT COLLATE NOCASE,
+  Num INTEGER DEFAULT 0,
+  Picwidth INTEGER DEFAULT 0,
+  Picheight INTEGER DEFAULT 0,
+  TDate TEXT COLLATE NOCASE,
+  hotinfo INTEGER DEFAULT 0,
+  tjinfo INTEGER DEFAULT 0
+);
+GO
+CREATE TABLE IF NOT EXISTS Asean_MemberMsg (
+  Id INTEGER PRIMARY KEY AUTOINCREMENT,
+  M_SendUserid TEXT COLLATE NOCASE,
+  M_AcknowledgmentUserid TEXT COLLATE NOCASE,
+  M_Title TEXT COLLATE NOCASE,
+  M_info TEXT COLLATE NOCASE,
+  M_Encls TEXT COLLATE NOCASE,
+  M_Read INTEGER DEFAULT 0,
+  M_Habitus INTEGER DEFAULT 0,
+  M_Time TEXT DEFAULT (datetime('now','localtime'))
+);
+GO
+CREATE TABLE IF NOT EXISTS Asean_MemberFriend (
+  id INTEGER PRIMARY KEY AUTOINCREMENT,
+  F_Myuserid TEXT COLLATE NOCASE,
+  F_Userid TEXT COLLATE NOCASE,
+  F_FriendClass INTEGER DEFAULT 0,
+  F_check INTEGER DEFAULT 0
+);
+GO
+CREATE TABLE IF NOT EXISTS Asean_MemberFriendClass (
+  id INTEGER PRIMARY KEY AUTOINCREMENT,
+  C_Name TEXT COLLATE NOCASE
+);
+GO
+CREATE TABLE IF NOT EXISTS Asean_memberpic (
+  Id INTEGER PRIMARY KEY AUTOINCREMENT,
+  P_Userid TEXT COLLATE NOCASE,
+  P_Filename TEXT COLLATE NOCASE,
+  P_Filename_small TEXT COLLATE NOCASE,
+  P_FileSize INTEGER DEFAULT 0,
+  P_LikeTo INTEGER DEFAULT 0
+);
+GO
+CREATE TABLE IF NOT EXISTS Asean_otherpicture (
+  id INTEGER PRIMARY KEY AUTOINCREMENT,
+  P_Userid TEXT COLLATE NOCASE,
+  P_filename TEXT COLLATE NOCASE,
+  P_filename_small TEXT COLLATE NOCASE,
+  P_FileSize INTEGER DEFAULT 0,
+  P_filetime TEXT DEFAULT (datetime('now','localtime')),
+  P_uptype INTEGER DEFAULT 0
+);
+GO
+CREATE TABLE IF NOT EXISTS Asean_favorite (
+  Id INTEGER PRIMARY KEY AUTOINCREMENT,
+  F_userid TEXT COLLATE NOCASE,
+  F_id INTEGER DEFAULT 0,
+  F_type INTEGER DEFAULT 0
+);
+GO
+CREATE TABLE IF NOT EXISTS Asean_website (
+  Id INTEGER PRIMARY KEY AUTOINCREMENT,
+  w_userid TEXT COLLATE NOCASE,
+  w_name TEXT COLLATE NOCASE,
+  w_url TEXT COLLATE NOCASE,
+  w_sm TEXT COLLATE NOCASE
+);
+GO
+CREATE TABLE IF NOT EXISTS Asean_Notepad (
+  id INTEGER PRIMARY KEY AUTOINCREMENT,
+  Userid TEXT COLLATE NOCASE,
+  title TEXT COLLATE NOCASE,
+  class TEXT COLLATE NOCASE,
+  remind TEXT COLLATE NOCASE,
+  info TEXT COLLATE NOCASE,
+  readcheck INTEGER DEFAULT 0,
+  remindtime TEXT,
+  datatime TEXT DEFAULT (datetime('now','localtime')),
+  addyear INTEGER DEFAULT 0,
+  addmonth INTEGER DEFAULT 0,
+  addday INTEGER DEFAULT 0
+);
+GO
+CREATE TABLE IF NOT EXISTS Asean_bank (
+  id INTEGER PRIMARY KEY AUTOINCREMENT,
+  memberID TEXT COLLATE NOCASE,
+  bankname TEXT COLLATE NOCASE,
+  banknumber TEXT COLLATE NOCASE,
+  banktitle TEXT COLLATE NOCASE,
+  Banktype TEXT COLLATE NOCASE,
+  istrue INTEGER DEFAULT 0
+);
+GO
+CREATE TABLE IF NOT EXISTS Asean_honor (
+  id INTEGER PRIMARY KEY AUTOINCREMENT,
+  H_userid TEXT COLLATE NOCASE,
+  h_name TEXT COLLATE NOCASE,
+  h_setup TEXT COLLATE NOCASE,
+  h_Pic TEXT COLLATE NOCASE,
+  h_starttime TEXT,
+  h_endtime TEXT
+);
+GO
+CREATE TABLE IF NOT EXISTS Asean_appraise (
+  id INTEGER PRIMARY KEY AUTOINCREMENT,
+  A_userid TEXT COLLATE NOCASE,
+  A_man TEXT COLLATE NOCASE,
+  A_appraise INTEGER DEFAULT 0,
+  A_content TEXT COLLATE NOCASE,
+  A_time TEXT DEFAULT (datetime('now','localtime'))
+);
+GO
+CREATE TABLE IF NOT EXISTS Asean_star (
+  star_id INTEGER PRIMARY KEY AUTOINCREMENT,
+  star_userid TEXT COLLATE NOCASE,
+  star_name TEXT COLLATE NOCASE,
+  star_post TEXT COLLATE NOCASE,
+  star_pic TEXT COLLATE NOCASE,
+  star_intro TEXT COLLATE NOCASE,
+  star_pass INTEGER DEFAULT 0,
+  star_date TEXT DEFAULT (datetime('now','localtime'))
+);
+GO
+CREATE TABLE IF NOT EXISTS Asean_xunjia (
+  id INTEGER PRIMARY KEY AUTOINCREMENT,
+  userid TEXT COLLATE NOCASE,
+  M_userid TEXT COLLATE NOCASE,
+  I_id INTEGER DEFAULT 0,
+  S_type INTEGER DEFAULT 0,
+  title TEXT COLLATE NOCASE,
+  Formname TEXT COLLATE NOCASE,
+  Formemail TEXT COLLATE NOCASE,
+  toemail TEXT COLLATE NOCASE,
+  Tel TEXT COLLATE NOCASE,
+  Address TEXT COLLATE NOCASE,
+  content TEXT COLLATE NOCASE,
+  s_date TEXT DEFAULT (datetime('now','localtime'))
+);
+GO
+CREATE TABLE IF NOT EXISTS Asean_OrderForm (
+  Id INTEGER PRIMARY KEY AUTOINCREMENT,
+  UserName TEXT COLLATE NOCASE,
+  OrderFormNum TEXT COLLATE NOCASE,
+  ProductsID INTEGER DEFAULT 0,
+  ProductsNum INTEGER DEFAULT 0,
+  MoneyReceipt REAL DEFAULT 0,
+  Ordertype INTEGER DEFAULT 0,
+  PaymentType INTEGER DEFAULT 0,
+  ContacterName TEXT COLLATE NOCASE,
+  Phone TEXT COLLATE NOCASE,
+  Mobile TEXT COLLATE NOCASE,
+  Email TEXT COLLATE NOCASE,
+  Address TEXT COLLATE NOCASE,
+  ZipCode TEXT COLLATE NOCASE,
+  NeedInvoice TEXT COLLATE NOCASE,
+  InvoiceContent TEXT COLLATE NOCASE,
+  Remark TEXT COLLATE NOCASE,
+  InputTime TEXT DEFAULT (datetime('now','localtime')),
+  Begintime TEXT
+);
+GO
+CREATE TABLE IF NOT EXISTS Asean_sendmember (
+  id INTEGER PRIMARY KEY AUTOINCREMENT,
+  M_userid TEXT COLLATE NOCASE,
+  M_name TEXT COLLATE NOCASE,
+  M_sex TEXT COLLATE NOCASE,
+  M_company TEXT COLLATE NOCASE,
+  M_job TEXT COLLATE NOCASE,
+  M_tel TEXT COLLATE NOCASE,
+  M_mobile TEXT COLLATE NOCASE,
+  M_email TEXT COLLATE NOCASE,
+  M_type TEXT COLLATE NOCASE
+);
+GO
+CREATE TABLE IF NOT EXISTS Asean_feedback (
+  id INTEGER PRIMARY KEY AUTOINCREMENT,
+  uid TEXT COLLATE NOCASE,
+  name TEXT COLLATE NOCASE,
+  title TEXT COLLATE NOCASE,
+  tel TEXT COLLATE NOCASE,
+  sender_email TEXT COLLATE NOCASE,
+  comment TEXT COLLATE NOCASE,
+  recontent TEXT COLLATE NOCASE,
+  pass INTEGER DEFAULT 0,
+  showye INTEGER DEFAULT 0,
+  f_datetime TEXT DEFAULT (datetime('now','localtime')),
+  retime TEXT
+);
+GO
+CREATE TABLE IF NOT EXISTS Asean_case (
+  id INTEGER PRIMARY KEY AUTOINCREMENT,
+  title TEXT COLLATE NOCASE,
+  siteurl TEXT COLLATE NOCASE,
+  upphoto TEXT COLLATE NOCASE,
+  Comment TEXT COLLATE NOCASE,
+  ontop INTEGER DEFAULT 0,
+  unit INTEGER DEFAULT 0,
+  updatetime TEXT DEFAULT (datetime('now','localtime'))
+);
+GO
+CREATE TABLE IF NOT EXISTS Asean_voteclass (
+  id INTEGER PRIMARY KEY AUTOINCREMENT,
+  title TEXT COLLATE NOCASE,
+  style TEXT COLLATE NOCASE,
+  kg INTEGER DEFAULT 0,
+  overtime TEXT,
+  time TEXT DEFAULT (datetime('now','localtime'))
+);
+GO
+CREATE TABLE IF NOT EXISTS Asean_votelist (
+  id INTEGER PRIMARY KEY AUTOINCREMENT,
+  class INTEGER DEFAULT 0,
+  vote TEXT COLLATE NOCASE,
+  color TEXT COLLATE NOCASE,
+  count INTEGER DEFAULT 0
+);
+GO
+CREATE TABLE IF NOT EXISTS Asean_config (
+  id INTEGER PRIMARY KEY AUTOINCREMENT,
+  C_cityname TEXT COLLATE NOCASE,
+  C_citytitle TEXT COLLATE NOCASE,
+  C_cityurl TEXT COLLATE NOCASE,
+  C_citylogo TEXT COLLATE NOCASE,
+  C_cityver TEXT COLLATE NOCASE,
+  C_citydns TEXT COLLATE NOCASE,
+  C_cityaddress TEXT COLLATE NOCASE,
+  C_cityWebqq TEXT COLLATE NOCASE,
+  C_cityTel TEXT COLLATE NOCASE,
+  C_cityFax TEXT COLLATE NOCASE,
+  C_citypreson TEXT COLLATE NOCASE,
+  C_citybottom TEXT COLLATE NOCASE,
+  C_citybbs TEXT COLLATE NOCASE,
+  c_citymii TEXT COLLATE NOCASE,
+  C_citynamefw TEXT COLLATE NOCASE,
+  C_keyword TEXT COLLATE NOCASE,
+  C_emailserver TEXT COLLATE NOCASE,
+  C_emailuser TEXT COLLATE NOCASE,
+  C_emailpass TEXT COLLATE NOCASE,
+  C_publish_info INTEGER DEFAULT 0,
+  C_Publish_Products INTEGER DEFAULT 0,
+  C_copyright TEXT COLLATE NOCASE,
+  C_Law TEXT COLLATE NOCASE,
+  C_aboutme TEXT COLLATE NOCASE,
+  C_fuwu TEXT COLLATE NOCASE
+);
+GO
+CREATE TABLE IF NOT EXISTS Asean_SQLTag (
+  ID INTEGER PRIMARY KEY AUTOINCREMENT,
+  T_Name TEXT COLLATE NOCASE,
+  T_Type TEXT COLLATE NOCASE,
+  T_Language TEXT COLLATE NOCASE,
+  T_SQL TEXT COLLATE NOCASE,
+  T_HTML TEXT COLLATE NOCASE,
+  T_Remark TEXT COLLATE NOCASE,
+  IsUsable INTEGER DEFAULT 0
+);
+GO
+CREATE TABLE IF NOT EXISTS Asean_webtemplet (
+  id INTEGER PRIMARY KEY AUTOINCREMENT,
+  T_files TEXT COLLATE NOCASE,
+  T_info TEXT COLLATE NOCASE,
+  T_templet TEXT COLLATE NOCASE,
+  T_other TEXT COLLATE NOCASE,
+  T_pic TEXT COLLATE NOCASE,
+  T_unit INTEGER DEFAULT 0
+);
+GO
+CREATE TABLE IF NOT EXISTS Asean_sysindexmb (
+  id INTEGER PRIMARY KEY AUTOINCREMENT,
+  T_email TEXT COLLATE NOCASE,
+  T_emailtitle TEXT COLLATE NOCASE
+);
+GO
+CREATE TABLE IF NOT EXISTS Asean_works (
+  id INTEGER PRIMARY KEY AUTOINCREMENT,
+  uname TEXT COLLATE NOCASE,
+  job TEXT COLLATE NOCASE,
+  gzdd TEXT COLLATE NOCASE,
+  jobtypes TEXT COLLATE NOCASE,
+  zpnum TEXT COLLATE NOCASE,
+  sexs TEXT COLLATE NOCASE,
+  nianlings TEXT COLLATE NOCASE,
+  edus TEXT COLLATE NOCASE,
+  marrys TEXT COLLATE NOCASE,
+  moneys TEXT COLLATE NOCASE,
+  languages TEXT COLLATE NOCASE,
+  computers TEXT COLLATE NOCASE,
+  pthuas TEXT COLLATE NOCASE,
+  hkas TEXT COLLATE NOCASE,
+  hkbs TEXT COLLATE NOCASE,
+  shisus TEXT COLLATE NOCASE,
+  youxiaos TEXT COLLATE NOCASE,
+  zyes TEXT COLLATE NOCASE,
+  zptext TEXT COLLATE NOCASE,
+  click INTEGER DEFAULT 0,
+  idate TEXT DEFAULT (datetime('now','localtime'))
+);
+GO
+CREATE TABLE IF NOT EXISTS Asean_worksbox (
+  id INTEGER PRIMARY KEY AUTOINCREMENT,
+  reid TEXT COLLATE NOCASE,
+  senduid TEXT COLLATE NOCASE,
+  sendname TEXT COLLATE NOCASE,
+  title TEXT COLLATE NOCASE,
+  mailtext TEXT COLLATE NOCASE,
+  newmail INTEGER DEFAULT 0,
+  sdate TEXT DEFAULT (datetime('now','localtime'))
+);
+GO
+CREATE TABLE IF NOT EXISTS zp (
+  id INTEGER PRIMARY KEY AUTOINCREMENT,
+  uname TEXT COLLATE NOCASE
+);
+GO
+CREATE TABLE IF NOT EXISTS person (
+  id INTEGER PRIMARY KEY AUTOINCREMENT,
+  uname TEXT COLLATE NOCASE,
+  pwd TEXT COLLATE NOCASE,
+  iname TEXT COLLATE NOCASE,
+  job TEXT COLLATE NOCASE,
+  click INTEGER DEFAULT 0,
+  idate TEXT DEFAULT (datetime('now','localtime')),
+  pic TEXT COLLATE NOCASE,
+  gzjl TEXT COLLATE NOCASE,
+  mubiao TEXT COLLATE NOCASE,
+  address TEXT COLLATE NOCASE,
+  bday TEXT COLLATE NOCASE,
+  byday TEXT COLLATE NOCASE,
+  callnum TEXT COLLATE NOCASE,
+  cname TEXT COLLATE NOCASE,
+  code TEXT COLLATE NOCASE,
+  computer TEXT COLLATE NOCASE,
+  edu TEXT COLLATE NOCASE,
+  edus TEXT COLLATE NOCASE,
+  email TEXT COLLATE NOCASE,
+  emails TEXT COLLATE NOCASE,
+  grzz TEXT COLLATE NOCASE,
+  guoji TEXT COLLATE NOCASE,
+  gzdd TEXT COLLATE NOCASE,
+  gzdd1 TEXT COLLATE NOCASE,
+  gzdd2 TEXT COLLATE NOCASE,
+  gzdd3 TEXT COLLATE NOCASE,
+  gzdd4 TEXT COLLATE NOCASE,
+  gzdd5 TEXT COLLATE NOCASE,
+  gznum TEXT COLLATE NOCASE,
+  hka TEXT COLLATE NOCASE,
+  hkb TEXT COLLATE NOCASE,
+  http TEXT COLLATE NOCASE,
+  job1 TEXT COLLATE NOCASE,
+  job1s TEXT COLLATE NOCASE,
+  job2 TEXT COLLATE NOCASE,
+  job2s TEXT COLLATE NOCASE,
+  jobs TEXT COLLATE NOCASE,
+  jobtype TEXT COLLATE NOCASE,
+  jtphone TEXT COLLATE NOCASE,
+  language TEXT COLLATE NOCASE,
+  languages TEXT COLLATE NOCASE,
+  lanlevel TEXT COLLATE NOCASE,
+  lanlevels TEXT COLLATE NOCASE,
+  marry TEXT COLLATE NOCASE,
+  mzhu TEXT COLLATE NOCASE,
+  nianling TEXT COLLATE NOCASE,
+  oicq TEXT COLLATE NOCASE,
+  othertc TEXT COLLATE NOCASE,
+  otheryq TEXT COLLATE NOCASE,
+  phone TEXT COLLATE NOCASE,
+  posts TEXT COLLATE NOCASE,
+  pthua TEXT COLLATE NOCASE,
+  rctype TEXT COLLATE NOCASE,
+  school TEXT COLLATE NOCASE,
+  sex TEXT COLLATE NOCASE,
+  shengao TEXT COLLATE NOCASE,
+  shouji TEXT COLLATE NOCASE,
+  tizhong TEXT COLLATE NOCASE,
+  workdate TEXT COLLATE NOCASE,
+  yuex TEXT COLLATE NOCASE,
+  zcheng TEXT COLLATE NOCASE,
+  zye TEXT COLLATE NOCASE,
+  zyes TEXT COLLATE NOCASE,
+  zym TEXT COLLATE NOCASE,
+  zyms TEXT COLLATE NOCASE,
+  zzmm TEXT COLLATE NOCASE
+);
+GO
+CREATE TABLE IF NOT EXISTS pmailbox (
+  id INTEGER PRIMARY KEY AUTOINCREMENT,
+  reid TEXT COLLATE NOCASE,
+  senduid TEXT COLLATE NOCASE,
+  sendname TEXT COLLATE NOCASE,
+  title TEXT COLLATE NOCASE,
+  mailtext TEXT COLLATE NOCASE,
+  newmail INTEGER DEFAULT 0,
+  sdate TEXT DEFAULT (datetime('now','localtime'))
+);
+GO
+CREATE TABLE IF NOT EXISTS pfavorite (
+  id INTEGER PRIMARY KEY AUTOINCREMENT,
+  uname TEXT COLLATE NOCASE,
+  fuid TEXT COLLATE NOCASE
+);
+GO
+CREATE TABLE IF NOT EXISTS cfavorite (
+  id INTEGER PRIMARY KEY AUTOINCREMENT,
+  uname TEXT COLLATE NOCASE,
+  fuid TEXT COLLATE NOCASE
+);
+GO
+CREATE TABLE IF NOT EXISTS addressbook (
+  Id INTEGER PRIMARY KEY AUTOINCREMENT,
+  uesrid TEXT COLLATE NOCASE,
+  friendname TEXT COLLATE NOCASE,
+  sex TEXT COLLATE NOCASE,
+  company TEXT COLLATE NOCASE,
+  comaddre TEXT COLLATE NOCASE,
+  address TEXT COLLATE NOCASE,
+  Tel TEXT COLLATE NOCASE,
+  Fax TEXT COLLATE NOCASE,
+  mobile TEXT COLLATE NOCASE,
+  Email TEXT COLLATE NOCASE,
+  qq TEXT COLLATE NOCASE,
+  website TEXT COLLATE NOCASE,
+  selectclass TEXT COLLATE NOCASE,
+  remark TEXT COLLATE NOCASE,
+  adddatetime TEXT DEFAULT (datetime('now','localtime'))
+);
+GO
+CREATE TABLE IF NOT EXISTS msg (
+  msg_id INTEGER PRIMARY KEY AUTOINCREMENT,
+  sendnmb TEXT COLLATE NOCASE,
+  recvnmb TEXT COLLATE NOCASE,
+  message TEXT COLLATE NOCASE,
+  ip TEXT COLLATE NOCASE,
+  wdate TEXT DEFAULT (datetime('now','localtime')),
+  ifread INTEGER DEFAULT 0,
+  ifknow INTEGER DEFAULT 0,
+  msgtype INTEGER DEFAULT 0
+);
+GO
+-- Views (read only)
+CREATE VIEW IF NOT EXISTS SQL_products AS
+SELECT p.*, c.id AS coid, c.C_name AS C_name, c.C_CEO AS C_ceo, c.C_Mode AS C_Mode,
+  c.C_url AS C_url, c.C_logo AS C_logo, m.M_Habitus AS M_Habitus, m.M_Tel AS M_Tel, m.M_name AS M_name,
+  m.M_email AS M_email, m.M_Province AS M_Province, m.M_City AS M_City
+FROM Asean_Productscn p
+LEFT JOIN Asean_Company c ON c.C_userid = p.P_userid
+LEFT JOIN Asean_Member m ON m.M_userid = p.P_userid;
+GO
+CREATE VIEW IF NOT EXISTS SQL_info AS
+SELECT i.*, c.id AS C_id, c.C_name AS C_name, c.C_CEO AS C_ceo, c.C_cy AS C_cy, c.C_logo AS C_logo,
+  c.C_Mode AS C_mode, c.C_PeopleCount AS C_peoplecount, c.C_RegFund AS C_RegFund, c.C_url AS C_url,
+  c.C_Turnover AS C_Turnover, c.C_info AS C_info, c.C_mb AS C_mb,
+  m.M_name AS M_name, m.M_sex AS M_sex, m.M_Tel AS M_Tel, m.M_Fax AS M_Fax, m.M_Adder AS M_Adder,
+  m.M_Combined AS M_Combined, m.M_Zipcode AS M_Zipcode, m.M_email AS M_email, m.M_Province AS M_Province,
+  m.M_City AS M_City, m.M_Habitus AS M_Habitus, m.M_time AS M_time
+FROM Asean_info i
+LEFT JOIN Asean_Company c ON c.C_userid = i.I_userid
+LEFT JOIN Asean_Member m ON m.M_userid = i.I_userid;
+GO
+CREATE VIEW IF NOT EXISTS SQL_company AS
+SELECT c.*, m.id AS M_id, m.M_Habitus AS M_Habitus, m.M_name AS M_name, m.M_sex AS M_sex,
+  m.M_email AS M_email, m.M_Country AS M_Country, m.M_Province AS M_Province, m.M_City AS M_City,
+  m.M_Tel AS M_Tel, m.M_Fax AS M_Fax, m.M_Combined AS M_Combined, m.M_Adder AS M_Adder,
+  m.M_Zipcode AS M_Zipcode, m.M_online AS M_online, m.M_time AS M_time
+FROM Asean_Company c
+LEFT JOIN Asean_Member m ON m.M_userid = c.C_userid;
+GO
+CREATE VIEW IF NOT EXISTS SQL_works AS
+SELECT w.*, c.id AS coid, c.C_name AS c_name, c.C_name AS cname, c.C_url AS C_url,
+  c.C_logo AS C_logo, m.M_Tel AS M_Tel, m.M_email AS M_email, m.M_Adder AS M_Adder, m.M_Habitus AS M_Habitus
+FROM Asean_works w
+LEFT JOIN Asean_Company c ON c.C_userid = w.uname
+LEFT JOIN Asean_Member m ON m.M_userid = w.uname;
+GO
+CREATE VIEW IF NOT EXISTS Sql_OrderFrom AS
+SELECT o.*, p.P_name AS P_name, p.P_userid AS P_userid, p.P_price AS P_price,
+  p.P_smallPic AS P_smallPic, p.P_pic AS P_pic
+FROM Asean_OrderForm o
+LEFT JOIN Asean_Productscn p ON p.id = o.ProductsID;
+GO
+CREATE VIEW IF NOT EXISTS Sql_cfavorite AS
+SELECT f.*, p.id AS pid, p.uname AS puname, p.iname AS iname, p.sex AS sex, p.edu AS edu,
+  p.school AS school, p.zye AS zye, p.job AS job, p.gzdd AS gzdd, p.nianling AS nianling, p.email AS email,
+  p.pic AS pic, p.click AS click, p.idate AS idate
+FROM cfavorite f
+LEFT JOIN person p ON p.id = f.fuid;
+GO
+-- Seed rows
+-- Site settings: exactly one row (pages read it without an EOF check).
+INSERT INTO Asean_config (C_cityname, C_citytitle, C_cityurl, C_citylogo, C_cityver, C_citydns, C_cityaddress, C_cityWebqq, C_cityTel, C_cityFax, C_citypreson, C_citybottom, C_citybbs, c_citymii, C_citynamefw, C_keyword, C_emailserver, C_emailuser, C_emailpass, C_publish_info, C_Publish_Products, C_copyright, C_Law, C_aboutme, C_fuwu)
+SELECT 'B2B', 'B2B portal', 'http://127.0.0.1:8080', 'images/logo.gif', '1.0', '', '', '', '', '', 'admin', '', '', '', 'B2B', 'B2B', '127.0.0.1', 'webmaster@localhost', 'webmaster', 0, 0, 'Copyright B2B', '', '', ''
+WHERE NOT EXISTS (SELECT 1 FROM Asean_config WHERE 1=1);
+GO
+-- Point prices: exactly one row.
+INSERT INTO Asean_jifengset (company_tj, company_hot, company_job, company_info, company_products, company_company, products_tj, products_hot, info_tj, info_hot, News_left, News_right, News_zg)
+SELECT 0, 0, 0, 0, 0, 0, 0, 0, 0, 0, 0, 0, 0
+WHERE NOT EXISTS (SELECT 1 FROM Asean_jifengset WHERE 1=1);
+GO
+-- Article channel, id 1: the template source for new channels.
+INSERT INTO Asean_channel (id, C_dir, C_name, C_sortname, C_itemunit, C_readme, C_keywords, C_description, nav, Channeltype, Isdisabled, ordernum, Syclass, NewsListnum, HitsOfHot, FileExt_Item, FileNameType, StructureType)
+SELECT 1, 'article', 'Article', 'Article', '', 'Article', 'Article', 'Article', '', 'Article', 0, 1, 0, 20, 100, '0', '0', '0'
+WHERE NOT EXISTS (SELECT 1 FROM Asean_channel WHERE id=1 OR C_dir='article');
+GO
+-- Templates of channel 1 (Channel_add copies them to a new channel).
+INSERT INTO Asean_Article_Itemplet (N_templet, N_info, N_channelid, N_is)
+SELECT 'Default', '', 1, 1
+WHERE NOT EXISTS (SELECT 1 FROM Asean_Article_Itemplet WHERE N_channelid=1);
+GO
+INSERT INTO Asean_Article_templet (NT_title, NT_info, NT_channelid, NT_true)
+SELECT 'Default', '', 1, 1
+WHERE NOT EXISTS (SELECT 1 FROM Asean_Article_templet WHERE NT_channelid=1);
+GO
+-- One category and sub-category in channel 1.
+INSERT INTO Asean_Articlebigclass (ClassName, Content, nav, ordernum, Channelid)
+SELECT 'News', '', 1, 1, 1
+WHERE NOT EXISTS (SELECT 1 FROM Asean_Articlebigclass WHERE Channelid=1);
+GO
+INSERT INTO Asean_Articlesmlclass (Smallname, Bigclassid, Content, nav, Channelid)
+SELECT 'General', (SELECT MIN(ID) FROM Asean_Articlebigclass WHERE Channelid=1), '', 1, 1
+WHERE NOT EXISTS (SELECT 1 FROM Asean_Articlesmlclass WHERE Channelid=1);
+GO
+-- One trade category and sub-category (category menus, the points setting page).
+INSERT INTO Asean_BigClass (PBC_name, PBC_reorder, PBC_jifeng)
+SELECT 'General', 1, 100
+WHERE NOT EXISTS (SELECT 1 FROM Asean_BigClass WHERE 1=1);
+GO
+INSERT INTO Asean_SmallClass (PSC_bigid, PSC_name, PSC_reorder, PSC_jifeng)
+SELECT (SELECT MIN(id) FROM Asean_BigClass), 'General', 1, 100
+WHERE NOT EXISTS (SELECT 1 FROM Asean_SmallClass WHERE 1=1);
+GO
+-- One classified-ad category.
+INSERT INTO Asean_classadtype (name, indexid, indexshow, titlecolor, tdcolor, trcolor, telcolor)
+SELECT 'General', 1, 'yes', '#000000', '#FFFFFF', '#F5F5F5', '#FF0000'
+WHERE NOT EXISTS (SELECT 1 FROM Asean_classadtype WHERE 1=1);
+GO
+-- Member-site template page1 (the default Asean_Company.C_mb).
+INSERT INTO Asean_webtemplet (T_files, T_templet, T_info, T_other, T_pic, T_unit)
+SELECT 'page1', 'page1', '', '', '', 1
+WHERE NOT EXISTS (SELECT 1 FROM Asean_webtemplet WHERE T_files='page1');
+GO
+-- Mail template: one row.
+INSERT INTO Asean_sysindexmb (T_emailtitle, T_email)
+SELECT 'Notice', 'Hello'
+WHERE NOT EXISTS (SELECT 1 FROM Asean_sysindexmb WHERE 1=1);
+GO
+-- Super administrator: user name admin, password admin888
+-- (M_Password = AppFun.MD5Encrypt(password, user name), upper-case hex without zero padding).
+INSERT INTO Asean_admin (M_userid, M_Password, M_Nmae, M_Role, Purview, M_LoginCount, M_Lock)
+SELECT 'admin', '5EBC5610F981B2A977B6642FA3377965', 'Administrator', 'all', 1, 0, 0
+WHERE NOT EXISTS (SELECT 1 FROM Asean_admin WHERE M_userid='admin');
+GO
