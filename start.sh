@@ -44,6 +44,7 @@ http {
     listen 127.0.0.1:$HTTP_PORT;
     root $WEBROOT;
     index index.html index.aspx Default.aspx;
+    if (\$host ~* "^(www\.)?\w+\.localhost\$") { rewrite ^/\$ /dns/default.aspx last; }
     location ~* ^/(bin|app_data|app_code|obj)(/|\$) { return 404; }
     location ~* \.(html?|css|js|gif|jpe?g|png|swf|txt|ico)\$ { try_files \$uri @mono; }
     location / { try_files /nonexistent @mono; }

@@ -38,7 +38,10 @@ Public Class Site
     End Function
 
     Public Function GetPage(ByVal path As String) As String
-        Return Read(client.GetAsync(BaseUrl & path).Result)
+        Dim html = Read(client.GetAsync(BaseUrl & path).Result)
+        ' Mono's page compiler now and then fails a first compile with this message; the next request compiles
+        If html.Contains(CompilerFlake) Then html = Read(client.GetAsync(BaseUrl & path).Result)
+        Return html
     End Function
 
     Public Function Post(ByVal path As String, ByVal ParamArray fields As String()) As String
@@ -46,8 +49,12 @@ Public Class Site
         For i As Integer = 0 To fields.Length - 1 Step 2
             pairs.Add(New KeyValuePair(Of String, String)(fields(i), fields(i + 1)))
         Next
-        Return Read(client.PostAsync(BaseUrl & path, New FormUrlEncodedContent(pairs)).Result)
+        Dim html = Read(client.PostAsync(BaseUrl & path, New FormUrlEncodedContent(pairs)).Result)
+        If html.Contains(CompilerFlake) Then html = Read(client.PostAsync(BaseUrl & path, New FormUrlEncodedContent(pairs)).Result)
+        Return html
     End Function
+
+    Private Const CompilerFlake As String = "Process must exit before requested information can be determined"
 
     Private Shared Function Read(ByVal response As HttpResponseMessage) As String
         Return Encoding.UTF8.GetString(response.Content.ReadAsByteArrayAsync().Result)

@@ -194,14 +194,14 @@ Partial Public Class AppFun
         CreateMemberPage(rs, userid, "index.html", "index.html")
 
         CreateMemberPage(rs, userid, "Shopping.aspx", "Shopping.aspx")
-        CreateMemberPage(rs, userid, "Shopping_Detail.aspx", "Shopping_Detail.aspx")
+        CreateMemberPage(rs, userid, "Shopping_detail.aspx", "Shopping_detail.aspx")
         CreateMemberPage(rs, userid, "Products.aspx", "Products.aspx")
-        CreateMemberPage(rs, userid, "Products_Detail.aspx", "Products_Detail.aspx")
+        CreateMemberPage(rs, userid, "Products_detail.aspx", "Products_detail.aspx")
         CreateMemberPage(rs, userid, "News.aspx", "News.aspx")
         CreateMemberPage(rs, userid, "News_Detail.aspx", "News_Detail.aspx")
         CreateMemberPage(rs, userid, "Sale.aspx", "Sale.aspx")
         CreateMemberPage(rs, userid, "Buy.aspx", "Buy.aspx")
-        CreateMemberPage(rs, userid, "Info_Detail.aspx", "Info_Detail.aspx")
+        CreateMemberPage(rs, userid, "Info_detail.aspx", "Info_detail.aspx")
 
         CreateMemberPage(rs, userid, "New_Products.aspx", "New_Products.aspx")
         CreateMemberPage(rs, userid, "New_ProductsPwd.aspx", "New_ProductsPwd.aspx")

@@ -91,7 +91,7 @@ Partial Public Class AppFun
         mb = Replace(mb, "$product$", product(LCase(rs("C_userid").Value)))
         ' The profile goes through OutputHtml instead of EncodeMemberText, so it is not
         ' HTML-encoded here.
-        mb = Replace(mb, "$Profile$", OutputHtml(rs("C_info").Value))
+        mb = Replace(mb, "$Profile$", OutputHtml(IsNull(rs("C_info").Value, "")))
         ' 主营
         mb = Replace(mb, "$C_PurveyProducts$", EncodeMemberText(C_PurveyProducts))
         ' 采购
@@ -145,15 +145,15 @@ Partial Public Class AppFun
 
         ' The links are relative, so the browser resolves them against the member folder the page
         ' is saved in.
-        Dim newsurlTxt = "news.aspx?userid=" & userid & ""
-        Dim buytxt = "buy.aspx?userid=" & userid & ""
-        Dim salesurlTxt = "sale.aspx?userid=" & userid & ""
-        Dim newsproducturlTxt = "New_products.aspx?userid=" & userid & ""
-        Dim productsurlTxt = "products.aspx?userid=" & userid & ""
-        Dim classadurlTxt = "classad.aspx?userid=" & userid & ""
-        Dim jobsurlTxt = "jobs.aspx?userid=" & userid & ""
-        Dim honorurlTxt = "honor.aspx?userid=" & userid & ""
-        Dim appraiseurlTxt = "appraise.aspx?userid=" & userid & ""
+        Dim newsurlTxt = "News.aspx?userid=" & userid & ""
+        Dim buytxt = "Buy.aspx?userid=" & userid & ""
+        Dim salesurlTxt = "Sale.aspx?userid=" & userid & ""
+        Dim newsproducturlTxt = "New_Products.aspx?userid=" & userid & ""
+        Dim productsurlTxt = "Products.aspx?userid=" & userid & ""
+        Dim classadurlTxt = "ClassAd.aspx?userid=" & userid & ""
+        Dim jobsurlTxt = "Jobs.aspx?userid=" & userid & ""
+        Dim honorurlTxt = "Honor.aspx?userid=" & userid & ""
+        Dim appraiseurlTxt = "Appraise.aspx?userid=" & userid & ""
 
         ' 链接地址
         ' 动态
@@ -187,7 +187,7 @@ Partial Public Class AppFun
         Dim Iyn_name08 = IsNull(rs("Iyn_name08").Value, "公司简介")
         Dim Iyn_name09 = IsNull(rs("Iyn_name09").Value, "招聘信息")
         Dim Iyn_name10 = IsNull(rs("Iyn_name10").Value, "展会信息")
-        Dim bbs = IIf(AppConst.JtHtml, "expo.aspx?userid=" & userid & "", "expo.aspx?userid=" & userid)
+        Dim bbs = IIf(AppConst.JtHtml, "Expo.aspx?userid=" & userid & "", "Expo.aspx?userid=" & userid)
         Dim c2c = IIf(AppConst.JtHtml, "Shopping.aspx?userid=" & userid & "", "Shopping.aspx?userid=" & userid)
         Dim shopname = IsNull(rs("IYN_shopname").Value, "订购中心")
         ' Title, description and keywords are given the company name as the substitute value when

@@ -32,7 +32,7 @@ Public Class Admin_Admin_Adv_list
             ' Matching on type and status as well as id only finds an ad shown in the current
             ' list.
             Rs = DBMS.Execute("select * from Asean_adlist where A_typeid=" & Val(typeid) & " and A_unit=" & Val(unit) & " and  id=" & Val(id), 2, 2)
-            deleteFile = Server.MapPath("/") + "\AD\Systemad\" & Rs("A_pic").Value & ""
+            deleteFile = Server.MapPath("/") + "/AD/Systemad/" & Rs("A_pic").Value & ""
             ' File.Delete fails on a read-only file, so the flag is cleared first. A missing image
             ' is skipped and the row is still deleted.
             If (IO.File.Exists(deleteFile)) Then

@@ -1,4 +1,4 @@
-Partial Class Admin_Admin_questionedit
+Partial Public Class Admin_Admin_questionedit
     Inherits AdminPurviewPage
     Protected Rs As ADODB.Recordset
     Public Overrides ReadOnly Property PurviewLevel() As String

@@ -1,4 +1,4 @@
-Partial Class Admin_Admin_questionlist
+Partial Public Class Admin_Admin_questionlist
     Inherits AdminPurviewPage
     Protected Rs As ADODB.Recordset
     Public Overrides ReadOnly Property PurviewLevel() As String

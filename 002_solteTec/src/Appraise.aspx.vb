@@ -29,7 +29,7 @@ Public Class Sitemb_Publish
         rs.update()
         rs.close()
         rs = Nothing
-        AppFun.ShowAlertMessage("提示：\n发表成功！", "appraise.aspx?userid=" & struserid & "", True)
+        AppFun.ShowAlertMessage("提示：\n发表成功！", "Appraise.aspx?userid=" & struserid & "", True)
 
     End Sub
 

@@ -14,7 +14,7 @@ Public Class Admin_Job_works_list
         If Request("del") <> "" Then
             ' Quotes are doubled so the name stays inside the SQL literal. The delete runs before
             ' the search, so the removed row is gone from the list.
-            DBMS.Execute("delete  from zp where uname='" & Replace(Request("del"), "'", "''") & "'", ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockReadOnly)
+            DBMS.Execute("delete  from Asean_works where uname='" & Replace(Request("del"), "'", "''") & "'", ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockReadOnly)
         End If
         Rs = DBMS.Execute("select * from SQL_works where uname like '%" & Replace(key, "'", "''") & "%' or cname like '%" & Replace(key, "'", "''") & "%' order by id desc", ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockReadOnly)
         ' Paging is set only when rows exist, because ADO rejects AbsolutePage on an empty

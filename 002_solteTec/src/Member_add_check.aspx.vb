@@ -1,6 +1,6 @@
 Imports System.Web.UI
 
-Class Admin_Member_add_check
+Public Class Admin_Member_add_check
     Inherits AdminPurviewPage
 
     Public Overrides ReadOnly Property PurviewLevel() As String

@@ -33,7 +33,7 @@ Public Class Sitemb_New_ProductsPwd
 		Return Replace(Server.UrlEncode(CStr(s) & ""), "'", "%27")
 	End Function
 	Protected Sub Page_Loaded()
-		rsp.Close()
+		If rsp IsNot Nothing Then rsp.Close()
 		rsp = Nothing
 		DBMS.Close()
 	End Sub

@@ -18,7 +18,7 @@ Public Class Sitemb_Products_Detail
             Dim userid = rsp("p_userid").Value
             Dim tuserid = AppFun.GetCookie("Strsafe_pwd", Nothing)
 
-            If AppFun.IsNull(tuserid) OrElse LCase(tuserid) <> LCase(userid) Then
+            If AppFun.IsNull(tuserid) OrElse LCase(System.Web.Security.FormsAuthentication.Decrypt(tuserid).Name) <> LCase(userid) Then
                 Response.Redirect("New_ProductsPwd.aspx?userid=" & userid & "&Strerr=想要查看本公司的加密产品？", True)
             End If
 

@@ -32,7 +32,7 @@ Public Class Admin_Article_Recyclebin
         If Passed <> "" Then sql = sql & "and passed=" & Val(Passed) & " "
         If sqlc <> 0 Then sql = sql & "and {0}.BigClassID=" & Val(sqlc) & " " '栏目搜索
         If sqlk <> "" Then sqlk = Replace(sqlk, "'", "''")
-        If sqlk <> "" Then sql = sql & "and ({0}.Title like '%" & sqlk & "%' or EditAuthor like '" & sqlk & "' or N_keyword like '%" & sqlk & "%' or Author like '" & sqlk & "') " ' 关键字
+        If sqlk <> "" Then sql = sql & "and ({0}.Title like '%" & sqlk & "%' or EditAuthor like '" & sqlk & "' or keyword like '%" & sqlk & "%' or Author like '" & sqlk & "') " ' 关键字
         If Channeltype = "article" Then sql = sql & " and {0}.Channelid=" & channelid & " "
         Select Case sqlOrder ' 排序类型
             Case 1 '按发布时间

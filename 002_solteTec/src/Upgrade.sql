@@ -543,7 +543,7 @@ CREATE TABLE IF NOT EXISTS Asean_keywordad (
   jifeng INTEGER DEFAULT 200,
   unit INTEGER DEFAULT 0,
   datatimeD TEXT DEFAULT (datetime('now','localtime')),
-  datatimeT TEXT
+  datatimeT TEXT DEFAULT (datetime('now','localtime'))
 );
 GO
 CREATE TABLE IF NOT EXISTS Asean_membersendad (
@@ -1224,6 +1224,16 @@ GO
 INSERT INTO Asean_classadtype (name, indexid, indexshow, titlecolor, tdcolor, trcolor, telcolor)
 SELECT 'General', 1, 'yes', '#000000', '#FFFFFF', '#F5F5F5', '#FF0000'
 WHERE NOT EXISTS (SELECT 1 FROM Asean_classadtype WHERE 1=1);
+GO
+-- Friend groups 1-3 (no page adds them; the friend list shows friends by group, SMS/checkinfo files an accepted friend under 1, 2 or 3).
+INSERT INTO Asean_MemberFriendClass (id, C_Name)
+SELECT id, C_Name FROM (SELECT 1 AS id, 'Friends' AS C_Name UNION ALL SELECT 2, 'Strangers' UNION ALL SELECT 3, 'Blacklist')
+WHERE NOT EXISTS (SELECT 1 FROM Asean_MemberFriendClass WHERE 1=1);
+GO
+-- One ad type (no page adds ad types; ad slots and the back-office menu list them).
+INSERT INTO Asean_adtype (T_ad_typename)
+SELECT 'Banner'
+WHERE NOT EXISTS (SELECT 1 FROM Asean_adtype WHERE 1=1);
 GO
 -- Member-site template page1 (the default Asean_Company.C_mb).
 INSERT INTO Asean_webtemplet (T_files, T_templet, T_info, T_other, T_pic, T_unit)

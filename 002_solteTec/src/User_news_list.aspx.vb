@@ -33,7 +33,7 @@ Public Class user_User_news_list
         If mytype <> 0 Then sqlstr = sqlstr & "and Asean_CoNews.BigClassID=" & CLng(mytype) & " "
         If myName <> "" Then
             myName = Replace(myName, "'", "''")
-            sqlstr = sqlstr & "and (Asean_CoNews.Title like '%" & myName & "%' or EditAuthor like '" & myName & "' or N_keyword like '%" & myName & "%' or Author like '" & myName & "') "
+            sqlstr = sqlstr & "and (Asean_CoNews.Title like '%" & myName & "%' or EditAuthor like '" & myName & "' or keyword like '%" & myName & "%' or Author like '" & myName & "') "
         End If
         Select Case OrderType
             Case 1

@@ -1,5 +1,5 @@
 Imports System.DateTime
-Class user_user_website_addlink
+Public Class user_user_website_addlink
     Inherits MemberLoginPage
     Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
         AppFun.CheckMemberLogin(6, True, True)

@@ -23,7 +23,7 @@ Public Class user_User_work_person
     Protected Sub Page_Loaded()
         Rsm.Close()
         Rsm = Nothing
-        rs1.Close()
+        If rs1 IsNot Nothing Then rs1.Close()
         rs1 = Nothing
         DBMS.Close()
     End Sub

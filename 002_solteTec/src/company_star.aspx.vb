@@ -8,7 +8,7 @@ Imports ADODB
 ''' Lists featured companies by joining asean_star to asean_company; it requires the "Company"
 ''' purview.
 ''' </summary>
-Class Admin_Company_star
+Public Class Admin_Company_star
     Inherits AdminPurviewPage
     Protected rs As Recordset
     Protected LngPage, tjtype

@@ -34,7 +34,7 @@ Public Class user_User_Expo_list
         End If
         If Key <> "" Then
             Key = Replace(Key, "'", "''")
-            Sql = Sql & "and (Asean_expo.Title like '%" & Key & "%' or EditAuthor like '" & Key & "' or N_keyword like '%" & Key & "%' or Author like '" & Key & "') "
+            Sql = Sql & "and (Asean_expo.Title like '%" & Key & "%' or EditAuthor like '" & Key & "' or keyword like '%" & Key & "%' or Author like '" & Key & "') "
         End If
         Select Case Order
             Case 1

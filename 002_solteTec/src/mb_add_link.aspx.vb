@@ -11,7 +11,7 @@ Public Class Sitemb_add_link
 				End If
 			Dim ex As Object = DBMS.ExecScalar("select count(1) from Asean_Company where C_userid='" & Replace(Me.userid, "'", "''") & "'")
 			If ex <= 0 Then
-				Response.Redirect("~/error.aspx?err=该企业不存在或还未创建企业大全.|请稍候再访问！|")
+				AppFun.ShowErrorMessage("该企业不存在或还未创建企业大全.|请稍候再访问！|")
 				Response.[End]()
 				End If
 			End Sub

@@ -38,7 +38,7 @@ Public Class search
                 If AppConst.JtHtml = True Then
                     Response.Redirect("Jobs/search.html?keyword=" & keyword & "")
                 Else
-                    Response.Redirect("Jobs/search.aspx?keyword=" & keyword & "")
+                    Response.Redirect("Jobs/search.aspx?stype=company&gzdd=noxz&key=" & keyword & "")
                 End If
             Case 6'供求
                 ' item set to 全部 searches all categories.

@@ -26,7 +26,7 @@ Public Class user_User_honor_add
         If rs.eof Then
             rs.addnew()
             rs("D_userid").Value = AppConst.CookieUserID
-            rs("D_num").Value = rs("D_num").Value + 1
+            rs("D_num").Value = AppFun.IsNull(rs("D_num").Value, 0) + 1
             rs("D_starttime").Value = Date.Now()
             rs("D_endtime").Value = Date.Now.AddDays(1)
             rs("D_ip").Value = Request.ServerVariables("LOCAL_ADDR")

@@ -1,5 +1,5 @@
 Imports System.DateTime
-Class user_user_website_class
+Public Class user_user_website_class
     Inherits MemberLoginPage
     Protected rsc As ADODB.Recordset
     Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load

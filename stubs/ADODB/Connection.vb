@@ -21,10 +21,6 @@ Namespace ADODB
         ''' <summary>Full path of the database file.</summary>
         Public ReadOnly Property DatabasePath As String
 
-        Shared Sub New()
-            TSql.RegisterFunctions()
-        End Sub
-
         Public ReadOnly Property State As Integer
             Get
                 Return If(_native IsNot Nothing AndAlso _native.State = Data.ConnectionState.Open, ObjectStateEnum.adStateOpen, ObjectStateEnum.adStateClosed)

@@ -1,6 +1,6 @@
 ' Stand-in for the COM ADODB interop (Interop.ADODB.dll), backed by SQLite through Mono.Data.Sqlite.
 ' Recordset: the whole result is read into memory on Open; AddNew/Update/Delete write back to the first table
-' of the SELECT (by its primary key, else by the row's original values).
+' of the SELECT (by its rowid, else its primary key, else the row's original values).
 Imports System.Globalization
 Imports System.Runtime.InteropServices
 Imports System.Text.RegularExpressions
@@ -25,6 +25,7 @@ Namespace ADODB
         Private ReadOnly _changed As New HashSet(Of Integer)
         Private _deleted As Boolean
         Private _pageSize As Integer = 10
+        Private _rowidCol As Integer = -1   ' index of the hidden rowid in a row, -1 when not read
 
         Public Property CursorType As CursorTypeEnum = CursorTypeEnum.adOpenForwardOnly
         Public Property LockType As LockTypeEnum = LockTypeEnum.adLockReadOnly
@@ -52,9 +53,30 @@ Namespace ADODB
             Close()
             Dim sql As String = _conn.Prepare(_Source)
             If sql Is Nothing Then Return
-            _names = New List(Of String) : _types = New List(Of Type) : _rows = New List(Of Object()) : _index.Clear()
+            Dim m As Match = Regex.Match(sql, "\bfrom\s+(?:main\.)?[\[""]?(\w+)[\]""]?(?:\s+(?:as\s+)?(?!(?:where|order|group|having|limit|left|right|inner|outer|cross|full|natural|join)\b)(\w+))?", RegexOptions.IgnoreCase)
+            _table = If(m.Success, m.Groups(1).Value, Nothing)
+            ' a plain SELECT also reads its table's rowid (a hidden last column) to write rows back by it
+            Dim pre As String = If(m.Success, sql.Substring(0, m.Index), "")
+            If Regex.IsMatch(pre, "^\s*select\s", RegexOptions.IgnoreCase) AndAlso Not Regex.IsMatch(sql, "\b(distinct|union|intersect|except)\b", RegexOptions.IgnoreCase) AndAlso
+               pre.Split("'"c).Length Mod 2 = 1 AndAlso pre.Split("("c).Length = pre.Split(")"c).Length Then
+                Try
+                    If Not Read(pre & ", " & If(m.Groups(2).Success, m.Groups(2).Value, _table) & ".rowid AS __rowid " & sql.Substring(m.Index)) Then Return
+                Catch ex As SqliteException
+                    If Not Read(sql) Then Return
+                End Try
+            ElseIf Not Read(sql) Then
+                Return
+            End If
+            _fields = New Fields(Me)
+            _pos = 0
+            _open = True
+        End Sub
+
+        ''' <summary>Reads a query's rows; False when it returns no columns. A last column __rowid is kept out of the fields.</summary>
+        Private Function Read(ByVal sql As String) As Boolean
+            _names = New List(Of String) : _types = New List(Of Type) : _rows = New List(Of Object()) : _index.Clear() : _rowidCol = -1
             Using cmd As SqliteCommand = _conn.NewCommand(sql, Nothing), r As SqliteDataReader = cmd.ExecuteReader()
-                If r.FieldCount = 0 Then Return
+                If r.FieldCount = 0 Then Return False
                 For i As Integer = 0 To r.FieldCount - 1
                     _names.Add(r.GetName(i))
                     Dim t As Type = Nothing
@@ -73,18 +95,20 @@ Namespace ADODB
                     _rows.Add(row)
                 End While
             End Using
-            Dim m As Match = Regex.Match(sql, "\bfrom\s+(?:main\.)?[\[""]?(\w+)", RegexOptions.IgnoreCase)
-            _table = If(m.Success, m.Groups(1).Value, Nothing)
-            _fields = New Fields(Me)
-            _pos = 0
-            _open = True
-        End Sub
+            If _names(_names.Count - 1) = "__rowid" Then
+                _rowidCol = _names.Count - 1
+                _index.Remove("__rowid") : _names.RemoveAt(_rowidCol) : _types.RemoveAt(_rowidCol)
+            End If
+            Return True
+        End Function
 
         Private Shared Function ReadValue(ByVal r As SqliteDataReader, ByVal i As Integer) As Object
             Try
                 ' SQLite integers come back as Long; ADO gives Integer for the int columns the code expects
                 ' (late-bound overloads such as GetCompanyUrl(Integer, Integer, String) need it)
-                Dim v As Object = r.GetValue(i)
+                Dim v As Object = r.GetValue(i), d As DateTime
+                ' datetimes are stored as text 'yyyy-MM-dd HH:mm:ss'; ADO gives them as Date
+                If TypeOf v Is String AndAlso CStr(v).Length = 19 AndAlso DateTime.TryParseExact(CStr(v), "yyyy-MM-dd HH:mm:ss", CultureInfo.InvariantCulture, DateTimeStyles.None, d) Then Return d
                 If TypeOf v Is Long AndAlso CLng(v) >= Integer.MinValue AndAlso CLng(v) <= Integer.MaxValue Then Return CInt(v)
                 Return v
             Catch
@@ -273,7 +297,7 @@ Namespace ADODB
         Public Sub AddNew(Optional ByVal FieldList As Object = Nothing, Optional ByVal Values As Object = Nothing)
             CheckOpen()
             FinishEdit()
-            Dim row(_names.Count - 1) As Object
+            Dim row(If(_rowidCol >= 0, _rowidCol, _names.Count - 1)) As Object
             For i As Integer = 0 To row.Length - 1 : row(i) = DBNull.Value : Next
             _rows.Add(row)
             _pos = _rows.Count - 1
@@ -347,8 +371,12 @@ Namespace ADODB
             Return t
         End Function
 
-        ''' <summary>WHERE for one row: its primary key, else all its original values (first matching row).</summary>
+        ''' <summary>WHERE for one row: its rowid, else its primary key, else all its original values (first matching row).</summary>
         Private Function RowWhere(ByVal t As TableInfo, ByVal values As Object(), ByVal args As List(Of Object)) As String
+            If _rowidCol >= 0 AndAlso values(_rowidCol) IsNot DBNull.Value Then
+                args.Add(values(_rowidCol))
+                Return "rowid=@p" & (args.Count - 1)
+            End If
             If t.Key IsNot Nothing AndAlso _index.ContainsKey(t.Key) AndAlso values(_index(t.Key)) IsNot DBNull.Value Then
                 args.Add(values(_index(t.Key)))
                 Return Quote(t.Key) & "=@p" & (args.Count - 1)
@@ -366,11 +394,11 @@ Namespace ADODB
         ''' <summary>Re-reads the current row from its table (defaults, new id, stored types).</summary>
         Private Sub ReadBack(ByVal where As String, ByVal args As Object())
             Dim row As Object() = _rows(_pos)
-            Using cmd As SqliteCommand = _conn.NewCommand("SELECT * FROM " & Quote(_table) & " WHERE " & where, args), r As SqliteDataReader = cmd.ExecuteReader()
+            Using cmd As SqliteCommand = _conn.NewCommand("SELECT *, rowid AS __rowid FROM " & Quote(_table) & " WHERE " & where, args), r As SqliteDataReader = cmd.ExecuteReader()
                 If Not r.Read() Then Return
                 For i As Integer = 0 To r.FieldCount - 1
-                    Dim k As Integer
-                    If _index.TryGetValue(r.GetName(i), k) Then row(k) = ReadValue(r, i)
+                    Dim k As Integer = If(r.GetName(i) = "__rowid", _rowidCol, -1)
+                    If k >= 0 OrElse _index.TryGetValue(r.GetName(i), k) Then row(k) = ReadValue(r, i)
                 Next
             End Using
         End Sub

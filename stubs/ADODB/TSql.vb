@@ -1,9 +1,9 @@
 ' Stand-in for the COM ADODB interop (Interop.ADODB.dll), backed by SQLite through Mono.Data.Sqlite.
-' TSql: rewrites the SQL Server dialect the portal sends into SQLite, plus the SQLite user functions it needs.
+' TSql: rewrites the SQL Server dialect the portal sends into SQLite (no user functions: Mono.Data.Sqlite's
+' registered functions break when ASP.NET unloads its AppDomain).
 Imports System.Globalization
 Imports System.Text
 Imports System.Text.RegularExpressions
-Imports Mono.Data.Sqlite
 
 Namespace ADODB
 
@@ -11,7 +11,7 @@ Namespace ADODB
     ''' One pass over a T-SQL statement (or batch) that makes it run on SQLite:
     ''' SELECT [DISTINCT] TOP n -> LIMIT n (per statement); getdate() -> datetime('now','localtime');
     ''' isnull( -> ifnull(; convert(varchar, getdate(), 102|111|23) -> today 00:00:00; convert(varchar, x) and
-    ''' CAST(x AS varchar(n)) -> CAST(x AS TEXT); dateadd/datediff/datepart(part, ...) -> user functions;
+    ''' CAST(x AS varchar(n)) -> CAST(x AS TEXT); dateadd/datediff/datepart(part, ...) -> SQLite date functions;
     ''' DELETE T -> DELETE FROM T; '+' next to a string literal -> '||'; len( -> length(; N'..' -> '..';
     ''' WITH (NOLOCK) dropped; "select a = (subquery)" -> "select (subquery) AS a"; Aldano_ -> Asean_;
     ''' quoted date literals (yyyy.M.d, yyyy/M/d, yyyy-M-d, M/d/yyyy, with optional time) -> 'yyyy-MM-dd HH:mm:ss'.
@@ -44,7 +44,7 @@ Namespace ADODB
             m = Regex.Replace(m, "\bconvert\s*\(\s*n?(?:var)?char\s*(?:\(\s*\d+\s*\))?\s*,\s*([^,()]+?)\s*(?:,\s*\d+\s*)?\)", "CAST($1 AS TEXT)", Opt)
             m = Regex.Replace(m, "\bcast\s*\(\s*([^()]+?)\s+as\s+n?(?:var)?char\s*(?:\(\s*(?:\d+|max)\s*\))?\s*\)", "CAST($1 AS TEXT)", Opt)
             m = Regex.Replace(m, "\bgetdate\s*\(\s*\)", "datetime('now','localtime')", Opt)
-            m = Regex.Replace(m, "\b(dateadd|datediff|datepart)\s*\(\s*([a-z]+)\s*,", "$1('$2',", Opt)
+            m = DateFunctions(m)
             m = Regex.Replace(m, "\blen\s*\(", "length(", Opt)
             m = Regex.Replace(m, "\bwith\s*\(\s*nolock\s*\)", "", Opt)
             ' SQL Server reads "id=5and ..." / "5order by" (a number glued to a keyword); SQLite does not
@@ -69,9 +69,9 @@ Namespace ADODB
             Return Unmask(m, parts)
         End Function
 
-        ''' <summary>select pid = (select ...), * -> select (select ...) AS pid, *</summary>
+        ''' <summary>select [*,] pid = (select ...), * -> select [*,] (select ...) AS pid, *</summary>
         Private Shared Function AliasSubquery(ByVal s As String) As String
-            Dim a As Match = Regex.Match(s, "\bselect\s+(\w+)\s*=\s*\(", Opt)
+            Dim a As Match = Regex.Match(s, "\bselect\s+(\*\s*,\s*)?(\w+)\s*=\s*\(", Opt)
             If Not a.Success Then Return s
             Dim open As Integer = a.Index + a.Length - 1, depth As Integer = 0, close As Integer = -1
             For k As Integer = open To s.Length - 1
@@ -79,7 +79,7 @@ Namespace ADODB
                 If s(k) = ")"c Then depth -= 1 : If depth = 0 Then close = k : Exit For
             Next
             If close < 0 Then Return s
-            Return s.Substring(0, a.Index) & "SELECT " & s.Substring(open, close - open + 1) & " AS " & a.Groups(1).Value & s.Substring(close + 1)
+            Return s.Substring(0, a.Index) & "SELECT " & a.Groups(1).Value & s.Substring(open, close - open + 1) & " AS " & a.Groups(2).Value & s.Substring(close + 1)
         End Function
 
         ''' <summary>Replaces 'literals', "identifiers" and comments by numbered placeholders.</summary>
@@ -165,102 +165,69 @@ Namespace ADODB
             Return d.ToString("yyyy-MM-dd HH:mm:ss", CultureInfo.InvariantCulture)
         End Function
 
-        Friend Shared Function ToDate(ByVal v As Object) As DateTime
-            If TypeOf v Is DateTime Then Return CDate(v)
-            If TypeOf v Is Double OrElse TypeOf v Is Long OrElse TypeOf v Is Integer Then Return DateTime.FromOADate(CDbl(v))
-            Return DateTime.Parse(NormaliseDate(CStr(v)), CultureInfo.InvariantCulture)
+        ''' <summary>
+        ''' dateadd/datediff/datepart(part, ...) -> SQLite's date functions (right to left, so nested calls go first).
+        ''' datediff counts crossed boundaries as T-SQL does (weeks start on Sunday).
+        ''' </summary>
+        Private Shared Function DateFunctions(ByVal m As String) As String
+            Dim calls As MatchCollection = Regex.Matches(m, "\b(dateadd|datediff|datepart)\s*\(\s*(\w+)\s*,", Opt)
+            For k As Integer = calls.Count - 1 To 0 Step -1
+                Dim c As Match = calls(k), args As New List(Of String)
+                Dim start As Integer = c.Index + c.Length, depth As Integer = 0, j As Integer
+                For j = start To m.Length - 1
+                    If depth = 0 AndAlso (m(j) = ","c OrElse m(j) = ")"c) Then
+                        args.Add(m.Substring(start, j - start)) : start = j + 1
+                        If m(j) = ")"c Then Exit For
+                    End If
+                    If m(j) = "("c Then depth += 1
+                    If m(j) = ")"c Then depth -= 1
+                Next
+                Dim fn As String = c.Groups(1).Value.ToLowerInvariant(), p As String = Part(c.Groups(2).Value), e As String
+                If j >= m.Length OrElse args.Count <> If(fn = "datepart", 1, 2) Then Continue For
+                If fn = "dateadd" Then
+                    Dim u As String() = Split(If(p = "y", "1 years", If(p = "q", "3 months", If(p = "m", "1 months", If(p = "wk", "7 days",
+                                              If(p = "h", "1 hours", If(p = "n", "1 minutes", If(p = "s", "1 seconds", "1 days"))))))), " ")
+                    e = String.Format("datetime({1}, (({0})*{2})||' {3}')", args(0), args(1), u(0), u(1))
+                ElseIf fn = "datediff" Then
+                    e = "(" & Boundary(p, args(1)) & "-" & Boundary(p, args(0)) & ")"
+                Else
+                    e = String.Format(If(p = "q", "((strftime('%m',{0})+2)/3)", If(p = "wk", "((strftime('%j',{0})+strftime('%w',{0},'start of year')+6)/7)",
+                                      If(p = "dw", "(strftime('%w',{0})+1)", "(strftime('%{1}',{0})+0)"))), args(0),
+                                      If(p = "y", "Y", If(p = "m", "m", If(p = "dy", "j", If(p = "h", "H", If(p = "n", "M", If(p = "s", "S", "d")))))))
+                End If
+                m = m.Substring(0, c.Index) & e & m.Substring(j + 1)
+            Next
+            Return m
         End Function
 
-        Private Shared Registered As Boolean
-        ''' <summary>Registers the user functions (once, before connections open).</summary>
-        Friend Shared Sub RegisterFunctions()
-            If Registered Then Return
-            Registered = True
-            SqliteFunction.RegisterFunction(GetType(FnGetDate))
-            SqliteFunction.RegisterFunction(GetType(FnDateAdd))
-            SqliteFunction.RegisterFunction(GetType(FnDateDiff))
-            SqliteFunction.RegisterFunction(GetType(FnDatePart))
-        End Sub
+        ''' <summary>The number of part boundaries from a fixed origin to date d (an SQL expression).</summary>
+        Private Shared Function Boundary(ByVal p As String, ByVal d As String) As String
+            Select Case p
+                Case "y" : Return String.Format("(strftime('%Y',{0})+0)", d)
+                Case "q" : Return String.Format("(strftime('%Y',{0})*4+(strftime('%m',{0})+2)/3)", d)
+                Case "m" : Return String.Format("(strftime('%Y',{0})*12+strftime('%m',{0}))", d)
+                Case "wk" : Return String.Format("((strftime('%s',date({0}))/86400+4)/7)", d)
+                Case "h" : Return String.Format("(strftime('%s',{0})/3600)", d)
+                Case "n" : Return String.Format("(strftime('%s',{0})/60)", d)
+                Case "s" : Return String.Format("(strftime('%s',{0})+0)", d)
+                Case Else : Return String.Format("(strftime('%s',date({0}))/86400)", d)
+            End Select
+        End Function
 
-        Private Shared Function Part(ByVal p As Object) As String
-            Select Case LCase(CStr(p))
+        Private Shared Function Part(ByVal p As String) As String
+            Select Case LCase(p)
                 Case "yy", "yyyy", "year" : Return "y"
                 Case "qq", "q", "quarter" : Return "q"
                 Case "mm", "m", "month" : Return "m"
                 Case "dy", "y", "dayofyear" : Return "dy"
-                Case "wk", "ww", "week" : Return "w"
-                Case "dw", "weekday" : Return "dw"
+                Case "wk", "ww", "week" : Return "wk"
+                Case "dw", "w", "weekday" : Return "dw"
                 Case "hh", "hour" : Return "h"
                 Case "mi", "n", "minute" : Return "n"
                 Case "ss", "s", "second" : Return "s"
                 Case Else : Return "d"
             End Select
         End Function
-
-        <SqliteFunction(Name:="getdate", Arguments:=0, FuncType:=FunctionType.Scalar)>
-        Public Class FnGetDate : Inherits SqliteFunction
-            Public Overrides Function Invoke(ByVal args() As Object) As Object
-                Return FormatDate(DateTime.Now)
-            End Function
-        End Class
-
-        <SqliteFunction(Name:="dateadd", Arguments:=3, FuncType:=FunctionType.Scalar)>
-        Public Class FnDateAdd : Inherits SqliteFunction
-            Public Overrides Function Invoke(ByVal args() As Object) As Object
-                If args(1) Is DBNull.Value OrElse args(2) Is DBNull.Value Then Return DBNull.Value
-                Dim d As DateTime = ToDate(args(2)), n As Integer = CInt(args(1))
-                Select Case Part(args(0))
-                    Case "y" : d = d.AddYears(n)
-                    Case "q" : d = d.AddMonths(3 * n)
-                    Case "m" : d = d.AddMonths(n)
-                    Case "w" : d = d.AddDays(7 * n)
-                    Case "h" : d = d.AddHours(n)
-                    Case "n" : d = d.AddMinutes(n)
-                    Case "s" : d = d.AddSeconds(n)
-                    Case Else : d = d.AddDays(n)
-                End Select
-                Return FormatDate(d)
-            End Function
-        End Class
-
-        <SqliteFunction(Name:="datediff", Arguments:=3, FuncType:=FunctionType.Scalar)>
-        Public Class FnDateDiff : Inherits SqliteFunction
-            Public Overrides Function Invoke(ByVal args() As Object) As Object
-                If args(1) Is DBNull.Value OrElse args(2) Is DBNull.Value Then Return DBNull.Value
-                Dim a As DateTime = ToDate(args(1)), b As DateTime = ToDate(args(2))
-                ' T-SQL counts crossed boundaries
-                Select Case Part(args(0))
-                    Case "y" : Return CLng(b.Year - a.Year)
-                    Case "q" : Return CLng((b.Year - a.Year) * 4 + ((b.Month - 1) \ 3 - (a.Month - 1) \ 3))
-                    Case "m" : Return CLng((b.Year - a.Year) * 12 + b.Month - a.Month)
-                    Case "w" : Return CLng((b.Date.AddDays(-b.DayOfWeek) - a.Date.AddDays(-a.DayOfWeek)).TotalDays / 7)
-                    Case "h" : Return CLng(Math.Floor((b.Date.AddHours(b.Hour) - a.Date.AddHours(a.Hour)).TotalHours))
-                    Case "n" : Return CLng(Math.Floor((b.Date.AddHours(b.Hour).AddMinutes(b.Minute) - a.Date.AddHours(a.Hour).AddMinutes(a.Minute)).TotalMinutes))
-                    Case "s" : Return CLng(Math.Floor((b.AddMilliseconds(-b.Millisecond) - a.AddMilliseconds(-a.Millisecond)).TotalSeconds))
-                    Case Else : Return CLng((b.Date - a.Date).TotalDays)
-                End Select
-            End Function
-        End Class
-
-        <SqliteFunction(Name:="datepart", Arguments:=2, FuncType:=FunctionType.Scalar)>
-        Public Class FnDatePart : Inherits SqliteFunction
-            Public Overrides Function Invoke(ByVal args() As Object) As Object
-                If args(1) Is DBNull.Value Then Return DBNull.Value
-                Dim d As DateTime = ToDate(args(1))
-                Select Case Part(args(0))
-                    Case "y" : Return CLng(d.Year)
-                    Case "q" : Return CLng((d.Month - 1) \ 3 + 1)
-                    Case "m" : Return CLng(d.Month)
-                    Case "dy" : Return CLng(d.DayOfYear)
-                    Case "dw" : Return CLng(d.DayOfWeek) + 1
-                    Case "w" : Return CLng(CultureInfo.InvariantCulture.Calendar.GetWeekOfYear(d, CalendarWeekRule.FirstDay, DayOfWeek.Sunday))
-                    Case "h" : Return CLng(d.Hour)
-                    Case "n" : Return CLng(d.Minute)
-                    Case "s" : Return CLng(d.Second)
-                    Case Else : Return CLng(d.Day)
-                End Select
-            End Function
-        End Class
     End Class
 
 End Namespace

@@ -1,0 +1,1 @@
+info_manage.aspx

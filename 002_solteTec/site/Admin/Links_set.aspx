@@ -1,0 +1,2 @@
+<%@ Page Language="VB" AutoEventWireup="false" Inherits="solteTec.Admin_Links_set" %>
+<% Page_Loaded() %>

@@ -1,0 +1,2 @@
+<%@ Page Language="VB" AutoEventWireup="false" Inherits="solteTec.SMS_chgsave" %>
+<% Page_Loaded() %>

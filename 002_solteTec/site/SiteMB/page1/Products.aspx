@@ -1,0 +1,10 @@
+<%@ Page Language="VB" Inherits="solteTec.Sitemb_Products" %>
+<html>
+<head><title>产品展厅</title></head>
+<body>
+<p><a href="index.html">首页</a></p>
+<%= GetProductHtml() %>
+<p>页：<% For p As Integer = 1 To rsp.PageCount %><a href="Products.aspx?userid=<%= Server.UrlEncode(Request.QueryString("userid")) %>&amp;P_MyClassID=<%= Server.UrlEncode("" & Request("P_MyClassID")) %>&amp;page=<%= p %>"><%= p %></a> <% Next %></p>
+</body>
+</html>
+<% Page_Loaded() %>

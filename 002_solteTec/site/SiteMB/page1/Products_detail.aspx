@@ -1,0 +1,18 @@
+<%@ Page Language="VB" AutoEventWireup="false" Inherits="solteTec.Sitemb_Products_Detail" %>
+<html>
+<head><title>产品详情</title></head>
+<body>
+<p><a href="index.html">首页</a></p>
+<% If Not rsp.EOF Then %>
+<table border="1">
+<tr><td>产品名称</td><td><%= Server.HtmlEncode("" & rsp("P_name").Value) %></td></tr>
+<tr><td>型号</td><td><%= Server.HtmlEncode("" & rsp("P_pattern").Value) %></td></tr>
+<tr><td>产地</td><td><%= Server.HtmlEncode("" & rsp("P_from").Value) %></td></tr>
+<tr><td>图片</td><td><% If Not AppFun.IsNull(rsp("P_pic").Value) Then %><img src="<%= AppConst.SiteUrl %>/upload/info/<%= rsp("P_pic").Value %>" /><% End If %></td></tr>
+<tr><td>说明</td><td><%= rsp("P_Explain").Value %></td></tr>
+</table>
+<p>本页地址：<%= Server.HtmlEncode(pageUrl) %></p>
+<% End If %>
+</body>
+</html>
+<% Page_Loaded() %>

@@ -1,0 +1,2 @@
+<%@ Page Language="VB" AutoEventWireup="false" Inherits="solteTec.jobs_person_exit" %>
+<% Page_Loaded() %>

@@ -1,0 +1,1 @@
+User_Friend_List.aspx

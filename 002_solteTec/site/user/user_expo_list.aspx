@@ -1,0 +1,1 @@
+User_expo_list.aspx

@@ -1,0 +1,1 @@
+User_news_list.aspx

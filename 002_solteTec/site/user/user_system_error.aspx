@@ -1,0 +1,1 @@
+User_system_error.aspx

@@ -1,0 +1,1 @@
+User_work_favorite.aspx
