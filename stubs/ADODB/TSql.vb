@@ -55,7 +55,7 @@ Namespace ADODB
             For i As Integer = 0 To stmts.Length - 1
                 Dim s As String = stmts(i)
                 If s.Trim().Length = 0 Then Continue For
-                s = Regex.Replace(s, "^(\s*)delete\s+(?!from\b)", "$1DELETE FROM ", Opt)
+                s = Regex.Replace(s, "^(\s*)delete\s+(?!\s|from\b)", "$1DELETE FROM ", Opt)
                 Dim top As Match = Regex.Match(s, "\bselect\s+(distinct\s+)?top\s+\(?\s*(\d+)\s*\)?\s+", Opt)
                 If top.Success Then
                     s = s.Substring(0, top.Index) & "SELECT " & top.Groups(1).Value & s.Substring(top.Index + top.Length)

@@ -1,0 +1,1 @@
+Admin_main.aspx
