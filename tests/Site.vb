@@ -39,8 +39,8 @@ Public Class Site
 
     Public Function GetPage(ByVal path As String) As String
         Dim html = Read(client.GetAsync(BaseUrl & path).Result)
-        ' Mono's page compiler now and then fails a first compile with this message; the next request compiles
-        If html.Contains(CompilerFlake) Then html = Read(client.GetAsync(BaseUrl & path).Result)
+        ' Mono's page compiler now and then fails a first compile, and a restart can hang a request; the next one works
+        If html.Contains(CompilerFlake) OrElse html.Contains(RestartFlake) Then html = Read(client.GetAsync(BaseUrl & path).Result)
         Return html
     End Function
 
@@ -55,6 +55,8 @@ Public Class Site
     End Function
 
     Private Const CompilerFlake As String = "Process must exit before requested information can be determined"
+    ' After the site restarts itself (Admin_site_config), Mono's first request now and then never answers
+    Private Const RestartFlake As String = "504 Gateway Time-out"
 
     Private Shared Function Read(ByVal response As HttpResponseMessage) As String
         Return Encoding.UTF8.GetString(response.Content.ReadAsByteArrayAsync().Result)
