@@ -3,6 +3,7 @@ Imports System.Net.Http
 Imports System.Text.RegularExpressions
 Imports System.Web
 Imports Xunit
+Imports b2b.Tests.Site
 
 ''' <summary>Back-office shell: sign-in, frame, installer, site settings, admin accounts, backup, upgrade (issue 5).</summary>
 Public Class AdminShellTests
@@ -74,10 +75,6 @@ Public Class AdminShellTests
         fields(i + 1) = value
     End Sub
 
-    Private Shared Function Unique() As String
-        Return Guid.NewGuid().ToString("N").Substring(0, 8)
-    End Function
-
     <Fact>
     Public Sub AdminSignsInWithTheFormAndSignsOut()
         Dim site As New Site()
@@ -129,7 +126,7 @@ Public Class AdminShellTests
         Dim step1 = site.Post("/Install.aspx", "Action", "ChkLogin", "UserName", "admin", "Password", "admin888", "CheckCode", ReadCode(site))
         Dim fields = FormFields(step1)
         Dim title = fields(fields.IndexOf("SiteTitle") + 1)
-        Dim newTitle = "安装测试" & Unique()
+        Dim newTitle = Unique("安装测试")
         SetField(fields, "SiteTitle", newTitle)
         Try
             Assert.Contains("系统安装完成", site.Post("/Install.aspx", fields.ToArray()))
@@ -155,7 +152,7 @@ Public Class AdminShellTests
         Dim site = New Site().AsAdmin()
         Dim fields = FormFields(site.GetPage("/Admin/Admin_site_copyright.aspx"))
         Dim original = fields(fields.IndexOf("C_Law") + 1)
-        Dim law = "法律声明测试" & Unique()
+        Dim law = Unique("法律声明测试")
         SetField(fields, "C_Law", law)
         Try
             Assert.Contains("网站配置成功", site.Post("/Admin/Admin_site_copyright.aspx", fields.ToArray()))
@@ -177,7 +174,7 @@ Public Class AdminShellTests
 
     <Fact>
     Public Sub ManagerIsAddedAndEdited()
-        Dim userid = "m" & Unique()
+        Dim userid = Unique("m")
         Dim id = AddManager(userid, "secret1", "Info")
         Assert.NotEqual("", id)
         Dim site = New Site().AsAdmin()
@@ -192,7 +189,7 @@ Public Class AdminShellTests
 
     <Fact>
     Public Sub ManagerChangesOwnPassword()
-        Dim userid = "p" & Unique()
+        Dim userid = Unique("p")
         AddManager(userid, "oldpass1", "System")
         Dim site As New Site()
         Assert.Contains("Admin_main.aspx", SignIn(site, userid, "oldpass1"))
@@ -204,7 +201,7 @@ Public Class AdminShellTests
 
     <Fact>
     Public Sub AdminWithoutPurviewIsRefused()
-        Dim userid = "r" & Unique()
+        Dim userid = Unique("r")
         AddManager(userid, "secret1", "Info")
         Dim pass = Site.Md5(userid, "secret1")
         Dim browser As New Site()

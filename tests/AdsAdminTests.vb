@@ -1,31 +1,12 @@
-Imports System.Net
 Imports System.Text.RegularExpressions
 Imports Xunit
+Imports b2b.Tests.Site
 
 ''' <summary>
 ''' Back office: ad slots and placed ads, keyword ads, point prices, homepage slideshow and recommended links, friend
 ''' links, polls, guestbook, price inquiries, chat messages and job postings (issue 9).
 ''' </summary>
 Public Class AdsAdminTests
-
-    Private Shared Function NewName(ByVal prefix As String) As String
-        Return prefix & Guid.NewGuid().ToString("N").Substring(0, 8)
-    End Function
-
-    ''' <summary>First group of pattern in html; fails the test when it is not there.</summary>
-    Private Shared Function Find(ByVal html As String, ByVal pattern As String) As String
-        Dim m = Regex.Match(html, pattern, RegexOptions.Singleline)
-        Assert.True(m.Success, "not found: " & pattern)
-        Return m.Groups(1).Value
-    End Function
-
-    ''' <summary>The table row (up to its closing tag) that holds text.</summary>
-    Private Shared Function RowOf(ByVal html As String, ByVal text As String) As String
-        Dim at = html.IndexOf(text, Math.Max(0, html.IndexOf("<th>")))
-        Assert.True(at >= 0, "not listed: " & text)
-        Dim start = html.LastIndexOf("<tr>", at)
-        Return html.Substring(start, html.IndexOf("</tr>", at) - start)
-    End Function
 
     ''' <summary>A registered member who has opened the member centre once (which gives him a points row with 0 points).</summary>
     Private Shared Function MemberWithPoints() As String
@@ -61,7 +42,7 @@ Public Class AdsAdminTests
     <Fact>
     Public Sub AdSlotIsAddedEditedShownAsEmbedCodeAndDeleted()
         Dim admin = New Site().AsAdmin()
-        Dim name = NewName("位")
+        Dim name = Unique("位")
         Dim id = AddSlot(admin, name)
         Dim form = admin.GetPage("/Admin/Admin_adv_siteedit.aspx?id=" & id)
         Assert.Contains("value=""" & name & """", form)
@@ -78,7 +59,7 @@ Public Class AdsAdminTests
 
     <Fact>
     Public Sub SlotSizeMustBeNumeric()
-        Dim html = New Site().AsAdmin().Post("/Admin/Admin_adv_siteadd.aspx?action=add", "typeid", "1", "S_sortname", NewName("位"),
+        Dim html = New Site().AsAdmin().Post("/Admin/Admin_adv_siteadd.aspx?action=add", "typeid", "1", "S_sortname", Unique("位"),
                                               "S_jifeng", "30", "S_w", "wide", "S_H", "60", "S_num", "1")
         Assert.Contains("广告宽度只能是数字", html)
     End Sub
@@ -87,9 +68,9 @@ Public Class AdsAdminTests
     Public Sub AdIsPlacedForMemberEditedApprovedShownAndDeleted()
         Dim admin = New Site().AsAdmin()
         Dim member = MemberWithPoints()
-        Dim slot = AddSlot(admin, NewName("位"))
+        Dim slot = AddSlot(admin, Unique("位"))
         Dim typeid = AdTypeId(admin)
-        Dim web = NewName("ad")
+        Dim web = Unique("ad")
         Assert.Contains("广告投放成功", PlaceAd(admin, member, typeid, slot, "0", web))
         Dim list = "/Admin/Admin_Adv_list.aspx?typeid=" & typeid & "&unit="
         Dim id = Find(RowOf(admin.GetPage(list & "0"), web), "Admin_adv_edit.aspx\?id=(\d+)")
@@ -111,8 +92,8 @@ Public Class AdsAdminTests
     <Fact>
     Public Sub AdForUnknownMemberIsRefused()
         Dim admin = New Site().AsAdmin()
-        Dim web = NewName("ad")
-        Assert.Contains("输入的会员名不存在", PlaceAd(admin, NewName("nobody"), AdTypeId(admin), "0", "0", web))
+        Dim web = Unique("ad")
+        Assert.Contains("输入的会员名不存在", PlaceAd(admin, Unique("nobody"), AdTypeId(admin), "0", "0", web))
         Assert.DoesNotContain(web, admin.GetPage("/Admin/Admin_Adv_list.aspx?typeid=" & AdTypeId(admin) & "&unit=0"))
     End Sub
 
@@ -120,7 +101,7 @@ Public Class AdsAdminTests
     Public Sub AdApprovalNeedsEnoughPoints()
         Dim admin = New Site().AsAdmin()
         Dim typeid = AdTypeId(admin)
-        Dim web = NewName("ad")
+        Dim web = Unique("ad")
         PlaceAd(admin, MemberWithPoints(), typeid, "0", "300", web)
         Dim list = "/Admin/Admin_Adv_list.aspx?typeid=" & typeid & "&unit="
         Dim id = Find(RowOf(admin.GetPage(list & "0"), web), "Admin_adv_edit.aspx\?id=(\d+)")
@@ -135,7 +116,7 @@ Public Class AdsAdminTests
     Public Sub KeywordAdIsAddedEditedApprovedAndDeleted()
         Dim admin = New Site().AsAdmin()
         Dim member = MemberWithPoints()
-        Dim keyword = NewName("词")
+        Dim keyword = Unique("词")
         Dim page = "/Admin/Admin_adv_keyword.aspx?menuid=2&typeid=1"
         Dim html = admin.Post(page & "&action=add", "keyword1", keyword, "userid", member, "pic", "k.gif", "weburl", "http://k.example/", "datatimed", "0")
         Dim id = Find(RowOf(html, keyword), "&id=(\d+)")
@@ -153,7 +134,7 @@ Public Class AdsAdminTests
     <Fact>
     Public Sub KeywordIsSoldOncePerSectionAndSlot()
         Dim admin = New Site().AsAdmin()
-        Dim keyword = NewName("词")
+        Dim keyword = Unique("词")
         Dim page = "/Admin/Admin_adv_keyword.aspx?menuid=1&typeid=2"
         Dim html = admin.Post(page & "&action=add", "keyword1", keyword, "userid", "x", "pic", "", "weburl", "", "datatimed", "10")
         Assert.Contains("此行业关键词已经被注册", admin.Post(page & "&action=add", "keyword1", keyword, "userid", "y", "pic", "", "weburl", "", "datatimed", "10"))
@@ -163,7 +144,7 @@ Public Class AdsAdminTests
     <Fact>
     Public Sub KeywordApprovalNeedsEnoughPoints()
         Dim admin = New Site().AsAdmin()
-        Dim keyword = NewName("词")
+        Dim keyword = Unique("词")
         Dim page = "/Admin/Admin_adv_keyword.aspx?menuid=3&typeid=1"
         Dim html = admin.Post(page & "&action=add", "keyword1", keyword, "userid", MemberWithPoints(), "pic", "", "weburl", "", "datatimed", "60")
         Dim id = Find(RowOf(html, keyword), "&id=(\d+)")
@@ -211,7 +192,7 @@ Public Class AdsAdminTests
     <Fact>
     Public Sub SlideshowSetIsAddedEditedAndDeleted()
         Dim admin = New Site().AsAdmin()
-        Dim note = NewName("首页")
+        Dim note = Unique("首页")
         Dim html = admin.Post("/Admin/Ad_hdp_add.aspx?action=save", Slides(note, ""))
         Dim id = Find(RowOf(html, note), "Ad_hdp_edit.aspx\?id=(\d+)")
         Assert.Contains("value=""shuomin03" & note & """", admin.GetPage("/Admin/Ad_hdp_edit.aspx?id=" & id))
@@ -224,7 +205,7 @@ Public Class AdsAdminTests
 
     <Fact>
     Public Sub SlideshowSetNeedsEveryField()
-        Dim note = NewName("首页")
+        Dim note = Unique("首页")
         Dim html = New Site().AsAdmin().Post("/Admin/Ad_hdp_add.aspx?action=save", Slides(note, "picurl03"))
         Assert.Contains("请输入图片03", html)
         Assert.DoesNotContain(note, New Site().AsAdmin().GetPage("/Admin/Ad_hdp_add.aspx"))
@@ -233,7 +214,7 @@ Public Class AdsAdminTests
     <Fact>
     Public Sub RecommendedLinkIsAddedEditedAndDeleted()
         Dim admin = New Site().AsAdmin()
-        Dim title = NewName("推荐")
+        Dim title = Unique("推荐")
         Dim html = admin.Post("/Admin/Ad_info_tuijian.aspx?action=save", "i_title", title, "i_turl", "http://tj.example/", "i_ontop", "1",
                               "i_color", "red", "i_comment", "c")
         Dim id = Find(RowOf(html, title), "Ad_info_edit.aspx\?id=(\d+)")
@@ -254,7 +235,7 @@ Public Class AdsAdminTests
     <Fact>
     Public Sub FriendLinkIsAddedEditedAndDeleted()
         Dim admin = New Site().AsAdmin()
-        Dim name = NewName("友链")
+        Dim name = Unique("友链")
         Assert.Contains("action=""Links_set.aspx?action=Link_add""", admin.GetPage("/Admin/Links_add.aspx"))
         Assert.Contains("添加成功", admin.Post("/Admin/Links_set.aspx?action=Link_add", "l_name", name, "L_url", "http://l.example/", "L_type", "3",
                                              "L_tw", "0", "L_pic", "", "L_unit", "1", "L_order", "0"))
@@ -280,7 +261,7 @@ Public Class AdsAdminTests
     <Fact>
     Public Sub PollIsCreatedInStepsModifiedGivesEmbedCodeAndIsDeleted()
         Dim admin = New Site().AsAdmin()
-        Dim title = NewName("调查")
+        Dim title = Unique("调查")
         Dim step2 = admin.GetPage("/Admin/Admin_votestep1.aspx?count=3")
         Assert.Equal(3, Regex.Matches(step2, "name=""xg""").Count)
         Dim list = admin.Post("/Admin/Admin_votestep1.aspx?action=save", "count", "3", "title", title, "style", "checkbox", "kg", "0", "overtime", "",
@@ -316,7 +297,7 @@ Public Class AdsAdminTests
 
     <Fact>
     Public Sub GuestbookEntryIsApprovedAnsweredPinnedAndDeleted()
-        Dim subject = NewName("留言")
+        Dim subject = Unique("留言")
         Dim visitor = New Site().AsMember(MemberWithPoints())
         Assert.Contains("成功保存", visitor.Post("/feedback.aspx?action=send", "name", "访客", "email", "v@example.com", "tel", "1", "subject", subject, "content", "请问价格"))
         Dim admin = New Site().AsAdmin()
@@ -342,7 +323,7 @@ Public Class AdsAdminTests
 
     <Fact>
     Public Sub PriceInquiryIsFoundViewedAndDeleted()
-        Dim buyer = NewName("buyer") & "@example.com"
+        Dim buyer = Unique("buyer") & "@example.com"
         Dim admin = New Site().AsAdmin()
         ' The inquiry form mails the seller first; the site's mail account (seed values) must be set.
         admin.Post("/Admin/Member_send_email.aspx", "strsend", "isok", "C_emailserver", "127.0.0.1", "C_emailuser", "webmaster@localhost", "C_emailpass", "webmaster")
@@ -351,32 +332,32 @@ Public Class AdsAdminTests
         Dim html = admin.GetPage("/Admin/Admin_xunjialist.aspx?keyword=" & buyer)
         Dim id = Find(RowOf(html, buyer), "Admin_xunjiaedit.aspx\?id=(\d+)")
         Assert.Contains("请报价", admin.GetPage("/Admin/Admin_xunjiaedit.aspx?id=" & id))
-        Assert.DoesNotContain(buyer, admin.GetPage("/Admin/Admin_xunjialist.aspx?keyword=" & NewName("none")))
+        Assert.DoesNotContain(buyer, admin.GetPage("/Admin/Admin_xunjialist.aspx?keyword=" & Unique("none")))
         Assert.DoesNotContain(buyer, admin.Post("/Admin/Admin_xunjialist.aspx", "id", id))
     End Sub
 
     <Fact>
     Public Sub ChatMessagesAreSearchedAndDeleted()
         Dim sender = MemberWithPoints()
-        Dim text = NewName("消息")
-        Call New Site().AsMember(sender).GetPage("/SMS/senddate.aspx?qq_id=" & NewName("peer") & "&action=post&mesg=" & text)
+        Dim text = Unique("消息")
+        Call New Site().AsMember(sender).GetPage("/SMS/senddate.aspx?qq_id=" & Unique("peer") & "&action=post&mesg=" & text)
         Dim admin = New Site().AsAdmin()
         Dim row = RowOf(admin.GetPage("/Admin/Admin_chatmsglist.aspx?keyword=" & sender), text)
         Assert.Contains(sender, row)
         Dim id = Find(row, "name=""id"" value=""(\d+)""")
-        Assert.DoesNotContain(text, admin.GetPage("/Admin/Admin_chatmsglist.aspx?keyword=" & NewName("none")))
+        Assert.DoesNotContain(text, admin.GetPage("/Admin/Admin_chatmsglist.aspx?keyword=" & Unique("none")))
         Assert.DoesNotContain(text, admin.Post("/Admin/Admin_chatmsglist.aspx", "id", id & ","))
     End Sub
 
     <Fact>
     Public Sub JobPostingsAreSearchedAndDeletedByMember()
         Dim owner = MemberWithPoints()
-        Dim job = NewName("职位")
+        Dim job = Unique("职位")
         Call New Site().AsMember(owner).Post("/user/User_work_add.aspx", "send", "add", "job", job, "zpnum", "3", "city", "北京", "zptext", "要求")
         Dim admin = New Site().AsAdmin()
         Dim row = RowOf(admin.GetPage("/Admin/Job_works_list.aspx?key=" & owner), job)
         Assert.Contains("Company " & owner, row)
-        Assert.DoesNotContain(job, admin.GetPage("/Admin/Job_works_list.aspx?key=" & NewName("none")))
+        Assert.DoesNotContain(job, admin.GetPage("/Admin/Job_works_list.aspx?key=" & Unique("none")))
         Assert.DoesNotContain(job, admin.GetPage("/Admin/Job_works_list.aspx?del=" & owner & "&key=" & owner))
         Assert.DoesNotContain(job, New Site().AsMember(owner).GetPage("/user/User_work_list.aspx"))
     End Sub

@@ -1,29 +1,14 @@
 Imports System.IO
-Imports System.Net
 Imports System.Text.RegularExpressions
 Imports System.Threading
 Imports Xunit
+Imports b2b.Tests.Site
 
 ''' <summary>
 ''' Back office: trade categories, channels and their articles, static pages, page and SQL tags, info JS snippets,
 ''' mini-site templates and success cases (issue 7).
 ''' </summary>
 Public Class ContentAdminTests
-
-    Private Shared Function NewName(ByVal prefix As String) As String
-        Return prefix & Guid.NewGuid().ToString("N").Substring(0, 8)
-    End Function
-
-    ''' <summary>First group of pattern in html; fails the test when it is not there.</summary>
-    Private Shared Function Find(ByVal html As String, ByVal pattern As String) As String
-        Dim m = Regex.Match(html, pattern, RegexOptions.Singleline)
-        Assert.True(m.Success, "not found: " & pattern)
-        Return m.Groups(1).Value
-    End Function
-
-    Private Shared Function Hidden(ByVal html As String, ByVal name As String) As String
-        Return WebUtility.HtmlDecode(Regex.Match(html, "id=""" & name & """ value=""([^""]*)""").Groups(1).Value)
-    End Function
 
     ''' <summary>Adds a channel through Channel_add.aspx and returns its id (its folder is /dir).</summary>
     Private Shared Function AddChannel(ByVal site As Site, ByVal dir As String) As String
@@ -64,7 +49,7 @@ Public Class ContentAdminTests
     <Fact>
     Public Sub TradeCategoriesInThreeLevelsKeepTheirTemplates()
         Dim site = New Site().AsAdmin()
-        Dim name = NewName("cat")
+        Dim name = Unique("cat")
         site.Post("/Admin/Admin_Classaction.aspx?action=B_add", "PBC_name", name, "PBC_reorder", "5", "PBC_templet", "list_" & name & ".html")
         Dim html = site.GetPage("/Admin/Admin_Classlist.aspx")
         Dim bigId = Find(html, "action=B_edit&id=(\d+)"">\s*<td>\d+</td>\s*<td><input type=""text"" name=""PBC_name"" value=""" & name & """")
@@ -94,7 +79,7 @@ Public Class ContentAdminTests
     <Fact>
     Public Sub ChannelIsAddedEditedDisabledAndDeleted()
         Dim site = New Site().AsAdmin()
-        Dim dir = NewName("ch")
+        Dim dir = Unique("ch")
         Dim id = AddChannel(site, dir)
         site.Post("/Admin/Channel_edit.aspx?id=" & id, "send", "ok", "c_name", "改名" & dir, "C_sortname", "新闻", "NewsListnum", "10",
                   "nav", "1", "Syclass", "0", "HitsOfHot", "100", "ordernum", "1")
@@ -111,7 +96,7 @@ Public Class ContentAdminTests
     <Fact>
     Public Sub ArticleGoesToTheRecycleBinAndBack()
         Dim site = New Site().AsAdmin()
-        Dim title = NewName("art")
+        Dim title = Unique("art")
         Dim bigId = Find(site.GetPage("/Admin/Article_add.aspx?channelid=1"), "name=""BigClassID""[^>]*><option value=""(\d+)""")
         site.Post("/Admin/Article_add.aspx?channelid=1", "Send", "ok", "BigClassID", bigId, "SmlClassid", "0", "Title", title,
                   "Author", "a", "Source", "s", "EditAuthor", "e", "keyword", "k", "hits", "0", "Rate", "0", "Content", "text", "Passed", "1")
@@ -138,7 +123,7 @@ Public Class ContentAdminTests
     <Fact>
     Public Sub ArticleClassesAreAddedEditedAndDeleted()
         Dim site = New Site().AsAdmin()
-        Dim name = NewName("cls")
+        Dim name = Unique("cls")
         site.Post("/Admin/Article_bigclassadd.aspx?channelid=1", "send", "ok", "ClassName", name, "nav", "1", "Content", "")
         Dim bigId = Find(site.GetPage("/Admin/Article_classmanage.aspx?channelid=1"), "<td>(\d+)</td>\s*<td>" & name & "</td>")
         site.Post("/Admin/Article_bigclassedit.aspx?channelid=1&ID=" & bigId, "Send", "ok", "ClassName", name & "E", "nav", "1", "Content", "")
@@ -158,7 +143,7 @@ Public Class ContentAdminTests
     <Fact>
     Public Sub UploadedFilesOfAChannelAreListedAndDeleted()
         Dim site = New Site().AsAdmin()
-        Dim dir = NewName("up")
+        Dim dir = Unique("up")
         Dim id = AddChannel(site, dir)
         Try
             ' No page uploads into a channel, so the file is put where the editor's uploads go.
@@ -178,13 +163,13 @@ Public Class ContentAdminTests
     <Fact>
     Public Sub ChannelHomeAndSinglePagesAreGeneratedUnderTheSiteRoot()
         Dim site = New Site().AsAdmin()
-        Dim dir = NewName("mk")
+        Dim dir = Unique("mk")
         Dim id = AddChannel(site, dir)
         Try
             Assert.Contains("../" & dir & "/index.html", site.GetPage("/Admin/Article_make_index.aspx?channelid=" & id))
             Assert.Contains("频道" & dir, site.GetPage("/" & dir & "/index.html"))
 
-            Dim mark = NewName("页面")
+            Dim mark = Unique("页面")
             site.GetPage("/Admin/Admin_MakeHtml.aspx?url=" & Uri.EscapeDataString("Admin/Admin_Success.aspx?name=" & mark) & "&to=" & dir & "/one.html")
             Assert.Contains(mark, WaitFor(site, "/" & dir & "/one.html", mark))
         Finally
@@ -195,7 +180,7 @@ Public Class ContentAdminTests
     <Fact>
     Public Sub GenerationCanBeSuspendedResumedAndCancelled()
         Dim site = New Site().AsAdmin()
-        Dim dir = NewName("mk")
+        Dim dir = Unique("mk")
         Dim id = AddChannel(site, dir)
         Try
             ' 11 list pages: the generator rests 2 s after every 10, so the task is still running when suspended
@@ -254,7 +239,7 @@ Public Class ContentAdminTests
     <Fact>
     Public Sub SqlTagIsCompiledListedPreviewedAndEdited()
         Dim site = New Site().AsAdmin()
-        Dim name = NewName("tag")
+        Dim name = Unique("tag")
         site.Post("/Admin/Admin_SQLTag_Add.aspx", "T_NAME", name, "T_SQL", "SELECT PBC_name FROM Asean_BigClass",
                   "T_HTML", "<b><%= Field(""PBC_name"") %></b>", "T_Remark", "", "IsUsable", "1", "T_Language", "VbAspx")
         ' the new dll in bin restarts the application
@@ -276,7 +261,7 @@ Public Class ContentAdminTests
     <Fact>
     Public Sub SqlTagThatDoesNotCompileIsRefusedWithTheCompilerMessage()
         Dim site = New Site().AsAdmin()
-        Dim name = NewName("bad")
+        Dim name = Unique("bad")
         Dim html = site.Post("/Admin/Admin_SQLTag_Add.aspx", "T_NAME", name, "T_SQL", "SELECT 1", "T_HTML", "<% Dim x As = %>",
                              "IsUsable", "1", "T_Language", "VbAspx")
         Assert.Contains("编译错误", html)
@@ -300,7 +285,7 @@ Public Class ContentAdminTests
     <Fact>
     Public Sub InfoJsSnippetIsAddedEditedAndDeleted()
         Dim site = New Site().AsAdmin()
-        Dim title = NewName("js")
+        Dim title = Unique("js")
         site.Post("/Admin/info_makejs.aspx?action=save", "Title", title, "bigclassid", "0", "smlclassid", "0", "Strtype", "1",
                   "pictype", "0", "showstrtype", "0", "view", "", "Num", "10", "Hnum", "2", "Text", "20")
         Dim id = Find(site.GetPage("/Admin/info_makejs.aspx"), "<td>(\d+)</td>\s*<td>" & title & "</td>")
@@ -319,7 +304,7 @@ Public Class ContentAdminTests
     <Fact>
     Public Sub MiniSiteTemplateIsAddedEditedAndDeleted()
         Dim site = New Site().AsAdmin()
-        Dim name = NewName("tpl")
+        Dim name = Unique("tpl")
         site.Post("/Admin/Member_template_add.aspx", "send", "ok", "T_templet", name, "T_files", "testtemplate", "T_other", "",
                   "T_unit", "6", "T_pic", "", "T_info", "<p>" & name & "</p>")
         Dim id = Find(site.GetPage("/Admin/Member_templetlist.aspx"), "<td>(\d+)</td>\s*<td>" & name & "</td>")
@@ -337,7 +322,7 @@ Public Class ContentAdminTests
     <Fact>
     Public Sub SuccessCaseIsAddedEditedAndDeleted()
         Dim site = New Site().AsAdmin()
-        Dim title = NewName("case")
+        Dim title = Unique("case")
         Dim html = site.Post("/Admin/case_manger.aspx?action=save", "title", title, "Comment", "c", "siteurl", "http://case.example",
                              "unit", "1", "ontop", "0", "upphoto", "")
         Dim id = Find(html, "<td>(\d+)</td>\s*<td>" & title & "</td>")
@@ -355,7 +340,7 @@ Public Class ContentAdminTests
 
     <Fact>
     Public Sub ChannelFolderThatExistsIsRefused()
-        Dim html = New Site().AsAdmin().Post("/Admin/Channel_add.aspx?action=save", "c_name", NewName("dup"), "C_dir", "Admin", "NewsListnum", "20")
+        Dim html = New Site().AsAdmin().Post("/Admin/Channel_add.aspx?action=save", "c_name", Unique("dup"), "C_dir", "Admin", "NewsListnum", "20")
         Assert.Contains("频道目录已存在", html)
     End Sub
 

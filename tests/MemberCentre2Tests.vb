@@ -1,7 +1,6 @@
-Imports System.Net.Http
-Imports System.Text
 Imports System.Text.RegularExpressions
 Imports Xunit
+Imports b2b.Tests.Site
 
 ''' <summary>Member centre, part 2: news, expos, notepad, recruiting, own mini-site, ads bought with points,
 ''' classified ads, favourites, friends and questions.</summary>
@@ -14,11 +13,11 @@ Public Class MemberCentre2Tests
         Dim site = NewMember()
         Dim title = Unique("N")
         Assert.Contains("name=""BigClassID""", site.GetPage("/user/User_news_add.aspx"))
-        Assert.Contains("新闻添加成功", PostFrom(site, "/user/User_news_add.aspx", "Send", "ok", "BigClassID", "0", "SmlClassid", "0",
+        Assert.Contains("新闻添加成功", site.PostFrom("/user/User_news_add.aspx", "Send", "ok", "BigClassID", "0", "SmlClassid", "0",
             "Title", title, "Author", "", "Source", "", "EditAuthor", "", "keyword", "steel", "Rate", "3", "Photo", "", "Biaoticolor", "", "Content", "Opening day"))
         Dim id = Regex.Match(site.GetPage("/user/User_news_list.aspx?K=" & title), "User_news_edit.aspx\?id=(\d+)").Groups(1).Value
         Assert.Contains("Opening day", site.GetPage("/user/User_news_edit.aspx?id=" & id))
-        PostFrom(site, "/user/User_news_edit.aspx?id=" & id, "Send", "ok", "BigClassID", "0", "SmlClassid", "0", "Title", title & "x",
+        site.PostFrom("/user/User_news_edit.aspx?id=" & id, "Send", "ok", "BigClassID", "0", "SmlClassid", "0", "Title", title & "x",
             "Author", "", "Source", "", "EditAuthor", "", "keyword", "", "Rate", "3", "Photo", "", "Biaoticolor", "", "Content", "Second day")
         Dim list = site.GetPage("/user/User_news_list.aspx")
         Assert.Contains(title & "x", list)
@@ -31,12 +30,12 @@ Public Class MemberCentre2Tests
     Public Sub MemberPublishesExpos()
         Dim site = NewMember()
         Dim title = Unique("E")
-        Assert.Contains("展会添加成功", PostFrom(site, "/user/User_expo_add.aspx", ExpoFields(title, "Hall 1")))
+        Assert.Contains("展会添加成功", site.PostFrom("/user/User_expo_add.aspx", ExpoFields(title, "Hall 1")))
         Dim id = Regex.Match(site.GetPage("/user/User_expo_list.aspx"), "User_expo_edit.aspx\?id=(\d+)").Groups(1).Value
         Dim form = site.GetPage("/user/User_expo_edit.aspx?id=" & id)
         Assert.Contains("Hall 1", form)
         Assert.Contains("86-10-5550000", form)
-        PostFrom(site, "/user/User_expo_edit.aspx?id=" & id, ExpoFields(title & "x", "Hall 2"))
+        site.PostFrom("/user/User_expo_edit.aspx?id=" & id, ExpoFields(title & "x", "Hall 2"))
         Assert.Contains(title & "x", site.GetPage("/user/User_expo_list.aspx"))
         Assert.Contains("Hall 2", site.GetPage("/user/User_expo_edit.aspx?id=" & id))
         site.GetPage("/user/User_expo_list.aspx?send=Del&Id=" & id)
@@ -47,7 +46,7 @@ Public Class MemberCentre2Tests
     Public Sub MemberKeepsNotepad()
         Dim site = NewMember()
         Dim title = Unique("T")
-        Assert.Contains("记录已添加成功", PostFrom(site, "/user/User_notepad_list.aspx", "addnotepad", "ok", "title", title,
+        Assert.Contains("记录已添加成功", site.PostFrom("/user/User_notepad_list.aspx", "addnotepad", "ok", "title", title,
             "selectclass", "工作", "info", "call the supplier", "aa", "1", "remindtime", "2030-01-01"))
         Dim list = site.GetPage("/user/User_notepad_list.aspx")
         Dim id = Regex.Match(list, "User_notepad_detail.aspx\?id=(\d+)"">" & title).Groups(1).Value
@@ -87,7 +86,7 @@ Public Class MemberCentre2Tests
         Assert.Contains("成功添加到人才招聘", site.GetPage("/user/user_person_AddFav.aspx?id=" & pid))
         Assert.Contains("请勿重复添加", site.GetPage("/user/user_person_AddFav.aspx?id=" & pid))
         Assert.Contains(name, site.GetPage("/user/User_work_favorite.aspx"))
-        Assert.Contains("信息发送成功", PostFrom(site, "/user/user_person_sendmail.aspx?id=" & pid, "title", "Interview", "mailtext", "Come on Monday"))
+        Assert.Contains("信息发送成功", site.PostFrom("/user/user_person_sendmail.aspx?id=" & pid, "title", "Interview", "mailtext", "Come on Monday"))
         Assert.Contains("Interview", seeker.GetPage("/Jobs/person/mailbox.aspx"))
         site.GetPage("/user/User_work_favorite.aspx?action=del&id=" & pid)
         Assert.DoesNotContain(name, site.GetPage("/user/User_work_favorite.aspx"))
@@ -100,7 +99,7 @@ Public Class MemberCentre2Tests
         Dim name = Unique("Seeker")
         NewJobSeeker(seeker, name)
         Dim pid = Regex.Match(site.GetPage("/user/User_work_search.aspx?key=" & name), "user_person_view.aspx\?id=(\d+)").Groups(1).Value
-        Assert.Contains("请先发布招聘信息", PostFrom(site, "/user/user_person_sendmail.aspx?id=" & pid, "title", "t", "mailtext", "m"))
+        Assert.Contains("请先发布招聘信息", site.PostFrom("/user/user_person_sendmail.aspx?id=" & pid, "title", "t", "mailtext", "m"))
     End Sub
 
     <Fact>
@@ -119,18 +118,18 @@ Public Class MemberCentre2Tests
         SetLevel(id, 6)
         site.AsMember(id)
         Dim title = Unique("Site")
-        Assert.Contains("网站信息配置成功", PostFrom(site, "/user/user_website_config.aspx", "send", "isok", "C_webtitle", title,
+        Assert.Contains("网站信息配置成功", site.PostFrom("/user/user_website_config.aspx", "send", "isok", "C_webtitle", title,
             "C_webkeyword", "steel", "C_webdescription", "pipes", "C_fm", "", "SMT_midi", "", "SMT_color", "#ffffff"))
         Assert.Contains("value=""" & title & """", site.GetPage("/user/user_website_config.aspx"))
         Assert.Contains("name=""mb"" value=""page1""", site.GetPage("/user/user_website_style.aspx"))
-        Assert.Contains("网站模板修改成功", PostFrom(site, "/user/user_website_style.aspx", "send", "isok", "mb", "page1"))
+        Assert.Contains("网站模板修改成功", site.PostFrom("/user/user_website_style.aspx", "send", "isok", "mb", "page1"))
         Dim section = Unique("About")
         Dim classes As New List(Of String) From {"send", "isok", "Iyn_name01", section}
         For Each n In {"02", "03", "04", "05", "06", "07", "08", "09", "10"}
             classes.AddRange({"Iyn_name" & n, ""})
         Next
         classes.AddRange({"IYN_bbs", "", "IYN_shopname", "", "IYN_c2c", ""})
-        Assert.Contains("value=""" & section & """", PostFrom(site, "/user/user_website_class.aspx", classes.ToArray()))
+        Assert.Contains("value=""" & section & """", site.PostFrom("/user/user_website_class.aspx", classes.ToArray()))
         Dim done = site.GetPage("/user/User_company_html.aspx")
         Assert.Contains("/Member/" & id & "/index.html", done)
         Dim index = New Site().GetPage("/Member/" & id & "/index.html")
@@ -152,11 +151,11 @@ Public Class MemberCentre2Tests
     Public Sub PaidMemberManagesMiniSiteFriendLinks()
         Dim site = PaidMember()
         Dim title = Unique("Partner")
-        Assert.Contains("友情链接添加成功", PostFrom(site, "/user/User_website_addlink.aspx", "send", "isok", "L_title", title,
+        Assert.Contains("友情链接添加成功", site.PostFrom("/user/User_website_addlink.aspx", "send", "isok", "L_title", title,
             "L_type", "0", "L_logo", "", "L_comment", "http://partner.example", "L_unit", "1"))
         Dim id = Regex.Match(site.GetPage("/user/user_website_link.aspx"), "user_website_editlink.aspx\?id=(\d+)").Groups(1).Value
         Assert.Contains("http://partner.example", site.GetPage("/user/user_website_editlink.aspx?id=" & id))
-        Assert.Contains("修改已成功", PostFrom(site, "/user/user_website_editlink.aspx?id=" & id, "send", "isok", "id", id, "L_title", title & "x",
+        Assert.Contains("修改已成功", site.PostFrom("/user/user_website_editlink.aspx?id=" & id, "send", "isok", "id", id, "L_title", title & "x",
             "L_type", "0", "L_logo", "", "L_comment", "http://partner.example", "L_unit", "1"))
         Assert.Contains(title & "x", site.GetPage("/user/user_website_link.aspx"))
         Assert.DoesNotContain(title, site.GetPage("/user/user_website_link.aspx?action=del&id=" & id))
@@ -166,11 +165,11 @@ Public Class MemberCentre2Tests
     Public Sub PaidMemberManagesCertificates()
         Dim site = PaidMember()
         Dim name = Unique("ISO")
-        Assert.Contains("证书已成功发布", PostFrom(site, "/user/user_honor_add.aspx", "send", "isok", "h_name", name, "h_setup", "BV",
+        Assert.Contains("证书已成功发布", site.PostFrom("/user/user_honor_add.aspx", "send", "isok", "h_name", name, "h_setup", "BV",
             "h_starttime", "2024-01-01", "h_endtime", "2027-01-01", "h_Pic", ""))
         Dim id = Regex.Match(site.GetPage("/user/user_honor_list.aspx"), "user_honor_edit.aspx\?id=(\d+)").Groups(1).Value
         Assert.Contains(name, site.GetPage("/user/user_honor_edit.aspx?id=" & id))
-        Assert.Contains("证书修改已成功", PostFrom(site, "/user/user_honor_edit.aspx?id=" & id, "send", "isok", "id", id, "h_name", name & "x",
+        Assert.Contains("证书修改已成功", site.PostFrom("/user/user_honor_edit.aspx?id=" & id, "send", "isok", "id", id, "h_name", name & "x",
             "h_setup", "TUV", "h_starttime", "2024-01-01", "h_endtime", "2027-01-01", "h_Pic", ""))
         Assert.Contains("TUV", site.GetPage("/user/user_honor_list.aspx"))
         Assert.DoesNotContain(name, site.GetPage("/user/user_honor_list.aspx?action=del&id=" & id))
@@ -189,7 +188,7 @@ Public Class MemberCentre2Tests
         Dim sortid = Regex.Match(site.GetPage("/user/user_adv_site.aspx"), slot & "</td><td>30</td>\s*<td><a href=""user_adv_sendphoto.aspx\?sortid=(\d+)").Groups(1).Value
         Dim form = site.GetPage("/user/user_adv_sendphoto.aspx?sortid=" & sortid)
         Dim typeid = Regex.Match(form, "name=""typeid"" value=""(\d*)""").Groups(1).Value
-        Assert.Contains("广告投放成功", PostFrom(site, "/user/user_adv_sendphoto.aspx?action=add", "sortid", sortid, "typeid", typeid,
+        Assert.Contains("广告投放成功", site.PostFrom("/user/user_adv_sendphoto.aspx?action=add", "sortid", sortid, "typeid", typeid,
             "A_jifen", "30", "A_rebate", "1", "A_starttime", "2030-01-01", "A_endtime", "2030-02-01", "A_webname", "Us",
             "A_website", "http://us.example", "A_pic", "ad.png", "A_explain", ""))
         Assert.Contains("积分：20", site.GetPage("/user/User_system_Left.aspx"))
@@ -223,7 +222,7 @@ Public Class MemberCentre2Tests
         site.AsMember(id)
         AddPoints(id, 5)
         Assert.Contains("积分不够", BuyKeyword(site, Unique("kw"), "6"))
-        Assert.Contains("积分不够", PostFrom(site, "/user/user_adv_sendphoto.aspx?action=add", "sortid", "0", "typeid", "0", "A_jifen", "3", "A_rebate", "2"))
+        Assert.Contains("积分不够", site.PostFrom("/user/user_adv_sendphoto.aspx?action=add", "sortid", "0", "typeid", "0", "A_jifen", "3", "A_rebate", "2"))
         Assert.DoesNotContain("<td><a href=""user_adv_list.aspx?action=del", site.GetPage("/user/user_adv_list.aspx"))
     End Sub
 
@@ -231,22 +230,22 @@ Public Class MemberCentre2Tests
     Public Sub MemberPromotesOwnInfoProductAndCompany()
         Dim site = PaidMember()
         Dim title = Unique("L")
-        PostFrom(site, "/user/user_info_add.aspx", "send", "isok", "company", "Co", "I_Type", "1", "I_title", title, "s1", "1", "s2", "1",
+        site.PostFrom("/user/user_info_add.aspx", "send", "isok", "company", "Co", "I_Type", "1", "I_title", title, "s1", "1", "s2", "1",
             "I_Keyword", "steel", "I_KeywordB", "", "I_KeywordC", "", "I_JzTime", "30", "I_specification", "", "I_CountNumber", "",
             "I_packageexplain", "", "I_Pic", "", "I_smallPic", "", "I_explain", "details")
         Dim info = Regex.Match(site.GetPage("/user/User_info_list.aspx"), "user_info_Edit.aspx\?Id=(\d+)&amp;page=[^""]*"">" & title).Groups(1).Value
-        Assert.Contains("请选择广告类型", PostFrom(site, "/user/user_adv_sendinfo.aspx?action=add", "infoid", info, "I_unit", "9"))
-        Assert.Contains("提交成功", PostFrom(site, "/user/user_adv_sendinfo.aspx?action=add", "infoid", info, "I_unit", "2", "I_dqtime", "2030-01-01"))
+        Assert.Contains("请选择广告类型", site.PostFrom("/user/user_adv_sendinfo.aspx?action=add", "infoid", info, "I_unit", "9"))
+        Assert.Contains("提交成功", site.PostFrom("/user/user_adv_sendinfo.aspx?action=add", "infoid", info, "I_unit", "2", "I_dqtime", "2030-01-01"))
         Dim name = Unique("P")
-        PostFrom(site, "/user/User_products_edit.aspx?Id=", "send", "isok", "ID", "", "page", "", "P_M_Habitus", "6", "StrM_email", "",
+        site.PostFrom("/user/User_products_edit.aspx?Id=", "send", "isok", "ID", "", "page", "", "P_M_Habitus", "6", "StrM_email", "",
             "P_name", name, "P_pattern", "X1", "P_from", "CN", "s1", "1", "s2", "1", "P_MyClassID", "0", "P_Keyword", name, "P_KeywordB", "",
             "P_KeywordC", "", "P_price", "10", "P_danwei", "pcs", "P_type", "0", "Isprice", "0", "P_Pic", "", "P_smallPic", "", "P_Explain", "nice")
         Dim product = Regex.Match(site.GetPage("/user/user_adv_sendproduct.aspx"), "<option value=""(\d+)"">" & name & "<").Groups(1).Value
-        Assert.Contains("提交成功", PostFrom(site, "/user/user_adv_sendproduct.aspx?action=add", "productsid", product, "p_unitb", "1", "p_dqtime", "2030-01-01"))
+        Assert.Contains("提交成功", site.PostFrom("/user/user_adv_sendproduct.aspx?action=add", "productsid", product, "p_unitb", "1", "p_dqtime", "2030-01-01"))
         Assert.DoesNotContain(">" & name & "<", site.GetPage("/user/user_adv_sendproduct.aspx"))
         Dim company = Regex.Match(site.GetPage("/user/user_adv_sendcompany.aspx"), "name=""companyid"" value=""(\d+)""").Groups(1).Value
-        Assert.Contains("提交成功", PostFrom(site, "/user/user_adv_sendcompany.aspx?action=add", "companyid", company, "c_unit", "1", "C_dqtime", "2030-01-01"))
-        Assert.Contains("该企业找不到", PostFrom(site, "/user/user_adv_sendcompany.aspx?action=add", "companyid", "0", "c_unit", "1"))
+        Assert.Contains("提交成功", site.PostFrom("/user/user_adv_sendcompany.aspx?action=add", "companyid", company, "c_unit", "1", "C_dqtime", "2030-01-01"))
+        Assert.Contains("该企业找不到", site.PostFrom("/user/user_adv_sendcompany.aspx?action=add", "companyid", "0", "c_unit", "1"))
     End Sub
 
     ' ---------- classified ads ----------
@@ -269,7 +268,7 @@ Public Class MemberCentre2Tests
     <Fact>
     Public Sub ClassifiedAdNeedsTitleAndText()
         Dim site = NewMember()
-        Assert.Contains("请认真填写", PostFrom(site, "/user/User_classad_add.aspx", "send", "add", "dtitle", "", "dlei", "General", "dtext", ""))
+        Assert.Contains("请认真填写", site.PostFrom("/user/User_classad_add.aspx", "send", "add", "dtitle", "", "dlei", "General", "dtext", ""))
         Assert.DoesNotContain("user_classad_edit.aspx?id=", site.GetPage("/user/User_classad_list.aspx"))
     End Sub
 
@@ -288,7 +287,7 @@ Public Class MemberCentre2Tests
     Public Sub MemberBookmarksInfosAndWebsites()
         Dim seller = NewMember()
         Dim title = Unique("L")
-        PostFrom(seller, "/user/user_info_add.aspx", "send", "isok", "company", "Co", "I_Type", "1", "I_title", title, "s1", "1", "s2", "1",
+        seller.PostFrom("/user/user_info_add.aspx", "send", "isok", "company", "Co", "I_Type", "1", "I_title", title, "s1", "1", "s2", "1",
             "I_Keyword", "steel", "I_KeywordB", "", "I_KeywordC", "", "I_JzTime", "30", "I_specification", "", "I_CountNumber", "",
             "I_packageexplain", "", "I_Pic", "", "I_smallPic", "", "I_explain", "details")
         Dim info = Regex.Match(seller.GetPage("/user/User_info_list.aspx"), "user_info_Edit.aspx\?Id=(\d+)&amp;page=[^""]*"">" & title).Groups(1).Value
@@ -299,13 +298,13 @@ Public Class MemberCentre2Tests
         Dim fav = Regex.Match(list, "send=Del&amp;Id=(\d+)").Groups(1).Value
         Assert.DoesNotContain(title, site.GetPage("/user/user_favorite_info.aspx?f_type=1&send=Del&Id=" & fav))
         Dim name = Unique("W")
-        Dim sites = PostFrom(site, "/user/User_favorite_website.aspx", "addnotepad", "ok", "w_userid", Regex.Match(site.GetPage("/user/User_favorite_website.aspx"), "name=""w_userid"" value=""([^""]+)""").Groups(1).Value,
+        Dim sites = site.PostFrom("/user/User_favorite_website.aspx", "addnotepad", "ok", "w_userid", Regex.Match(site.GetPage("/user/User_favorite_website.aspx"), "name=""w_userid"" value=""([^""]+)""").Groups(1).Value,
             "w_name", name, "w_url", "http://w.example", "w_sm", "supplier")
         Assert.Contains(name, sites)
         Dim id = Regex.Match(sites, "user_favorite_editwebsite.aspx\?id=(\d+)").Groups(1).Value
         Dim form = site.GetPage("/user/user_favorite_editwebsite.aspx?id=" & id)
         Assert.Contains("http://w.example", form)
-        Assert.Contains("记录已修改成功", PostFrom(site, "/user/user_favorite_editwebsite.aspx", "addnotepad", "ok", "strid", id,
+        Assert.Contains("记录已修改成功", site.PostFrom("/user/user_favorite_editwebsite.aspx", "addnotepad", "ok", "strid", id,
             "w_userid", Regex.Match(form, "name=""w_userid"" value=""([^""]+)""").Groups(1).Value, "w_name", name & "x", "w_url", "http://w.example", "w_sm", ""))
         Assert.Contains(name & "x", site.GetPage("/user/User_favorite_website.aspx"))
         Assert.DoesNotContain(name, site.GetPage("/user/User_favorite_website.aspx?send=Del&Id=" & id))
@@ -320,14 +319,14 @@ Public Class MemberCentre2Tests
         Dim mateId = MemberCentreTests.RegisterMember(mate)
         mate.AsMember(mateId)
         Dim text = Unique("hello")
-        Assert.Contains("验证信息发送成功", PostFrom(asker, "/user/user_Friend_add.aspx", "send", "isok", "F_Userid", mateId, "saytext", text))
+        Assert.Contains("验证信息发送成功", asker.PostFrom("/user/user_Friend_add.aspx", "send", "isok", "F_Userid", mateId, "saytext", text))
         Assert.Contains(text, asker.GetPage("/user/User_Friend_chatmsg.aspx"))
         Assert.Contains(text, mate.GetPage("/user/User_Friend_chatmsg.aspx"))
-        PostFrom(mate, "/SMS/checkinfo.aspx", "sendnmb", mateId, "recvnmb", askerId, "eixttext", "", "F_friendclass", "1", "saytext", "ok", "action", "yes")
+        mate.PostFrom("/SMS/checkinfo.aspx", "sendnmb", mateId, "recvnmb", askerId, "eixttext", "", "F_friendclass", "1", "saytext", "ok", "action", "yes")
         Dim list = mate.GetPage("/user/User_Friend_List.aspx")
         Assert.Contains(askerId, list)
         Dim id = Regex.Match(list, "name=""ID"" value=""(\d+)""").Groups(1).Value
-        Assert.DoesNotContain(askerId, PostFrom(mate, "/user/User_Friend_List.aspx", "Strsend", "isok", "ID", id))
+        Assert.DoesNotContain(askerId, mate.PostFrom("/user/User_Friend_List.aspx", "Strsend", "isok", "ID", id))
     End Sub
 
     <Fact>
@@ -335,20 +334,20 @@ Public Class MemberCentre2Tests
         Dim site = New Site()
         Dim id = MemberCentreTests.RegisterMember(site)
         site.AsMember(id)
-        Assert.Contains("不能添加自已", PostFrom(site, "/user/user_Friend_add.aspx", "send", "isok", "F_Userid", id, "saytext", "x"))
-        Assert.Contains("好友不存在", PostFrom(site, "/user/user_Friend_add.aspx", "send", "isok", "F_Userid", Unique("nobody"), "saytext", "x"))
-        Assert.Contains("未选中任何商友", PostFrom(site, "/user/User_Friend_List.aspx", "Strsend", "isok"))
+        Assert.Contains("不能添加自已", site.PostFrom("/user/user_Friend_add.aspx", "send", "isok", "F_Userid", id, "saytext", "x"))
+        Assert.Contains("好友不存在", site.PostFrom("/user/user_Friend_add.aspx", "send", "isok", "F_Userid", Unique("nobody"), "saytext", "x"))
+        Assert.Contains("未选中任何商友", site.PostFrom("/user/User_Friend_List.aspx", "Strsend", "isok"))
     End Sub
 
     <Fact>
     Public Sub MemberKeepsAddressBook()
         Dim site = NewMember()
         Dim name = Unique("Li")
-        Dim list = PostFrom(site, "/user/user_Friend_address.aspx", AddressFields(name, "LiCo"))
+        Dim list = site.PostFrom("/user/user_Friend_address.aspx", AddressFields(name, "LiCo"))
         Assert.Contains(name, list)
         Dim id = Regex.Match(list, "user_Friend_editaddress.aspx\?Id=(\d+)"">" & name).Groups(1).Value
         Assert.Contains("LiCo", site.GetPage("/user/user_Friend_editaddress.aspx?Id=" & id))
-        Assert.Contains("记录已修改成功", PostFrom(site, "/user/user_Friend_editaddress.aspx?Id=" & id, AddressFields(name, "WuCo")))
+        Assert.Contains("记录已修改成功", site.PostFrom("/user/user_Friend_editaddress.aspx?Id=" & id, AddressFields(name, "WuCo")))
         Assert.Contains("WuCo", site.GetPage("/user/user_Friend_address.aspx"))
         Assert.Contains("记录已成功删除", site.GetPage("/user/user_Friend_editaddress.aspx?Id=" & id & "&send=Del"))
         Assert.DoesNotContain(name, site.GetPage("/user/user_Friend_address.aspx"))
@@ -358,15 +357,15 @@ Public Class MemberCentre2Tests
     Public Sub MemberAsksQuestionAndReadsTheAnswer()
         Dim site = NewMember()
         Dim title = Unique("Q")
-        Assert.Contains("添加成功", PostFrom(site, "/user/user_question_add.aspx", "addnotepad", "ok", "title", title, "name", "Tester",
+        Assert.Contains("添加成功", site.PostFrom("/user/user_question_add.aspx", "addnotepad", "ok", "title", title, "name", "Tester",
             "sender_email", "t@example.com", "tel", "1", "comment", "How do I upgrade?"))
         Assert.DoesNotContain(title, site.GetPage("/user/user_question_all.aspx"))
         Dim id = Regex.Match(site.GetPage("/user/user_question_list.aspx"), "user_question_edit.aspx\?id=(\d+)").Groups(1).Value
         Assert.Contains("How do I upgrade?", site.GetPage("/user/user_question_edit.aspx?id=" & id))
-        Assert.Contains("问答修改成功", PostFrom(site, "/user/user_question_edit.aspx?id=" & id, "addnotepad", "ok", "strid", id, "title", title & "x",
+        Assert.Contains("问答修改成功", site.PostFrom("/user/user_question_edit.aspx?id=" & id, "addnotepad", "ok", "strid", id, "title", title & "x",
             "name", "Tester", "sender_email", "t@example.com", "tel", "1", "comment", "How do I upgrade now?"))
         Dim answer = Unique("Apply")
-        PostFrom(New Site().AsAdmin(), "/Admin/Admin_questionedit.aspx?id=" & id & "&act=save", "title", title & "x", "comment", "How do I upgrade now?", "pass", "1", "recontent", answer)
+        Call New Site().AsAdmin().PostFrom("/Admin/Admin_questionedit.aspx?id=" & id & "&act=save", "title", title & "x", "comment", "How do I upgrade now?", "pass", "1", "recontent", answer)
         Dim all = site.GetPage("/user/user_question_all.aspx")
         Assert.Contains(title & "x", all)
         Assert.Contains(answer, all)
@@ -375,10 +374,6 @@ Public Class MemberCentre2Tests
     End Sub
 
     ' ---------- helpers ----------
-
-    Private Shared Function Unique(ByVal prefix As String) As String
-        Return prefix & Guid.NewGuid().ToString("N").Substring(0, 8)
-    End Function
 
     Private Shared Function NewMember() As Site
         Dim site = New Site()
@@ -392,35 +387,27 @@ Public Class MemberCentre2Tests
         Return site.AsMember(id)
     End Function
 
-    ''' <summary>The administrator sets a member's level (Admin/Member_manage.aspx, then Member_manage_set.aspx).</summary>
-    Private Shared Sub SetLevel(ByVal userid As String, ByVal level As Integer)
-        Dim admin = New Site().AsAdmin()
-        Dim list = PostFrom(admin, "/Admin/Member_manage.aspx?usertype=3", "keyword", userid, "StrM_user", "")
-        Dim id = Regex.Match(list, "Member_manage_set.aspx\?id=(\d+)").Groups(1).Value
-        Assert.Contains("会员级别修改成功", admin.GetPage("/Admin/Member_manage_set.aspx?action=up&id=" & id & "&M_Habitus=" & level))
-    End Sub
-
     ''' <summary>The administrator credits a member's points (Admin/Member_jifeng.aspx).</summary>
     Private Shared Sub AddPoints(ByVal userid As String, ByVal points As Integer)
-        Assert.Contains("充点成功", PostFrom(New Site().AsAdmin(), "/Admin/Member_jifeng.aspx", "strsend", "isok", "D_userid", userid, "D_num", CStr(points)))
+        Assert.Contains("充点成功", New Site().AsAdmin().PostFrom("/Admin/Member_jifeng.aspx", "strsend", "isok", "D_userid", userid, "D_num", CStr(points)))
     End Sub
 
     ''' <summary>The administrator adds a picture-ad slot (Admin/Admin_adv_siteadd.aspx) of the first ad type.</summary>
     Private Shared Sub AddAdSlot(ByVal name As String, ByVal points As Integer)
         Dim admin = New Site().AsAdmin()
         Dim typeid = Regex.Match(admin.GetPage("/Admin/Admin_adv_siteadd.aspx"), "<option value=""(\d+)""").Groups(1).Value
-        Assert.Contains("添加成功", PostFrom(admin, "/Admin/Admin_adv_siteadd.aspx?action=add", "typeid", typeid, "S_sortname", name,
+        Assert.Contains("添加成功", admin.PostFrom("/Admin/Admin_adv_siteadd.aspx?action=add", "typeid", typeid, "S_sortname", name,
             "S_jifeng", CStr(points), "S_rebate", "1", "S_w", "468", "S_H", "60", "S_num", "1", "S_remark", ""))
     End Sub
 
     ''' <summary>Signs a job seeker up on the jobs channel and fills in the three résumé steps; returns the seeker's user name.</summary>
     Private Shared Function NewJobSeeker(ByVal seeker As Site, ByVal name As String) As String
         Dim uname = Unique("js")
-        PostFrom(seeker, "/Jobs/Member.aspx", "send", "isok", "uname", uname, "pwd", "pw123456", "email", uname & "@example.com")
-        PostFrom(seeker, "/Jobs/person/checklogin.aspx", "uname", uname, "pwd", "pw123456")
-        PostFrom(seeker, "/Jobs/person/register.aspx", "bday", "1990-01-01", "iname", name, "sex", "男", "edu", "本科", "school", "PKU", "zye", "Mechanics", "nianling", "30")
-        PostFrom(seeker, "/Jobs/person/register2.aspx", "gzjl", "5 years welding", "mubiao", "lead")
-        PostFrom(seeker, "/Jobs/person/register3.aspx", "cname", name, "job", "Welder", "jobs", "Fitter", "gzdd", "Beijing", "email", uname & "@example.com", "phone", "1")
+        seeker.PostFrom("/Jobs/Member.aspx", "send", "isok", "uname", uname, "pwd", "pw123456", "email", uname & "@example.com")
+        seeker.PostFrom("/Jobs/person/checklogin.aspx", "uname", uname, "pwd", "pw123456")
+        seeker.PostFrom("/Jobs/person/register.aspx", "bday", "1990-01-01", "iname", name, "sex", "男", "edu", "本科", "school", "PKU", "zye", "Mechanics", "nianling", "30")
+        seeker.PostFrom("/Jobs/person/register2.aspx", "gzjl", "5 years welding", "mubiao", "lead")
+        seeker.PostFrom("/Jobs/person/register3.aspx", "cname", name, "job", "Welder", "jobs", "Fitter", "gzdd", "Beijing", "email", uname & "@example.com", "phone", "1")
         Return uname
     End Function
 
@@ -432,36 +419,23 @@ Public Class MemberCentre2Tests
     End Function
 
     Private Shared Function PostJob(ByVal site As Site, ByVal path As String, ByVal job As String, ByVal text As String) As String
-        Return PostFrom(site, path, "send", "add", "job", job, "zpnum", "2", "jobtypes", "全职", "sexs", "不限", "nianlings", "20-40", "edus", "大专",
+        Return site.PostFrom(path, "send", "add", "job", job, "zpnum", "2", "jobtypes", "全职", "sexs", "不限", "nianlings", "20-40", "edus", "大专",
             "zyes", "", "marrys", "", "moneys", "5000", "languages", "", "computers", "", "pthuas", "", "hkas", "", "hkbs", "", "shisus", "",
             "youxiaos", "30", "city", "Beijing", "country1", "", "zptext", text)
     End Function
 
     Private Shared Function BuyKeyword(ByVal site As Site, ByVal keyword As String, ByVal points As String) As String
-        Return PostFrom(site, "/user/user_adv_sendkeyword.aspx?action=add", "SmallClassId", keyword, "menuid", "1", "typeid", "1",
+        Return site.PostFrom("/user/user_adv_sendkeyword.aspx?action=add", "SmallClassId", keyword, "menuid", "1", "typeid", "1",
             "jifeng", points, "datatimed", "30", "pic", "", "weburl", "http://us.example", "remark", "")
     End Function
 
     Private Shared Function PostClassad(ByVal site As Site, ByVal path As String, ByVal title As String) As String
-        Return PostFrom(site, path, "send", "add", "dlei", "General", "dtitle", title, "dcolor", "#000000", "dbgcolor1", "#FFFFFF", "dcu", "0",
+        Return site.PostFrom(path, "send", "add", "dlei", "General", "dtitle", title, "dcolor", "#000000", "dbgcolor1", "#FFFFFF", "dcu", "0",
             "dispic", "no", "dpic", "http://", "dtext", "bike for sale", "dusername", "Tester", "dtel", "139", "dcardid", "", "dstop", "30")
     End Function
 
     Private Shared Function AddressFields(ByVal name As String, ByVal company As String) As String()
         Return {"addnotepad", "ok", "friendname", name, "sex", "男", "company", company, "comaddre", "", "address", "", "Tel", "010-1",
             "Fax", "", "mobile", "139", "Email", "li@example.com", "qq", "", "website", "", "selectclass", "客户", "remark", ""}
-    End Function
-
-    ''' <summary>Posts a form from a page of the site (with the Referer a browser sends), following redirects.</summary>
-    Private Shared Function PostFrom(ByVal site As Site, ByVal path As String, ByVal ParamArray fields As String()) As String
-        Dim pairs As New List(Of KeyValuePair(Of String, String))
-        For i = 0 To fields.Length - 1 Step 2
-            pairs.Add(New KeyValuePair(Of String, String)(fields(i), fields(i + 1)))
-        Next
-        Dim request = New HttpRequestMessage(HttpMethod.Post, Site.BaseUrl & path) With {.Content = New FormUrlEncodedContent(pairs)}
-        request.Headers.Referrer = New Uri(Site.BaseUrl & path)
-        Using client As New HttpClient(New HttpClientHandler With {.CookieContainer = site.Cookies})
-            Return Encoding.UTF8.GetString(client.SendAsync(request).Result.Content.ReadAsByteArrayAsync().Result)
-        End Using
     End Function
 End Class

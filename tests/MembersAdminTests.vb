@@ -1,8 +1,6 @@
-Imports System.IO
-Imports System.Net.Http
-Imports System.Text
 Imports System.Text.RegularExpressions
 Imports Xunit
+Imports b2b.Tests.Site
 
 ''' <summary>
 ''' Back office, part 2: members (list, level, edit, delete, applications, points, mail, registration, pictures),
@@ -36,7 +34,7 @@ Public Class MembersAdminTests
         Assert.Contains("网站" & uid, New Site().GetPage("/Member/" & uid & "/index.html"))
 
         admin.GetPage("/Admin/Member_manage.aspx?usertype=6&send=pass&id=" & id)
-        Assert.Contains("User_system_main.aspx", MemberLogin(uid, "123456"))
+        Assert.Contains("User_system_main.aspx", New Site().Login(uid, "123456"))
 
         admin.Post("/Admin/Member_manage.aspx?usertype=6&send=del", "id", id)
         Assert.DoesNotContain(">" & uid & "<", admin.Post("/Admin/Member_manage.aspx?usertype=6", "keyword", uid))
@@ -47,7 +45,7 @@ Public Class MembersAdminTests
         Dim member = New Site()
         Dim uid = MemberCentreTests.RegisterMember(member)
         member.AsMember(uid)
-        Assert.Contains("申请表单已提交成功", PostFrom(member, "/user/User_system_updata.aspx", "Strsend", "isok", "type", "11", "firstName", "Li",
+        Assert.Contains("申请表单已提交成功", member.PostFrom("/user/User_system_updata.aspx", "Strsend", "isok", "type", "11", "firstName", "Li",
             "sex", "先生", "companyName", "Co" & uid, "jobTitle", "CEO", "phoneCountry", "86", "phoneArea", "10", "phoneNumber", "1",
             "mobileNo", "139", "Email", uid & "@example.com"))
         Dim admin = New Site().AsAdmin()
@@ -74,14 +72,14 @@ Public Class MembersAdminTests
 
     <Fact>
     Public Sub PointsForUnknownMemberAreRefused()
-        Dim html = New Site().AsAdmin().Post("/Admin/Member_jifeng.aspx", "strsend", "isok", "D_userid", "nobody" & Tag(), "D_num", "5")
+        Dim html = New Site().AsAdmin().Post("/Admin/Member_jifeng.aspx", "strsend", "isok", "D_userid", Unique("nobody"), "D_num", "5")
         Assert.Contains("您输入的用户登录名或不正确", html)
     End Sub
 
     <Fact>
     Public Sub AdminMailsAddressesAndMembersThroughTheSmtpStandIn()
         Dim admin = New Site().AsAdmin()
-        Dim t = Tag()
+        Dim t = Unique()
         Assert.Contains("name=""C_emailserver""", admin.GetPage("/Admin/Member_send_email.aspx"))
         Assert.Contains("邮件服务器修改成功", admin.Post("/Admin/Member_send_email.aspx", "strsend", "isok", "C_emailserver", "127.0.0.1",
                                                     "C_emailuser", "webmaster@localhost", "C_emailpass", "webmaster"))
@@ -102,13 +100,13 @@ Public Class MembersAdminTests
     <Fact>
     Public Sub AdminRegistersMember()
         Dim admin = New Site().AsAdmin()
-        Dim uid = "ma" & Tag()
+        Dim uid = Unique("ma")
         Assert.Contains("可以注册", admin.GetPage("/Admin/Member_add_check.aspx?u=" & uid))
         Dim cls = Regex.Match(admin.GetPage("/Admin/Member_add.aspx"), "name=""C_ProductssClas2""[\s\S]*?value=""(\d+\|\d+)""").Groups(1).Value
         Assert.Contains("添加网站会员成功", AddMember(admin, uid, cls))
         Assert.Contains("此用户名已被占用", admin.GetPage("/Admin/Member_add_check.aspx?u=" & uid))
         Assert.Contains("公司" & uid, admin.Post("/Admin/Member_manage.aspx?usertype=3", "keyword", uid))
-        Assert.Contains("User_system_main.aspx", MemberLogin(uid, "pw" & uid))
+        Assert.Contains("User_system_main.aspx", New Site().Login(uid, "pw" & uid))
     End Sub
 
     <Fact>
@@ -123,7 +121,7 @@ Public Class MembersAdminTests
         Dim member = New Site()
         Dim uid = MemberCentreTests.RegisterMember(member)
         member.AsMember(uid)
-        Dim upload = UploadPicture(member)
+        Dim upload = member.PostBack("/upload/imageShowload.aspx?imgvalue=I_Pic&imgsmall=I_smallPic", "btnUpload", {}, "file1", "pic.png", Png())
         Dim file = Regex.Match(upload, "FileName=([^&""]+\.png)").Groups(1).Value
         Assert.NotEqual("", file)
         Dim admin = New Site().AsAdmin()
@@ -175,7 +173,7 @@ Public Class MembersAdminTests
         Dim uid = MemberCentreTests.RegisterMember(member)
         Dim cid = CompanyId(member, uid)
         member.AsMember(uid)
-        Assert.Contains("信息修改成功", PostFrom(member, "/user/User_company_star.aspx", "send", "mod", "name", "明星" & uid, "post", "CEO",
+        Assert.Contains("信息修改成功", member.PostFrom("/user/User_company_star.aspx", "send", "mod", "name", "明星" & uid, "post", "CEO",
                                              "picture", "", "content", "创业故事"))
         Dim admin = New Site().AsAdmin()
         Dim page = FindPage(admin, "/Admin/Company_star.aspx?tj=0", "明星" & uid)
@@ -233,7 +231,7 @@ Public Class MembersAdminTests
     <Fact>
     Public Sub LeadForMemberWithoutCompanyIsRefused()
         Dim admin = New Site().AsAdmin()
-        Dim uid = "nobody" & Tag()
+        Dim uid = Unique("nobody")
         Assert.Contains("该用户还没有创建公司库", PostLead(admin, uid, "供应" & uid))
         Assert.Contains("会员不存在", admin.GetPage("/Admin/Info_manage_add.aspx"))
     End Sub
@@ -330,7 +328,7 @@ Public Class MembersAdminTests
     <Fact>
     Public Sub AdminPostsModeratesAndEditsClassifiedAds()
         Dim admin = New Site().AsAdmin()
-        Dim t = Tag()
+        Dim t = Unique()
         Dim type = Regex.Match(admin.GetPage("/Admin/Classad_add.aspx"), "name=""dlei""><option value=""([^""]+)""").Groups(1).Value
         Assert.Contains("分类广告管理", PostAd(admin, "出售" & t, type, "0"))
         Dim list = admin.Post("/Admin/Classad_list.aspx", "keyword", "出售" & t)
@@ -357,7 +355,7 @@ Public Class MembersAdminTests
     <Fact>
     Public Sub AdminApprovesAndDeletesAdsFromTheBulkHandler()
         Dim admin = New Site().AsAdmin()
-        Dim t = Tag()
+        Dim t = Unique()
         Dim type = Regex.Match(admin.GetPage("/Admin/Classad_add.aspx"), "name=""dlei""><option value=""([^""]+)""").Groups(1).Value
         PostAd(admin, "求租" & t, type, "3")
         Dim adid = Regex.Match(admin.Post("/Admin/Classad_fufeiad.aspx", "keyword", t), "name=""adid"" value=""(\d+)""").Groups(1).Value
@@ -370,7 +368,7 @@ Public Class MembersAdminTests
     <Fact>
     Public Sub NonNumericAdFeeIsRefused()
         Dim admin = New Site().AsAdmin()
-        Dim t = Tag()
+        Dim t = Unique()
         Assert.Contains("信息费用请填写数字", PostAd(admin, "出售" & t, "General", "abc"))
         Assert.DoesNotContain(t, admin.Post("/Admin/Classad_list.aspx", "keyword", t))
     End Sub
@@ -378,7 +376,7 @@ Public Class MembersAdminTests
     <Fact>
     Public Sub AdminManagesAndMergesAdCategories()
         Dim admin = New Site().AsAdmin()
-        Dim t = Tag()
+        Dim t = Unique()
         admin.Post("/Admin/Classad_type.aspx?action=add", "name", "甲" & t, "indexid", "50", "indexshow", "1", "colorshow", "2")
         admin.Post("/Admin/Classad_type.aspx?action=add", "name", "乙" & t, "indexid", "51", "indexshow", "1", "colorshow", "3")
         Dim types = admin.GetPage("/Admin/Classad_type.aspx")
@@ -410,7 +408,7 @@ Public Class MembersAdminTests
 
     <Fact>
     Public Sub AdminFindsAndDeletesJobSeekerAccount()
-        Dim uname = "js" & Tag()
+        Dim uname = Unique("js")
         Call New Site().Post("/jobs/Member.aspx", "send", "isok", "uname", uname, "pwd", "pw1234", "email", uname & "@example.com")
         Dim admin = New Site().AsAdmin()
         Assert.Contains("<td>" & uname & "</td>", admin.GetPage("/Admin/Job_person_list.aspx?key=" & uname))
@@ -419,10 +417,6 @@ Public Class MembersAdminTests
     End Sub
 
     ' ---------- helpers ----------
-
-    Private Shared Function Tag() As String
-        Return Guid.NewGuid().ToString("N").Substring(0, 10)
-    End Function
 
     ''' <summary>The first page of a paged admin list that contains the text, or Nothing.</summary>
     Private Shared Function FindPage(ByVal site As Site, ByVal path As String, ByVal text As String) As String
@@ -495,64 +489,5 @@ Public Class MembersAdminTests
     Private Shared Function CompanyId(ByVal member As Site, ByVal uid As String) As String
         member.AsMember(uid)
         Return Regex.Match(member.GetPage("/user/user_company_modi.aspx"), "detail\.aspx\?Id=(\d+)").Groups(1).Value
-    End Function
-
-    Private Shared Function MemberLogin(ByVal uid As String, ByVal password As String) As String
-        Dim site = New Site()
-        site.GetPage("/Include/GetCode.aspx")
-        Return PostFrom(site, "/user/login.aspx", "send", "login", "B_code", "false", "Userid", uid, "UserPWD", password, "url", "")
-    End Function
-
-    ''' <summary>Uploads a small PNG into the member's picture library through upload/imageShowload.aspx.</summary>
-    Private Shared Function UploadPicture(ByVal site As Site) As String
-        Dim path = "/upload/imageShowload.aspx?imgvalue=I_Pic&imgsmall=I_smallPic"
-        Dim page = site.GetPage(path)
-        Dim content As New MultipartFormDataContent()
-        For Each hidden In {"__VIEWSTATE", "__EVENTVALIDATION"}
-            Dim m = Regex.Match(page, "id=""" & hidden & """ value=""([^""]*)""")
-            If m.Success Then content.Add(New StringContent(m.Groups(1).Value), hidden)
-        Next
-        Dim png = Convert.FromBase64String("iVBORw0KGgoAAAANSUhEUgAAABQAAAAKCAIAAAA7N+mxAAAAFUlEQVR4nGP4z8BANiJf56jmEaMZADFExzl02osRAAAAAElFTkSuQmCC")
-        content.Add(New ByteArrayContent(png), "file1", "pic.png")
-        content.Add(New StringContent("ok"), "btnUpload")
-        Return Send(site, New HttpRequestMessage(HttpMethod.Post, Site.BaseUrl & path) With {.Content = content})
-    End Function
-
-    ''' <summary>Posts a form with the Referer a browser sends (some member pages refuse outside posts).</summary>
-    Private Shared Function PostFrom(ByVal site As Site, ByVal path As String, ByVal ParamArray fields As String()) As String
-        Dim pairs As New List(Of KeyValuePair(Of String, String))
-        For i = 0 To fields.Length - 1 Step 2
-            pairs.Add(New KeyValuePair(Of String, String)(fields(i), fields(i + 1)))
-        Next
-        Return Send(site, New HttpRequestMessage(HttpMethod.Post, Site.BaseUrl & path) With {.Content = New FormUrlEncodedContent(pairs)})
-    End Function
-
-    Private Shared Function Send(ByVal site As Site, ByVal request As HttpRequestMessage) As String
-        request.Headers.Referrer = New Uri(Site.BaseUrl & "/user/")
-        Using client As New HttpClient(New HttpClientHandler With {.CookieContainer = site.Cookies})
-            Return Encoding.UTF8.GetString(client.SendAsync(request).Result.Content.ReadAsByteArrayAsync().Result)
-        End Using
-    End Function
-
-    ''' <summary>Headers and decoded body of the newest mail the site sent to the address (.run/mail/new), or "".</summary>
-    Private Shared Function MailTo(ByVal address As String) As String
-        Dim dir = AppDomain.CurrentDomain.BaseDirectory
-        While dir IsNot Nothing AndAlso Not File.Exists(Path.Combine(dir, "build.sh"))
-            dir = Path.GetDirectoryName(dir.TrimEnd("/"c))
-        End While
-        Dim box = Path.Combine(dir, ".run", "mail", "new")
-        For i = 1 To 20
-            For Each f In New DirectoryInfo(box).GetFiles().OrderByDescending(Function(x) x.LastWriteTime)
-                Dim raw = File.ReadAllText(f.FullName)
-                Dim split = raw.IndexOf(vbLf & vbLf)
-                If split < 0 Then Continue For
-                Dim head = raw.Substring(0, split), body = raw.Substring(split + 2)
-                If Not Regex.IsMatch(head, "^To:.*" & Regex.Escape(address), RegexOptions.Multiline Or RegexOptions.IgnoreCase) Then Continue For
-                If head.Contains("base64") Then body = Encoding.UTF8.GetString(Convert.FromBase64String(Regex.Replace(body, "\s", "")))
-                Return head & vbLf & body
-            Next
-            Threading.Thread.Sleep(250)
-        Next
-        Return ""
     End Function
 End Class

@@ -2,6 +2,7 @@ Imports System.Net.Http
 Imports System.Text
 Imports System.Text.RegularExpressions
 Imports Xunit
+Imports b2b.Tests.Site
 
 ''' <summary>
 ''' Member mini-sites (SiteMB/page1 copied into Member/&lt;userid&gt;/), the jobs channel with its job seekers,
@@ -22,26 +23,13 @@ Public Class MiniSiteJobsTests
         Return id
     End Function
 
-    ''' <summary>The administrator finds the member in the member list and sets its level.</summary>
-    Private Shared Sub SetLevel(ByVal userid As String, ByVal habitus As Integer)
-        Dim admin = New Site().AsAdmin()
-        Dim list = admin.Post("/Admin/Member_manage.aspx?usertype=3", "keyword", userid)
-        Dim num = Regex.Match(list, "Member_manage_set\.aspx\?id=(\d+)").Groups(1).Value
-        Dim html = admin.Post("/Admin/Member_manage_set.aspx?action=up", "id", num, "M_Habitus", CStr(habitus))
-        If Not html.Contains("会员级别修改成功") Then Throw New InvalidOperationException("level failed: " & html)
-    End Sub
-
-    Private Shared Function Unique(ByVal prefix As String) As String
-        Return prefix & Guid.NewGuid().ToString("N").Substring(0, 8)
-    End Function
-
     Private Shared Function Mini(ByVal owner As String, ByVal page As String) As String
         Return "/Member/" & owner & "/" & page
     End Function
 
     ''' <summary>A product of the member (isprice 0 showroom, 1 shop; safe 1 = encrypted) published by its member form.</summary>
     Private Shared Function AddProduct(ByVal owner As String, ByVal name As String, ByVal isprice As Integer, ByVal safe As Integer) As String
-        Dim html = PostFrom(New Site().AsMember(owner), "/user/User_products_edit.aspx", "send", "isok", "ID", "0",
+        Dim html = New Site().AsMember(owner).PostFrom("/user/User_products_edit.aspx", "send", "isok", "ID", "0",
             "P_name", name, "P_pattern", "XB-1", "P_from", "深圳", "s1", "1", "s2", "1", "P_Keyword", "泵", "P_KeywordB", "",
             "P_KeywordC", "", "P_Explain", "说明" & name, "P_Pic", "", "P_smallPic", "", "P_MyClassID", "0", "P_M_Habitus", "6",
             "P_safe", CStr(safe), "P_mb_tj", "0", "P_price", "350", "P_danwei", "台", "P_type", "0", "Isprice", CStr(isprice))
@@ -52,7 +40,7 @@ Public Class MiniSiteJobsTests
 
     ''' <summary>A job ad of the member, posted through the member centre; returns its id.</summary>
     Private Shared Function AddJobAd(ByVal owner As String, ByVal job As String) As String
-        PostFrom(New Site().AsMember(owner), "/user/User_work_add.aspx", "send", "add", "job", job, "zpnum", "3", "city", "北京", "zptext", "要求" & job)
+        Call New Site().AsMember(owner).PostFrom("/user/User_work_add.aspx", "send", "add", "job", job, "zpnum", "3", "city", "北京", "zptext", "要求" & job)
         Return Regex.Match(New Site().GetPage("/jobs/jobs.aspx"), "job\.aspx\?uid=" & owner & "&amp;id=(\d+)").Groups(1).Value
     End Function
 
@@ -70,29 +58,6 @@ Public Class MiniSiteJobsTests
         site.Post("/jobs/person/register2.aspx", "gzjl", "五年经验", "language", "英语", "computer", "熟练")
         site.Post("/jobs/person/register3.aspx", "cname", name, "job", job, "gzdd", "北京", "phone", "010-1234")
         Return Regex.Match(New Site().GetPage("/jobs/persons.aspx"), "person\.aspx\?id=(\d+)"">" & name & "<").Groups(1).Value
-    End Function
-
-    ''' <summary>Posts a form from a page of the site (with the Referer a browser sends).</summary>
-    Private Shared Function PostFrom(ByVal site As Site, ByVal path As String, ByVal ParamArray fields As String()) As String
-        Dim pairs As New List(Of KeyValuePair(Of String, String))
-        For i = 0 To fields.Length - 1 Step 2
-            pairs.Add(New KeyValuePair(Of String, String)(fields(i), fields(i + 1)))
-        Next
-        Return Send(site, New HttpRequestMessage(HttpMethod.Post, Site.BaseUrl & path) With {.Content = New FormUrlEncodedContent(pairs)}, True)
-    End Function
-
-    ''' <summary>The redirect target of a GET (not followed).</summary>
-    Private Shared Function Location(ByVal site As Site, ByVal path As String) As String
-        Return Send(site, New HttpRequestMessage(HttpMethod.Get, Site.BaseUrl & path), False)
-    End Function
-
-    Private Shared Function Send(ByVal site As Site, ByVal request As HttpRequestMessage, ByVal follow As Boolean) As String
-        request.Headers.Referrer = request.RequestUri
-        Using client As New HttpClient(New HttpClientHandler With {.CookieContainer = site.Cookies, .AllowAutoRedirect = follow})
-            Dim response = client.SendAsync(request).Result
-            If Not follow Then Return If(response.Headers.Location Is Nothing, "", response.Headers.Location.ToString())
-            Return Encoding.UTF8.GetString(response.Content.ReadAsByteArrayAsync().Result)
-        End Using
     End Function
 
     ' ---------- member mini-site ----------
@@ -122,7 +87,7 @@ Public Class MiniSiteJobsTests
         Dim member = New Site().AsMember(owner)
         Dim sale = Unique("供应"), buy = Unique("求购")
         For Each t In {Tuple.Create("1", sale), Tuple.Create("2", buy)}
-            PostFrom(member, "/user/user_info_add.aspx", "send", "isok", "company", "Co", "I_Type", t.Item1, "I_title", t.Item2, "s1", "1", "s2", "1",
+            member.PostFrom("/user/user_info_add.aspx", "send", "isok", "company", "Co", "I_Type", t.Item1, "I_title", t.Item2, "s1", "1", "s2", "1",
                 "I_Keyword", "泵", "I_KeywordB", "", "I_KeywordC", "", "I_JzTime", "30", "I_specification", "DN50", "I_CountNumber", "100",
                 "I_packageexplain", "木箱", "I_Pic", "", "I_smallPic", "", "I_explain", "详情" & t.Item2)
             Dim id = Regex.Match(member.GetPage("/user/User_info_list.aspx"), "user_info_Edit.aspx\?Id=(\d+)&amp;page=[^""]*"">" & t.Item2).Groups(1).Value
@@ -142,7 +107,7 @@ Public Class MiniSiteJobsTests
     Public Sub VisitorReadsMiniSiteClassifiedAds()
         Dim owner = OwnerData.Value
         Dim title = Unique("分类")
-        PostFrom(New Site().AsMember(owner), "/user/User_classad_add.aspx", "send", "add", "dtitle", title, "dcolor", "", "dbgcolor1", "",
+        Call New Site().AsMember(owner).PostFrom("/user/User_classad_add.aspx", "send", "add", "dtitle", title, "dcolor", "", "dbgcolor1", "",
             "dcu", "1", "dlei", "1", "dispic", "0", "dpic", "", "dtext", "内容" & title, "dusername", "张三", "dtel", "123", "dcardid", "", "dstop", "30")
         Dim list = New Site().GetPage(Mini(owner, "ClassAd.aspx?userid=" & owner))
         Dim id = Regex.Match(list, "ClassAd_Detail\.aspx\?id=(\d+)'><font[^>]*>" & title).Groups(1).Value
@@ -155,9 +120,9 @@ Public Class MiniSiteJobsTests
         Dim owner = OwnerData.Value
         Dim member = New Site().AsMember(owner)
         Dim expo = Unique("展会"), honor = Unique("证书"), job = Unique("焊工")
-        PostFrom(member, "/user/User_expo_add.aspx", "Send", "ok", "Title", expo, "Content", "介绍" & expo, "address", "国际展览中心",
+        member.PostFrom("/user/User_expo_add.aspx", "Send", "ok", "Title", expo, "Content", "介绍" & expo, "address", "国际展览中心",
                  "Begintime", "2027-01-01", "endtime", "2027-01-03", "front", "主办方", "undertake", "承办方", "linkman", "李四")
-        PostFrom(member, "/user/user_honor_add.aspx", "send", "isok", "h_name", honor, "h_setup", "认证中心", "h_starttime", "2020-01-01", "h_endtime", "2030-01-01", "h_Pic", "")
+        member.PostFrom("/user/user_honor_add.aspx", "send", "isok", "h_name", honor, "h_setup", "认证中心", "h_starttime", "2020-01-01", "h_endtime", "2030-01-01", "h_Pic", "")
         Dim jobId = AddJobAd(owner, job)
         Dim expos = New Site().GetPage(Mini(owner, "Expo.aspx?userid=" & owner))
         Dim expoId = Regex.Match(expos, "Expo_Detail\.aspx\?id=(\d+)"">" & expo).Groups(1).Value
@@ -197,14 +162,14 @@ Public Class MiniSiteJobsTests
         Dim owner = OwnerData.Value
         Dim member = New Site().AsMember(owner)
         Dim title = Unique("动态")
-        PostFrom(member, "/user/User_news_add.aspx", "Send", "ok", "Title", title, "Content", "正文" & title, "Author", "王五", "Source", "本公司",
+        member.PostFrom("/user/User_news_add.aspx", "Send", "ok", "Title", title, "Content", "正文" & title, "Author", "王五", "Source", "本公司",
                  "BigClassID", "0", "SmlClassid", "0")
         Dim news = New Site().GetPage(Mini(owner, "News.aspx?userid=" & owner))
         Dim newsId = Regex.Match(news, "News_Detail\.aspx\?id=(\d+)"">" & title).Groups(1).Value
         Assert.Contains("正文" & title, New Site().GetPage(Mini(owner, "News_Detail.aspx?id=" & newsId)))
 
         Dim secret = Unique("加密")
-        PostFrom(member, "/user/User_products_Password.aspx", "send", "isok", "M_safepwd", "sesame")
+        member.PostFrom("/user/User_products_Password.aspx", "send", "isok", "M_safepwd", "sesame")
         AddProduct(owner, secret, 0, 1)
         Dim visitor = New Site()
         Assert.Contains("safe_pwd", visitor.GetPage(Mini(owner, "New_Products.aspx?userid=" & owner)))
@@ -233,7 +198,7 @@ Public Class MiniSiteJobsTests
         Dim owner = OwnerData.Value
         Dim visitor = New Site()
         Assert.Contains("密码错误", visitor.Post(Mini(owner, "New_ProductsPwd.aspx?userid=" & owner), "Strsend", "isok", "safe_pwd", "wrong"))
-        Assert.Contains("New_ProductsPwd.aspx?userid=" & owner, Location(visitor, Mini(owner, "New_Products.aspx?userid=" & owner)))
+        Assert.Contains("New_ProductsPwd.aspx?userid=" & owner, visitor.Location(Mini(owner, "New_Products.aspx?userid=" & owner)))
     End Sub
 
     <Fact>
@@ -351,7 +316,7 @@ Public Class MiniSiteJobsTests
 
     ''' <summary>Signs in through SMS/login.aspx as a browser does (the form posted from the login page).</summary>
     Private Shared Function SmsLogin(ByVal site As Site, ByVal userid As String, ByVal password As String) As String
-        Return PostFrom(site, "/SMS/login.aspx", "send", "login", "B_code", "false", "Userid", userid, "UserPWD", password, "url", "")
+        Return site.PostFrom("/SMS/login.aspx", "send", "login", "B_code", "false", "Userid", userid, "UserPWD", password, "url", "")
     End Function
 
     ''' <summary>Two members who have become friends through a request and its acceptance.</summary>
@@ -455,7 +420,7 @@ Public Class MiniSiteJobsTests
             Assert.Contains("/Include/error.aspx?err=", outside.Headers.Location.OriginalString)
         End Using
         Assert.Contains("<li>禁止从外部提交数据！</li>", New Site().GetPage("/Include/error.aspx?err=禁止从外部提交数据！|"))
-        Assert.Contains("/sms/login.aspx", Location(New Site(), "/SMS/list.aspx"))
+        Assert.Contains("/sms/login.aspx", New Site().Location("/SMS/list.aspx"))
         Dim site = New Site().AsMember(id)
         Assert.Contains("自己不能添加自己", site.GetPage("/SMS/addfriend.aspx?id=" & id))
         Assert.Contains("旧密码验证错误", site.Post("/SMS/chgsave.aspx", "oldpwd", "wrong", "pwd", "x", "M_name", "x"))

@@ -1,8 +1,6 @@
-Imports System.IO
-Imports System.Net.Http
-Imports System.Text
 Imports System.Text.RegularExpressions
 Imports Xunit
+Imports b2b.Tests.Site
 
 ''' <summary>
 ''' The public site as a visitor uses it: portal and channel homes, trade leads, companies, showroom and shop,
@@ -26,7 +24,7 @@ Public Class PublicSiteTests
     Private Shared ReadOnly ShopData As New Lazy(Of Tuple(Of Integer, String))(Function() MakeProduct(SellerData.Value, 1))
 
     Private Shared Function MakeSeller() As Seller
-        Dim s As New Seller With {.Tag = Guid.NewGuid().ToString("N").Substring(0, 8)}
+        Dim s As New Seller With {.Tag = Unique()}
         s.UserId = "ps" & s.Tag
         s.Email = s.UserId & "@example.com"
         s.Company = "泵业公司" & s.Tag
@@ -77,28 +75,6 @@ Public Class PublicSiteTests
     End Function
 
     ' ---------- mail through the SMTP stand-in ----------
-
-    ''' <summary>Decoded newest message (headers + body) the site sent to the address, or Nothing.</summary>
-    Private Shared Function MailTo(ByVal address As String) As String
-        Dim dir = AppDomain.CurrentDomain.BaseDirectory
-        While dir IsNot Nothing AndAlso Not File.Exists(Path.Combine(dir, "build.sh"))
-            dir = Path.GetDirectoryName(dir.TrimEnd("/"c))
-        End While
-        Dim box = Path.Combine(dir, ".run", "mail", "new")
-        For i As Integer = 1 To 20
-            For Each f In New DirectoryInfo(box).GetFiles().OrderByDescending(Function(x) x.LastWriteTime)
-                Dim raw = File.ReadAllText(f.FullName)
-                Dim split = raw.IndexOf(vbLf & vbLf)
-                Dim head = raw.Substring(0, split)
-                If Not Regex.IsMatch(head, "^(To|Cc):.*" & Regex.Escape(address), RegexOptions.Multiline Or RegexOptions.IgnoreCase) Then Continue For
-                Dim body = raw.Substring(split + 2)
-                If head.Contains("base64") Then body = Encoding.UTF8.GetString(Convert.FromBase64String(Regex.Replace(body, "\s", "")))
-                Return head & vbLf & body
-            Next
-            Threading.Thread.Sleep(250)
-        Next
-        Return Nothing
-    End Function
 
     ' ---------- 0. portal and channel homes ----------
 
@@ -248,7 +224,7 @@ Public Class PublicSiteTests
 
     <Fact>
     Public Sub VisitorTellsAFriend()
-        Dim friendMail = "friend" & Guid.NewGuid().ToString("N").Substring(0, 8) & "@example.com"
+        Dim friendMail = Unique("friend") & "@example.com"
         Assert.Contains("name=""mailto1""", New Site().GetPage("/Shopping/sendform.aspx?url=http://x/"))
         Assert.Contains("邮件已发送", New Site().Post("/Shopping/sendform_msg.aspx", "fromname", "赵六", "Frommail", "buyer2@example.com",
             "mailto1", friendMail, "mailto2", "", "title", "推荐商品", "mailContent", "看看", "strurl", "http://x/"))
@@ -259,7 +235,7 @@ Public Class PublicSiteTests
 
     <Fact>
     Public Sub VisitorBrowsesSearchesAndReadsClassifiedAds()
-        Dim tag = Guid.NewGuid().ToString("N").Substring(0, 8)
+        Dim tag = Unique()
         Dim title = "出售二手水泵" & tag
         Dim type = Regex.Match(New Site().GetPage("/classad/index.aspx"), "type\.aspx\?name=([^""]+)""").Groups(1).Value
         Call New Site().AsAdmin().Post("/Admin/Classad_add.aspx", "action", "add", "dtitle", title, "dlei", Uri.UnescapeDataString(type.Replace("+", " ")),
@@ -279,7 +255,7 @@ Public Class PublicSiteTests
 
     <Fact>
     Public Sub VisitorReadsAndSearchesArticleChannel()
-        Dim tag = Guid.NewGuid().ToString("N").Substring(0, 8)
+        Dim tag = Unique()
         Dim admin = New Site().AsAdmin()
         Dim form = admin.GetPage("/Admin/Article_add.aspx?channelid=1")
         Dim big = Regex.Match(form, "name=""BigClassID""[\s\S]*?value=""(\d+)""").Groups(1).Value
@@ -298,7 +274,7 @@ Public Class PublicSiteTests
 
     <Fact>
     Public Sub MemberOnlyArticleIsHiddenFromVisitors()
-        Dim tag = Guid.NewGuid().ToString("N").Substring(0, 8)
+        Dim tag = Unique()
         Dim admin = New Site().AsAdmin()
         Dim big = Regex.Match(admin.GetPage("/Admin/Article_add.aspx?channelid=1"), "name=""BigClassID""[\s\S]*?value=""(\d+)""").Groups(1).Value
         admin.Post("/Admin/Article_add.aspx?channelid=1", "Send", "ok", "BigClassID", big, "SmlClassid", "0", "Title", "会员文章" & tag,
@@ -323,7 +299,7 @@ Public Class PublicSiteTests
     <Fact>
     Public Sub GuestbookPostWaitsForApprovalAndRepeatIsRefused()
         Dim s = SellerData.Value
-        Dim subject = "咨询" & Guid.NewGuid().ToString("N").Substring(0, 8)
+        Dim subject = Unique("咨询")
         Dim site = New Site().AsMember(s.UserId)
         Assert.Contains("name=""subject""", site.GetPage("/feedback.aspx"))
         Dim html = site.Post("/feedback.aspx?action=send", "name", "王五", "email", s.Email, "tel", "1", "subject", subject, "content", "请问")
@@ -362,14 +338,12 @@ Public Class PublicSiteTests
 
     <Fact>
     Public Sub FriendLinkApplicationIsShownOnceApproved()
-        Dim name = "友站" & Guid.NewGuid().ToString("N").Substring(0, 8)
+        Dim name = Unique("友站")
         Dim html = New Site().Post("/AD/addlinks.aspx?action=add", "L_name", name, "L_url", "http://friend.example/", "L_tw", "0", "L_type", "0", "L_pic", "")
         Assert.Contains("申请成功", html)
         Assert.DoesNotContain(name, New Site().GetPage("/AD/links.aspx"))
         Dim admin = New Site().AsAdmin()
-        Dim list = admin.GetPage("/Admin/Links_manger.aspx?passed=0")
-        Dim row = list.Substring(Math.Max(0, list.IndexOf(name)))
-        Dim id = Regex.Match(row.Substring(0, Math.Max(0, row.IndexOf("</tr>"))), "id=(\d+)").Groups(1).Value
+        Dim id = Regex.Match(RowOf(admin.GetPage("/Admin/Links_manger.aspx?passed=0"), name), "id=(\d+)").Groups(1).Value
         admin.Post("/Admin/Links_set.aspx?action=Link_edit&id=" & id, "id", id, "l_name", name, "L_url", "http://friend.example/",
                    "L_order", "0", "L_unit", "1", "L_type", "0", "L_tw", "0", "L_pic", "")
         Assert.Contains(name, New Site().GetPage("/AD/links.aspx"))
@@ -377,7 +351,7 @@ Public Class PublicSiteTests
 
     <Fact>
     Public Sub VisitorVotesOnceAndSeesResults()
-        Dim title = "调查" & Guid.NewGuid().ToString("N").Substring(0, 8)
+        Dim title = Unique("调查")
         Call New Site().AsAdmin().Post("/Admin/Admin_votestep1.aspx?action=save", "title", title, "style", "radio", "kg", "0",
                                   "xg", "商机,产品", "color", "red,blue")
         Dim widget = New Site().GetPage("/vote/votedy.aspx")
@@ -441,19 +415,9 @@ Public Class PublicSiteTests
         Dim s = SellerData.Value
         Dim site = New Site().AsMember(s.UserId)
         Dim url = "/Include/load.aspx?filelx=jpg&filePath=/upload/info&FormName=info&EditName=I_Pic"
-        Dim page = site.GetPage(url)
-        Dim http = New HttpClient(New HttpClientHandler With {.CookieContainer = site.Cookies})
-        Dim Send = Function(fileName As String) As String
-                       Dim form As New MultipartFormDataContent()
-                       For Each hidden In {"__VIEWSTATE", "__EVENTVALIDATION"}
-                           form.Add(New StringContent(Regex.Match(page, "id=""" & hidden & """ value=""([^""]*)""").Groups(1).Value), hidden)
-                       Next
-                       For Each pair In {"filelx=jpg", "filePath=/upload/info", "FormName=info", "EditName=I_Pic", "imgname=", "Submit=上传"}
-                           form.Add(New StringContent(pair.Substring(pair.IndexOf("=") + 1)), pair.Substring(0, pair.IndexOf("=")))
-                       Next
-                       form.Add(New ByteArrayContent(Convert.FromBase64String("R0lGODlhAQABAIAAAP///wAAACH5BAEAAAAALAAAAAABAAEAAAICRAEAOw==")), "file1", fileName)
-                       Return Encoding.UTF8.GetString(http.PostAsync(Site.BaseUrl & url, form).Result.Content.ReadAsByteArrayAsync().Result)
-                   End Function
+        Dim gif = Convert.FromBase64String("R0lGODlhAQABAIAAAP///wAAACH5BAEAAAAALAAAAAABAAEAAAICRAEAOw==")
+        Dim Send = Function(fileName As String) site.PostBack(url, "Submit", {"filelx", "jpg", "filePath", "/upload/info", "FormName", "info",
+                                                                "EditName", "I_Pic", "imgname", ""}, "file1", fileName, gif)
         Dim html = Send("dot.gif")
         Assert.Contains("上传成功", html)
         Dim saved = Regex.Match(html, "I_Pic\.value='([^']+)'").Groups(1).Value

@@ -1,6 +1,7 @@
 Imports System.Net
 Imports System.Text.RegularExpressions
 Imports Xunit
+Imports b2b.Tests.Site
 
 ''' <summary>Admin/SQLPlus.aspx: the super admin's SQL console (SqlClient, through the TDS stand-in stubs/tds).</summary>
 Public Class SqlPlusTests
@@ -9,10 +10,6 @@ Public Class SqlPlusTests
         Dim html = site.GetPage("/Admin/SQLPlus.aspx")
         Return site.Post("/Admin/SQLPlus.aspx", "__VIEWSTATE", Hidden(html, "__VIEWSTATE"),
                          "__EVENTVALIDATION", Hidden(html, "__EVENTVALIDATION"), "TextArea1", sql, "btnSubmit", "执行")
-    End Function
-
-    Private Shared Function Hidden(ByVal html As String, ByVal name As String) As String
-        Return WebUtility.HtmlDecode(Regex.Match(html, "id=""" & name & """ value=""([^""]*)""").Groups(1).Value)
     End Function
 
     Private Shared Function Grid(ByVal html As String) As String
@@ -33,7 +30,7 @@ Public Class SqlPlusTests
     <Fact>
     Public Sub UpdateChangesData()
         Dim site = New Site().AsAdmin()
-        Dim user = "sqlplus" & Guid.NewGuid().ToString("N").Substring(0, 8)
+        Dim user = Unique("sqlplus")
         Run(site, "insert into Asean_Notepad (Userid, title) values ('" & user & "', 'before')")
         Run(site, "update Asean_Notepad set title = 'after' where Userid = '" & user & "'")
         Dim rows = Grid(Run(site, "select title from Asean_Notepad where Userid = '" & user & "'"))
