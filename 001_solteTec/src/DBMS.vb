@@ -7,25 +7,15 @@
 ''' </summary>
 Public Module DBMS
     Private Const ItemKey As String = "solteTec.DBMS.Connection"
-    Private Const DefaultConnectionString As String = "Data Source=App_Data/b2b.db"
 
     <System.ThreadStatic> Private _threadConnection As ADODB.Connection
-
-    ''' <summary>web.config connectionStrings("DBMS"), else Data Source=App_Data/b2b.db.</summary>
-    Public ReadOnly Property ConnectionString As String
-        Get
-            Dim cs As System.Configuration.ConnectionStringSettings = System.Configuration.ConfigurationManager.ConnectionStrings("DBMS")
-            If cs Is Nothing OrElse String.IsNullOrEmpty(cs.ConnectionString) Then Return DefaultConnectionString
-            Return cs.ConnectionString
-        End Get
-    End Property
 
     Private Function OpenConnection() As ADODB.Connection
         Dim ctx As System.Web.HttpContext = System.Web.HttpContext.Current
         Dim c As ADODB.Connection = If(ctx IsNot Nothing, TryCast(ctx.Items(ItemKey), ADODB.Connection), _threadConnection)
         If c IsNot Nothing AndAlso c.State = ADODB.ObjectStateEnum.adStateOpen Then Return c
         c = New ADODB.Connection()
-        c.Open(ConnectionString)
+        c.Open(System.Configuration.ConfigurationManager.ConnectionStrings("DBMS").ConnectionString)
         If ctx IsNot Nothing Then
             ctx.Items(ItemKey) = c
         Else
