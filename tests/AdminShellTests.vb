@@ -129,11 +129,25 @@ Public Class AdminShellTests
         Dim newTitle = Unique("安装测试")
         SetField(fields, "SiteTitle", newTitle)
         Try
-            Assert.Contains("系统安装完成", site.Post("/Install.aspx", fields.ToArray()))
+            Dim done = site.Post("/Install.aspx", fields.ToArray())
+            Assert.Contains("系统安装完成", done)
+            Assert.Contains("location='Install.aspx?Action=Stepdel'", done)
             Assert.Contains("value='" & newTitle & "'", site.GetPage("/Install.aspx"))
         Finally
             SetField(fields, "SiteTitle", title)
             site.Post("/Install.aspx", fields.ToArray())
+        End Try
+
+        ' The last step deletes the installer itself (and the not-installed flag); both are put back afterwards
+        Dim webRoot = IO.Path.GetFullPath(IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "002_solteTec", "site"))
+        Dim kept = {"Install.aspx", "NotInsalled.txt"}.ToDictionary(Function(f) f, Function(f) IO.File.ReadAllBytes(IO.Path.Combine(webRoot, f)))
+        Try
+            Assert.Contains("删除此安装文件（Install.aspx）成功", site.GetPage("/Install.aspx?Action=Stepdel"))
+            Assert.False(IO.File.Exists(IO.Path.Combine(webRoot, "Install.aspx")))
+        Finally
+            For Each f In kept
+                IO.File.WriteAllBytes(IO.Path.Combine(webRoot, f.Key), f.Value)
+            Next
         End Try
     End Sub
 

@@ -153,6 +153,13 @@ Public Class ContentAdminTests
             Dim html = site.GetPage("/Admin/Article_uploadfile.aspx?channelid=" & id)
             Assert.Contains("photo.jpg", html)
             Assert.Contains("JPG 图像", html)
+            ' The channel's top pictures link the file in the folder the upload manager lists
+            site.Post("/Admin/Article_bigclassadd.aspx?channelid=" & id, "send", "ok", "ClassName", "c", "nav", "1", "Content", "")
+            Dim bigId = Find(site.GetPage("/Admin/Article_add.aspx?channelid=" & id), "name=""BigClassID""[^>]*><option value=""(\d+)""")
+            site.Post("/Admin/Article_add.aspx?channelid=" & id, "Send", "ok", "BigClassID", bigId, "SmlClassid", "0", "Title", "图" & dir,
+                      "Content", "text", "Rate", "0", "Passed", "1", "hits", "0", "Isphoto", "1", "Photo", "photo.jpg")
+            Dim pic = Find(site.GetPage("/" & dir & "/Top_Pic.aspx"), "<img src=""([^""]+)""")
+            Assert.Equal("x", site.GetPage("/" & dir & "/" & pic))
             Assert.Contains("共有 1 个文件删除成功", site.GetPage("/Admin/Article_uploadfile.aspx?channelid=" & id & "&action=del&FileName=photo.jpg"))
             Assert.False(File.Exists(Path.Combine(folder, "photo.jpg")))
         Finally

@@ -99,7 +99,30 @@ Public Class MemberCentre2Tests
         Dim name = Unique("Seeker")
         NewJobSeeker(seeker, name)
         Dim pid = Regex.Match(site.GetPage("/user/User_work_search.aspx?key=" & name), "user_person_view.aspx\?id=(\d+)").Groups(1).Value
-        Assert.Contains("请先发布招聘信息", site.PostFrom("/user/user_person_sendmail.aspx?id=" & pid, "title", "t", "mailtext", "m"))
+        Dim html = site.PostFrom("/user/user_person_sendmail.aspx?id=" & pid, "title", "t", "mailtext", "m")
+        Assert.Contains("请先发布招聘信息", html)
+        Assert.DoesNotContain("信息发送成功", html)
+    End Sub
+
+    <Fact>
+    Public Sub DeletedJobSeekersLeaveTheTalentFavourites()
+        Dim site = NewMember()
+        Dim seeker = New Site()
+        Dim name = Unique("Seeker")
+        NewJobSeeker(seeker, name)
+        Dim other = Unique("Seeker")
+        Dim otherUname = NewJobSeeker(New Site(), other)
+        Dim ids As New List(Of String)
+        For Each n In {name, other}
+            ids.Add(Regex.Match(site.GetPage("/user/User_work_search.aspx?key=" & n), "user_person_view.aspx\?id=(\d+)").Groups(1).Value)
+            site.GetPage("/user/user_person_AddFav.aspx?id=" & ids.Last())
+        Next
+        Assert.Contains("?id=" & ids(0) & """", site.GetPage("/user/User_work_favorite.aspx"))
+        Assert.Contains("用户注销成功", seeker.GetPage("/Jobs/person/modify.aspx?del=true"))
+        Call New Site().AsAdmin().GetPage("/Admin/Job_person_list.aspx?del=" & otherUname)
+        Dim favourites = site.GetPage("/user/User_work_favorite.aspx")
+        Assert.DoesNotContain("?id=" & ids(0) & """", favourites)
+        Assert.DoesNotContain("?id=" & ids(1) & """", favourites)
     End Sub
 
     <Fact>

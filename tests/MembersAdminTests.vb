@@ -71,6 +71,13 @@ Public Class MembersAdminTests
     End Sub
 
     <Fact>
+    Public Sub NewestMemberCountLinksTheMemberEditPage()
+        Dim uid = MemberCentreTests.RegisterMember(New Site())
+        Dim link = Find(New Site().GetPage("/Include/I_count.aspx"), "<a href=([^ >]+)>" & uid & "</a>")
+        Assert.Contains("value=""" & uid & """", New Site().AsAdmin().GetPage(link))
+    End Sub
+
+    <Fact>
     Public Sub PointsForUnknownMemberAreRefused()
         Dim html = New Site().AsAdmin().Post("/Admin/Member_jifeng.aspx", "strsend", "isok", "D_userid", Unique("nobody"), "D_num", "5")
         Assert.Contains("您输入的用户登录名或不正确", html)
@@ -229,6 +236,21 @@ Public Class MembersAdminTests
     End Sub
 
     <Fact>
+    Public Sub BulkApprovalApprovesEveryTickedLead()
+        Dim admin = New Site().AsAdmin()
+        Dim uid = MemberCentreTests.RegisterMember(New Site())
+        Dim ids As New List(Of String)
+        For Each title In {"供应" & uid, "供应二" & uid}
+            PostLead(admin, uid, title)
+            ids.Add(Regex.Match(LeadRow(admin, title), "name=""id"" value=""(\d+)""").Groups(1).Value)
+            admin.GetPage("/Admin/Info_manage_update.aspx?action=cshenghe&id=" & ids.Last())
+        Next
+        admin.Post("/Admin/Info_MakeHtml.aspx?send=shenheall", "id", ids(0), "id", ids(1), "page", "1", "keyword", "", "I_type", "", "M_user", "")
+        Assert.Contains("<td>已审核</td>", LeadRow(admin, "供应" & uid))
+        Assert.Contains("<td>已审核</td>", LeadRow(admin, "供应二" & uid))
+    End Sub
+
+    <Fact>
     Public Sub LeadForMemberWithoutCompanyIsRefused()
         Dim admin = New Site().AsAdmin()
         Dim uid = Unique("nobody")
@@ -298,6 +320,34 @@ Public Class MembersAdminTests
         Assert.Contains("<td>88</td>", FindPage(admin, "/Admin/Shopping_manage_passed.aspx", "改" & name))
         admin.GetPage("/Admin/Shopping_manage_passed.aspx?id=" & id & "," & hot)
         Assert.Null(FindPage(admin, "/Admin/Shopping_manage_passed.aspx", "改" & name))
+    End Sub
+
+    <Fact>
+    Public Sub ShopRecommendationChargesRecommendPointsAndItsCancelRemovesTheShopPage()
+        Dim admin = New Site().AsAdmin()
+        Dim member = New Site()
+        Dim uid = MemberCentreTests.RegisterMember(member)
+        Dim id = MemberProduct(member, uid, "荐" & uid, 1)
+        SetProduct(admin, "/Admin/shopping_manage_set.aspx", id, uid, "1", "1")
+        admin.Post("/Admin/Member_jifeng.aspx", "strsend", "isok", "D_userid", uid, "D_num", "30")
+        Dim points = CInt(PointsRow(admin, uid).Groups(2).Value)
+        admin.Post("/Admin/Admin_adv_config.aspx?action=edit", "products_tj", "10", "products_hot", "20")
+        Try
+            admin.GetPage("/Admin/shopping_manage_tuijian.aspx?action=ok&id=" & id)
+        Finally
+            admin.Post("/Admin/Admin_adv_config.aspx?action=edit", "products_tj", "0", "products_hot", "0")
+        End Try
+        Assert.Equal(CStr(points - 10), PointsRow(admin, uid).Groups(2).Value)
+
+        Dim page = IO.Path.GetFullPath(IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "002_solteTec", "site", "Shopping", "detail_" & id & ".html"))
+        admin.GetPage("/Admin/Admin_MakeHtml.aspx?action=1&channel=Shopping&id=" & id)
+        For i = 1 To 60
+            If IO.File.Exists(page) Then Exit For
+            Threading.Thread.Sleep(500)
+        Next
+        Assert.True(IO.File.Exists(page), "not made: " & page)
+        admin.GetPage("/Admin/shopping_manage_tuijian.aspx?action=del&id=" & id)
+        Assert.False(IO.File.Exists(page))
     End Sub
 
     <Fact>

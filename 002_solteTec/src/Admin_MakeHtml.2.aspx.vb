@@ -91,7 +91,7 @@ Public Class Admin_Info_MakeHtml
         id = Request.Form("id")        '获得本次提交的表单信息
         Response.Write(Server.HtmlEncode(id))
         idch = Split(id, ",")
-        For n = 1 To UBound(idch)
+        For n = 0 To UBound(idch)
             DBMS.Execute("update Asean_info set I_unit=1 where id=" & CLng(idch(n)), ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockReadOnly)
         Next
         Response.Redirect("info_manage.aspx?keyword=" & keyword & "&page=" & page & "&M_user=" & M_user & "&I_type=" & I_type & "")        '把上次留下的表单信息带到下页，继续显示列表，使用户操作更加快捷

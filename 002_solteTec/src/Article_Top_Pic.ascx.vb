@@ -12,7 +12,7 @@ Public Class Article_Top_pic
         SQL &= "order by inputtime desc"
         rs = DBMS.Execute(SQL, ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockReadOnly)
         Do While Not rs.eof
-            funadpic = funadpic & "uploadfiles/" & rs("Photo").Value & "|"  '取相对路径
+            funadpic = funadpic & "UploadFiles/" & rs("Photo").Value & "|"  '取相对路径
             funadurl = funadurl & AppFun.GetDetailUrl(rs("id").Value, Nothing, Nothing, True) & "|"
             funadtext = funadtext & rs("Title").Value & "|"
             rs.movenext

@@ -204,7 +204,7 @@ End Sub
         SaveConfig()
         Response.Write("系统安装完成！现在你可以<a href='Index.aspx'>使用系统</a>了。<br>")
         Response.Write("更多设置请登录到后台执行 <a href='" & AppConst.ManagePath & "/Admin_index.aspx?url=Admin_site_config.aspx'>网站信息配置</a><br>")
-        Response.Write("为了<font color='red'>系统安全</font>，请点击下面的按钮删除此安装文件（Install.aspx）<br><br><div align='center'><input name='delfile' type='button' id='delfile' value=' 删除此安装文件 ' onclick=""location='install.aspx?Action=Stepdel'""></div><br>")
+        Response.Write("为了<font color='red'>系统安全</font>，请点击下面的按钮删除此安装文件（Install.aspx）<br><br><div align='center'><input name='delfile' type='button' id='delfile' value=' 删除此安装文件 ' onclick=""location='Install.aspx?Action=Stepdel'""></div><br>")
 	End Sub
 	
 	Sub DelTagFile()
@@ -219,8 +219,8 @@ End Sub
         If System.IO.File.Exists(Server.MapPath("NotInsalled.txt")) Then
             System.IO.File.Delete(Server.MapPath("NotInsalled.txt"))
         End If
-        If System.IO.File.Exists(Server.MapPath("install.aspx")) Then
-            System.IO.File.Delete(Server.MapPath("install.aspx"))
+        If System.IO.File.Exists(Server.MapPath("Install.aspx")) Then
+            System.IO.File.Delete(Server.MapPath("Install.aspx"))
         End If
         If Err.Number <> 0 Then
             ErrMsg = ErrMsg & "<br><li>删除此安装文件（Install.aspx）失败，错误原因：" & Err.Description & "<br>请手动删除此文件。"

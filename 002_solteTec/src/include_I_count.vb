@@ -60,7 +60,7 @@ Public Class Include_I_count
         If RS.EOF Then
             SQL = "无最新会员"
         Else
-            SQL = "<a href=A_list_member_edit.aspx?id=" & RS("id").Value & ">" & RS("M_userid").Value & "</a>"
+            SQL = "<a href=/" & AppConst.ManagePath & "/Member_manage_edit.aspx?id=" & RS("id").Value & ">" & RS("M_userid").Value & "</a>"
         End If
         RS.close
         RS = Nothing
@@ -72,7 +72,7 @@ Public Class Include_I_count
         SQL = ""
         RS = DBMS.Execute("select M_userid,id from Asean_Member where M_Habitus=0 order by id desc", CursorTypeEnum.adOpenKeyset, LockTypeEnum.adLockReadOnly)
         If RS.recordcount <> 0 Then
-            SQL = "<a href=A_list_member_edit.aspx?id=" & RS("id").Value & ">" & RS("M_userid").Value & "</a>&nbsp;|&nbsp;"
+            SQL = "<a href=/" & AppConst.ManagePath & "/Member_manage_edit.aspx?id=" & RS("id").Value & ">" & RS("M_userid").Value & "</a>&nbsp;|&nbsp;"
         End If
         RS.close
         RS = Nothing

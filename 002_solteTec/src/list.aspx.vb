@@ -15,10 +15,10 @@ Public Class Admin_Job_person_list
         ' The account goes with its mailbox messages and favourite rows. Quotes are doubled so the
         ' name stays one SQL literal.
         if request("del")<>"" then
+            dbms.execute("delete  from cfavorite where fuid in (select id from person where uname='"& Replace(request("del"), "'", "''") &"')",1,1)
             dbms.execute("delete  from person where uname='"& Replace(request("del"), "'", "''") &"'",1,1)
             dbms.execute("delete  from pmailbox where reid='"& Replace(request("del"), "'", "''") &"'",1,1)
             dbms.execute("delete  from pfavorite where uname='"& Replace(request("del"), "'", "''") &"'",1,1)
-            dbms.execute("delete  from cfavorite where fuid='"& Replace(request("del"), "'", "''") &"'",1,1)
         end if
         ' An empty key matches every non-null name. Newest accounts come first.
         rs = DBMS.execute("select * from person where uname like '%" & Replace(key, "'", "''") & "%' or iname like '%" & Replace(key, "'", "''") & "%' order by id desc",1,1)

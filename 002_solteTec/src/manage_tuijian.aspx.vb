@@ -27,7 +27,7 @@ Public Class Admin_shopping_manage_tuijian
 
                 Dim RsProductscOBj As Object = DBMS.Execute("select * from Asean_Productscn where id=" & CLng(P_id), ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockPessimistic)
                 Dim RsJifengsetObj As Object = DBMS.Execute("select * from Asean_jifengset", ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockPessimistic)
-                varjifen = RsJifengsetObj("products_hot").Value
+                varjifen = RsJifengsetObj("products_tj").Value
                 Dim P_dqtime As Object = RsProductscOBj("p_dqtime").Value
                 Select Case P_dqtime
                     Case 1
@@ -72,7 +72,7 @@ Public Class Admin_shopping_manage_tuijian
         RsObj.update()
         RsObj.close()
         RsObj = Nothing
-        MakeHtml.DeleteHtmlPage("Products", "detail", P_id, Nothing)
+        MakeHtml.DeleteHtmlPage("Shopping", "detail", P_id, Nothing)
     End Sub
     Protected Sub Page_Loaded()
         rs.close

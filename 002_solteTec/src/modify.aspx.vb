@@ -6,10 +6,10 @@ Public Class jobs_person_modify
         Response.Buffer = True
         Dim uname As String = Replace(PersonId, "'", "''")
         If Request("del") = "true" Then '注销
+            DBMS.ExecNonQuery("delete from cfavorite where fuid in (select id from person where uname='" & uname & "')", CursorTypeEnum.adOpenKeyset, LockTypeEnum.adLockReadOnly)
             DBMS.ExecNonQuery("delete from person where uname='" & uname & "'", CursorTypeEnum.adOpenKeyset, LockTypeEnum.adLockReadOnly)
             DBMS.ExecNonQuery("delete from pmailbox where reid='" & uname & "'", CursorTypeEnum.adOpenKeyset, LockTypeEnum.adLockReadOnly)
             DBMS.ExecNonQuery("delete from pfavorite where uname='" & uname & "'", CursorTypeEnum.adOpenKeyset, LockTypeEnum.adLockReadOnly)
-            DBMS.ExecNonQuery("delete from cfavorite where fuid='" & uname & "'", CursorTypeEnum.adOpenKeyset, LockTypeEnum.adLockReadOnly)
             Response.Write("<SCRIPT language=JavaScript>alert('用户注销成功！');")
             Response.Write("this.location.href='../';</SCRIPT>")
         End If

@@ -14,6 +14,7 @@ Public Class user_user_person_sendmail
                 & "alert(""请先发布招聘信息！"");" & vbcrlf _
                 & "location='User_work_add.aspx'" & vbcrlf _
                 & "</script>")
+            Response.End()
         End if
         CS.close
         CS=Nothing
