@@ -290,6 +290,25 @@ Public Class MiniSiteJobsTests
     End Sub
 
     <Fact>
+    Public Sub JobSeekerSendsAnApplicationLetterToTheEmployer()
+        Dim owner = OwnerData.Value
+        Dim jobId = AddJobAd(owner, Unique("铣工"))
+        Dim seeker = New Site()
+        Dim uname = SignUpSeeker(seeker)
+        Dim name = Unique("应聘者")
+        FileResume(seeker, name, "铣工")
+        Assert.Contains("person/sendmail.aspx?id=" & jobId, seeker.GetPage("/jobs/job.aspx?uid=" & owner & "&id=" & jobId))
+        Dim title = Unique("应聘")
+        Assert.Contains("求职信发送成功", seeker.Post("/jobs/person/sendmail.aspx?id=" & jobId, "title", title, "mailtext", "五年经验" & title))
+        Dim employer = New Site().AsMember(owner)
+        Dim row = RowOf(employer.GetPage("/user/User_work_person.aspx"), title)
+        Assert.Contains(name, row)
+        Dim mail = employer.GetPage("/user/User_work_mail.aspx?id=" & Find(row, "User_work_mail\.aspx\?id=(\d+)"))
+        Assert.Contains("五年经验" & title, mail)
+        Assert.Contains("（" & uname & "）", mail)
+    End Sub
+
+    <Fact>
     Public Sub MemberAddsJobSeekerToTalentFavourites()
         Dim seeker = New Site()
         SignUpSeeker(seeker)

@@ -20,6 +20,11 @@
 <tr><td>浏览</td><td><%= rs("click").Value %> 次，发布于 <%= rs("idate").Value %></td></tr>
 </table>
 <p><a href="person/addfavorite.aspx?id=<%= rs("id").Value %>">加入我的职位库</a></p>
+<form method="post" action="person/sendmail.aspx?id=<%= rs("id").Value %>">
+<p>标题 <input name="title" /></p>
+<p><textarea name="mailtext"></textarea></p>
+<input type="submit" value="发送求职信" />
+</form>
 </body>
 </html>
 <% Page_Loaded() %>
