@@ -292,7 +292,11 @@ Public Class MemberCentre2Tests
             "I_packageexplain", "", "I_Pic", "", "I_smallPic", "", "I_explain", "details")
         Dim info = Regex.Match(seller.GetPage("/user/User_info_list.aspx"), "user_info_Edit.aspx\?Id=(\d+)&amp;page=[^""]*"">" & title).Groups(1).Value
         Dim site = NewMember()
-        Assert.Contains("商机收藏成功", site.GetPage("/user/user_favorite_info.aspx?F_id=" & info & "&f_type=1&send=add&url="))
+        ' the detail pages of a lead and of a showroom product link their 加入收藏
+        Assert.Contains("商机收藏成功", site.GetPage("/user/" & Find(site.GetPage("/Info/detail.aspx?id=" & info), "\.\./user/([^""]+)"">加入收藏").Replace("&amp;", "&")))
+        Dim product = MemberCentreTests.AddProduct(seller, title & "p", "0")
+        Assert.Contains("产品收藏成功", site.GetPage("/user/" & Find(site.GetPage("/Products/detail.aspx?id=" & product), "\.\./user/([^""]+)"">加入收藏").Replace("&amp;", "&")))
+        Assert.Contains(title & "p", site.GetPage("/user/user_favorite_info.aspx?f_type=2"))
         Dim list = site.GetPage("/user/user_favorite_info.aspx?f_type=1")
         Assert.Contains(title, list)
         Dim fav = Regex.Match(list, "send=Del&amp;Id=(\d+)").Groups(1).Value

@@ -363,7 +363,7 @@ Public Class MemberCentreTests
         Return Regex.Match(site.GetPage("/user/User_info_list.aspx"), "user_info_Edit.aspx\?Id=(\d+)&amp;page=[^""]*"">" & title).Groups(1).Value
     End Function
 
-    Private Shared Function AddProduct(ByVal site As Site, ByVal name As String, ByVal isprice As String, Optional ByVal series As String = "0") As String
+    Friend Shared Function AddProduct(ByVal site As Site, ByVal name As String, ByVal isprice As String, Optional ByVal series As String = "0") As String
         SaveProduct(site, "", name, isprice, series)
         Return Regex.Match(site.GetPage("/user/User_products_list.aspx"), "User_products_edit.aspx\?Id=(\d+)&amp;page=[^""]*"">" & name & "<").Groups(1).Value
     End Function

@@ -12,7 +12,8 @@
 <%= InfoDetail() %>
 <h4>联系方式</h4>
 <script type="text/javascript" src="../Include/DetailInfo.aspx?type=2&amp;id=<%= rslist("id").Value %>"></script>
-<p><a href="send.aspx?id=<%= rslist("id").Value %>&amp;strId=<%= Server.UrlEncode("" & I_userid) %>">发送询价</a></p>
+<p><a href="send.aspx?id=<%= rslist("id").Value %>&amp;strId=<%= Server.UrlEncode("" & I_userid) %>">发送询价</a>
+ | <a href="../user/user_favorite_info.aspx?F_id=<%= rslist("id").Value %>&amp;F_type=1&amp;send=add">加入收藏</a></p>
 <h4>该公司的其他商机</h4>
 <%= RecordList() %>
 <%= Pagination() %>
