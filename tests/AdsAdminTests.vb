@@ -344,6 +344,7 @@ Public Class AdsAdminTests
         Dim admin = New Site().AsAdmin()
         Dim row = RowOf(admin.GetPage("/Admin/Admin_chatmsglist.aspx?keyword=" & sender), text)
         Assert.Contains(sender, row)
+        Assert.Contains("<td>否</td>", row) ' not read yet (ifread 1)
         Dim id = Find(row, "name=""id"" value=""(\d+)""")
         Assert.DoesNotContain(text, admin.GetPage("/Admin/Admin_chatmsglist.aspx?keyword=" & Unique("none")))
         Assert.DoesNotContain(text, admin.Post("/Admin/Admin_chatmsglist.aspx", "id", id & ","))

@@ -372,6 +372,7 @@ Public Class MiniSiteJobsTests
         Assert.Contains(text, a.GetPage("/SMS/senddate.aspx?qq_id=" & idB & "&action=post&mesg=" & text))
         Assert.Contains("<font color='black'>" & text, b.GetPage("/SMS/senddate.aspx?qq_id=" & idA & "&action=refresh"))
         Assert.DoesNotContain(text, b.GetPage("/SMS/senddate.aspx?qq_id=" & idA & "&action=refresh"))
+        Assert.Contains("<td>是</td>", RowOf(New Site().AsMember(idB).GetPage("/user/User_Friend_chatmsg.aspx"), text))
         Assert.Contains(text, a.GetPage("/SMS/send.aspx?id=" & idB))
         Assert.Contains("不能发送空信息", a.GetPage("/SMS/senddate.aspx?qq_id=" & idB & "&action=post&mesg="))
     End Sub

@@ -19,7 +19,7 @@
 <td><%= Server.HtmlEncode(Convert.ToString(Rs("message").Value)) %></td>
 <td><%= Server.HtmlEncode(Convert.ToString(Rs("ip").Value)) %></td>
 <td><%= Rs("wdate").Value %></td>
-<td><%= If(AppFun.IsTrue(Rs("ifread").Value), "是", "否") %></td>
+<td><%= If(AppFun.IsTrue(Rs("ifread").Value), "否", "是") %></td>
 <td><a href="Admin_chatmsglist.aspx?id=<%= Rs("msg_id").Value %>" onclick="return confirm('确定删除？');">删除</a></td>
 </tr>
 <% Rs.MoveNext

@@ -7,7 +7,7 @@
 <% Dim i As Integer = 0
 Do While Not Rs.EOF And i < Rs.PageSize %>
 <tr><td><%= Server.HtmlEncode("" & Rs("sendnmb").Value) %></td><td><%= Server.HtmlEncode("" & Rs("recvnmb").Value) %></td><td><%= Server.HtmlEncode("" & Rs("message").Value) %></td><td><%= Rs("wdate").Value %></td>
-<td><% If "" & Rs("ifread").Value = "1" Then %>是<% Else %>否<% End If %></td></tr>
+<td><% If "" & Rs("ifread").Value = "1" Then %>否<% Else %>是<% End If %></td></tr>
 <% i += 1 : Rs.MoveNext() : Loop %>
 </table>
 <p>页：<% For p As Integer = 1 To Rs.PageCount %><a href="User_Friend_chatmsg.aspx?page=<%= p %>"><%= p %></a> <% Next %></p>
