@@ -350,6 +350,19 @@ Public Class PublicSiteTests
     End Sub
 
     <Fact>
+    Public Sub FriendLinkLogoIsServedUnderBothSpellingsTheCodeLinks()
+        ' the logo is put in AD/Userlink by hand; links.aspx links it as Userlink/, the picture-link script as ../ad/userlink/
+        Dim logo = Unique("logo") & ".png", file = IO.Path.Combine(Root(), "002_solteTec", "site", "AD", "Userlink", logo)
+        IO.File.WriteAllBytes(file, Png())
+        Try
+            Assert.Contains("PNG", New Site().GetPage("/AD/Userlink/" & logo))
+            Assert.Contains("PNG", New Site().GetPage("/ad/userlink/" & logo))
+        Finally
+            IO.File.Delete(file)
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub VisitorVotesOnceAndSeesResults()
         Dim title = Unique("调查")
         Call New Site().AsAdmin().Post("/Admin/Admin_votestep1.aspx?action=save", "title", title, "style", "radio", "kg", "0",
@@ -422,6 +435,7 @@ Public Class PublicSiteTests
         Assert.Contains("上传成功", html)
         Dim saved = Regex.Match(html, "I_Pic\.value='([^']+)'").Groups(1).Value
         Assert.Contains("GIF89a", New Site().GetPage("/upload/info/" & saved))
+        Assert.Contains("GIF89a", New Site().GetPage("/Ad/Info/" & saved)) ' where keyword ads link their uploaded picture
         Assert.Contains("只能上传jpg、gif、png格式的图片", Send("script.txt"))
         Assert.Contains("不允许直接输入地址", New Site().GetPage(url))
     End Sub

@@ -6,7 +6,7 @@ Imports System.Text.RegularExpressions
 Imports Xunit
 
 ''' <summary>A browser session on the started site: keeps its cookies, posts forms, reads pages as UTF-8.
-''' Its Shared helpers (Unique, Find, RowOf, Hidden, Png, MailTo, SetLevel) read unqualified where a file has <c>Imports b2b.Tests.Site</c>.</summary>
+''' Its Shared helpers (Unique, Find, RowOf, Hidden, Png, Root, MailTo, SetLevel) read unqualified where a file has <c>Imports b2b.Tests.Site</c>.</summary>
 Public Class Site
     Public Shared ReadOnly BaseUrl As String = "http://127.0.0.1:" & If(Environment.GetEnvironmentVariable("B2B_PORT"), "8080")
     Public ReadOnly Cookies As New CookieContainer()
@@ -144,13 +144,18 @@ Public Class Site
         Return Convert.FromBase64String("iVBORw0KGgoAAAANSUhEUgAAABQAAAAKCAIAAAA7N+mxAAAAFUlEQVR4nGP4z8BANiJf56jmEaMZADFExzl02osRAAAAAElFTkSuQmCC")
     End Function
 
-    ''' <summary>Headers and decoded body of the newest mail the site sent to (or copied to) the address (.run/mail/new), or Nothing.</summary>
-    Public Shared Function MailTo(ByVal address As String) As String
+    ''' <summary>The project's folder (where build.sh is).</summary>
+    Public Shared Function Root() As String
         Dim dir = AppDomain.CurrentDomain.BaseDirectory
         While dir IsNot Nothing AndAlso Not File.Exists(Path.Combine(dir, "build.sh"))
             dir = Path.GetDirectoryName(dir.TrimEnd("/"c))
         End While
-        Dim box = Path.Combine(dir, ".run", "mail", "new")
+        Return dir
+    End Function
+
+    ''' <summary>Headers and decoded body of the newest mail the site sent to (or copied to) the address (.run/mail/new), or Nothing.</summary>
+    Public Shared Function MailTo(ByVal address As String) As String
+        Dim box = Path.Combine(Root(), ".run", "mail", "new")
         For i = 1 To 20
             For Each f In New DirectoryInfo(box).GetFiles().OrderByDescending(Function(x) x.LastWriteTime)
                 Dim raw = File.ReadAllText(f.FullName)
