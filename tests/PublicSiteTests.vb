@@ -114,6 +114,12 @@ Public Class PublicSiteTests
         Dim second = New Site().GetPage("/Info/detail.aspx?id=" & lead.Item1)
         Assert.Equal(hits + 1, CInt(Regex.Match(second, "点击：(\d+)").Groups(1).Value))
         Assert.Contains("无效的信息编号", New Site().GetPage("/Info/detail.aspx?id=999999"))
+        ' the contact block's tabs call functions of /Include/DetailInfo.js
+        Dim contact = New Site().GetPage("/Include/DetailInfo.aspx?type=2&id=" & lead.Item1), script = New Site().GetPage("/Include/DetailInfo.js")
+        For Each f In {"seccardshow(", "secBoard("}
+            Assert.Contains(f, contact)
+            Assert.Contains("function " & f, script)
+        Next
     End Sub
 
     <Fact>
