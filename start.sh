@@ -46,6 +46,7 @@ http {
     index index.html index.aspx Default.aspx;
     if (\$host ~* "^(www\.)?\w+\.localhost\$") { rewrite ^/\$ /dns/default.aspx last; }
     location ~* ^/(bin|app_data|app_code|obj)(/|\$) { return 404; }
+    location ~ ^(?<dir>.*/)index\.html\$ { try_files \$uri \${dir}index.aspx; }
     location ~* \.(html?|css|js|gif|jpe?g|png|swf|txt|ico)\$ { try_files \$uri @mono; }
     location / { try_files /nonexistent @mono; }
     location @mono {

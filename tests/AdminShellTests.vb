@@ -82,7 +82,7 @@ Public Class AdminShellTests
         Assert.Contains("Admin_left.aspx", frame)
         Assert.Contains("Admin_main.aspx", frame)
         Assert.Contains("会员总数", site.GetPage("/Admin/Admin_main.aspx"))
-        site.GetPage("/Admin/Admin_check.aspx?send=logout")
+        Assert.Contains("最新商机", site.GetPage("/Admin/Admin_check.aspx?send=logout")) ' /index.html answered by index.aspx
         Dim after = site.GetPage("/Admin/Admin_main.aspx")
         Assert.DoesNotContain("会员总数", after)
         Assert.Contains("name=""A_userid""", after)

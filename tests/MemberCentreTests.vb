@@ -75,7 +75,7 @@ Public Class MemberCentreTests
         Assert.Contains("user_info_add.aspx", left)
         Assert.Contains("欢迎您，" & id, site.GetPage("/user/User_system_main.aspx"))
         Assert.Contains("产品已达到", site.GetPage("/user/User_system_error.aspx?Action=Products"))
-        site.GetPage("/user/User_system_exit.aspx")
+        Assert.Contains("最新商机", site.GetPage("/user/User_system_exit.aspx")) ' /index.html answered by index.aspx
         Assert.Contains("name=""UserPWD""", site.GetPage("/user/User_system_main.aspx"))
     End Sub
 
