@@ -71,6 +71,8 @@ Public Class ContentAdminTests
         Assert.Contains("value=""" & name & "T""", html)
         Assert.Contains("value=""detail2.html""", html)
         Assert.DoesNotContain("value=""three.html""", html)
+        Assert.Contains("<h3>" & name & "T</h3>", site.GetPage("/Info/three.aspx?id=" & threeId))
+        Assert.Contains("<h3>" & name & "T</h3>", site.GetPage("/Products/three.aspx?id=" & threeId))
 
         site.GetPage("/Admin/Admin_Classaction.aspx?action=B_del&id=" & bigId)
         Assert.DoesNotContain(name, site.GetPage("/Admin/Admin_Classlist.aspx"))
