@@ -137,6 +137,8 @@ Public Class MemberCentre2Tests
         Dim index = New Site().GetPage("/Member/" & id & "/index.html")
         Assert.Contains(title, index)
         Assert.Contains(section, index)
+        ' a link to the folder without its slash is redirected to it on the site's port
+        Assert.Contains(title, New Site().GetPage("/Member/" & id))
     End Sub
 
     <Fact>
