@@ -46,10 +46,12 @@ http {
     index index.html index.aspx Default.aspx;
     if (\$host ~* "^(www\.)?\w+\.localhost\$") { rewrite ^/\$ /dns/default.aspx last; }
     location ~* ^/(bin|app_data|app_code|obj)(/|\$) { return 404; }
+    location ~ ^(?<dir>.*/)index\.html\$ { try_files \$uri \${dir}index.aspx; }
     location ~* \.(html?|css|js|gif|jpe?g|png|swf|txt|ico)\$ { try_files \$uri @mono; }
     location / { try_files /nonexistent @mono; }
     location @mono {
       include /etc/nginx/fastcgi_params;
+      fastcgi_param HTTP_HOST \$host:\$server_port;
       fastcgi_param PATH_INFO "";
       fastcgi_param SCRIPT_FILENAME \$document_root\$fastcgi_script_name;
       fastcgi_pass 127.0.0.1:$FCGI_PORT;

@@ -83,10 +83,12 @@ Public Class MemberCentre2Tests
         Assert.NotEqual("", pid)
         Dim cv = site.GetPage("/user/user_person_view.aspx?id=" & pid)
         Assert.Contains("5 years welding", cv)
+        ' 发面试通知 in the search and in the talent pool opens the CV, whose form posts the notice
+        Assert.Contains("user_person_view.aspx?id=" & pid & """>发面试通知", search)
         Assert.Contains("成功添加到人才招聘", site.GetPage("/user/user_person_AddFav.aspx?id=" & pid))
         Assert.Contains("请勿重复添加", site.GetPage("/user/user_person_AddFav.aspx?id=" & pid))
-        Assert.Contains(name, site.GetPage("/user/User_work_favorite.aspx"))
-        Assert.Contains("信息发送成功", site.PostFrom("/user/user_person_sendmail.aspx?id=" & pid, "title", "Interview", "mailtext", "Come on Monday"))
+        Assert.Contains("user_person_view.aspx?id=" & pid & """>发面试通知", RowOf(site.GetPage("/user/User_work_favorite.aspx"), name))
+        Assert.Contains("信息发送成功", site.PostFrom("/user/" & Find(cv, "action=""(user_person_sendmail.aspx\?id=\d+)"""), "title", "Interview", "mailtext", "Come on Monday"))
         Assert.Contains("Interview", seeker.GetPage("/Jobs/person/mailbox.aspx"))
         site.GetPage("/user/User_work_favorite.aspx?action=del&id=" & pid)
         Assert.DoesNotContain(name, site.GetPage("/user/User_work_favorite.aspx"))
@@ -158,6 +160,8 @@ Public Class MemberCentre2Tests
         Dim index = New Site().GetPage("/Member/" & id & "/index.html")
         Assert.Contains(title, index)
         Assert.Contains(section, index)
+        ' a link to the folder without its slash is redirected to it on the site's port
+        Assert.Contains(title, New Site().GetPage("/Member/" & id))
     End Sub
 
     <Fact>
@@ -315,7 +319,11 @@ Public Class MemberCentre2Tests
             "I_packageexplain", "", "I_Pic", "", "I_smallPic", "", "I_explain", "details")
         Dim info = Regex.Match(seller.GetPage("/user/User_info_list.aspx"), "user_info_Edit.aspx\?Id=(\d+)&amp;page=[^""]*"">" & title).Groups(1).Value
         Dim site = NewMember()
-        Assert.Contains("商机收藏成功", site.GetPage("/user/user_favorite_info.aspx?F_id=" & info & "&f_type=1&send=add&url="))
+        ' the detail pages of a lead and of a showroom product link their 加入收藏
+        Assert.Contains("商机收藏成功", site.GetPage("/user/" & Find(site.GetPage("/Info/detail.aspx?id=" & info), "\.\./user/([^""]+)"">加入收藏").Replace("&amp;", "&")))
+        Dim product = MemberCentreTests.AddProduct(seller, title & "p", "0")
+        Assert.Contains("产品收藏成功", site.GetPage("/user/" & Find(site.GetPage("/Products/detail.aspx?id=" & product), "\.\./user/([^""]+)"">加入收藏").Replace("&amp;", "&")))
+        Assert.Contains(title & "p", site.GetPage("/user/user_favorite_info.aspx?f_type=2"))
         Dim list = site.GetPage("/user/user_favorite_info.aspx?f_type=1")
         Assert.Contains(title, list)
         Dim fav = Regex.Match(list, "send=Del&amp;Id=(\d+)").Groups(1).Value

@@ -75,7 +75,7 @@ Public Class MemberCentreTests
         Assert.Contains("user_info_add.aspx", left)
         Assert.Contains("欢迎您，" & id, site.GetPage("/user/User_system_main.aspx"))
         Assert.Contains("产品已达到", site.GetPage("/user/User_system_error.aspx?Action=Products"))
-        site.GetPage("/user/User_system_exit.aspx")
+        Assert.Contains("最新商机", site.GetPage("/user/User_system_exit.aspx")) ' /index.html answered by index.aspx
         Assert.Contains("name=""UserPWD""", site.GetPage("/user/User_system_main.aspx"))
     End Sub
 
@@ -363,7 +363,7 @@ Public Class MemberCentreTests
         Return Regex.Match(site.GetPage("/user/User_info_list.aspx"), "user_info_Edit.aspx\?Id=(\d+)&amp;page=[^""]*"">" & title).Groups(1).Value
     End Function
 
-    Private Shared Function AddProduct(ByVal site As Site, ByVal name As String, ByVal isprice As String, Optional ByVal series As String = "0") As String
+    Friend Shared Function AddProduct(ByVal site As Site, ByVal name As String, ByVal isprice As String, Optional ByVal series As String = "0") As String
         SaveProduct(site, "", name, isprice, series)
         Return Regex.Match(site.GetPage("/user/User_products_list.aspx"), "User_products_edit.aspx\?Id=(\d+)&amp;page=[^""]*"">" & name & "<").Groups(1).Value
     End Function
