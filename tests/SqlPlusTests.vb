@@ -39,6 +39,14 @@ Public Class SqlPlusTests
     End Sub
 
     <Fact>
+    Public Sub BatchAnswersEachStatementSoItsQueryShowsRows()
+        Dim user = Unique("batch")
+        Dim html = Run(New Site().AsAdmin(), "insert into Asean_Notepad (Userid, title) values ('" & user & "', 'one;two'); select top 2 title from Asean_Notepad where Userid = '" & user & "'")
+        Assert.Equal("", Message(html))
+        Assert.Contains("<td>one;two</td>", Grid(html))
+    End Sub
+
+    <Fact>
     Public Sub BadStatementShowsItsError()
         Dim html = Run(New Site().AsAdmin(), "selec M_Userid from Asean_admin")
         Assert.Contains("syntax error", Message(html))
