@@ -353,6 +353,17 @@ Public Class MembersAdminTests
     End Sub
 
     <Fact>
+    Public Sub TextExpiryFromTheEditFormIsStoredAsADate()
+        Dim admin = New Site().AsAdmin()
+        Dim t = Unique()
+        PostAd(admin, "出售" & t, "General", "0")
+        Dim adid = Regex.Match(admin.Post("/Admin/Classad_list.aspx", "keyword", t), "name=""adid"" value=""(\d+)""").Groups(1).Value
+        admin.Post("/Admin/Classad_edit.aspx?id=" & adid, "dtitle", "出售" & t, "dlei", "General", "dstop", "01/14/2099 00:00:00", "dmoney", "0")
+        Dim rows = SqlPlusTests.Grid(SqlPlusTests.Run(admin, "select stop from Asean_classad where adid=" & adid & " and stop>getdate()"))
+        Assert.Contains("<td>2099-01-14 00:00:00</td>", rows)
+    End Sub
+
+    <Fact>
     Public Sub AdminApprovesAndDeletesAdsFromTheBulkHandler()
         Dim admin = New Site().AsAdmin()
         Dim t = Unique()

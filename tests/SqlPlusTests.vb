@@ -6,13 +6,13 @@ Imports b2b.Tests.Site
 ''' <summary>Admin/SQLPlus.aspx: the super admin's SQL console (SqlClient, through the TDS stand-in stubs/tds).</summary>
 Public Class SqlPlusTests
     ''' <summary>Runs a batch as the browser does: GET the page, post its view state back with TextArea1 and btnSubmit.</summary>
-    Private Shared Function Run(ByVal site As Site, ByVal sql As String) As String
+    Friend Shared Function Run(ByVal site As Site, ByVal sql As String) As String
         Dim html = site.GetPage("/Admin/SQLPlus.aspx")
         Return site.Post("/Admin/SQLPlus.aspx", "__VIEWSTATE", Hidden(html, "__VIEWSTATE"),
                          "__EVENTVALIDATION", Hidden(html, "__EVENTVALIDATION"), "TextArea1", sql, "btnSubmit", "执行")
     End Function
 
-    Private Shared Function Grid(ByVal html As String) As String
+    Friend Shared Function Grid(ByVal html As String) As String
         Return Regex.Match(html, "<table[^>]*id=""GridView1"".*?</table>", RegexOptions.Singleline).Value
     End Function
 

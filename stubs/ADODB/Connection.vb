@@ -167,7 +167,14 @@ Namespace ADODB
                     If Convert.ToInt64(r.GetValue(2)) = 1 Then t.Key = r.GetString(0)
                 End While
             End Using
-            If t IsNot Nothing Then _tables(name) = t
+            If t Is Nothing Then Return Nothing
+            ' datetime columns are declared TEXT without a collation (text columns are TEXT COLLATE NOCASE): typed DATETIME here
+            Using cmd = NewCommand("SELECT * FROM """ & name & """ LIMIT 0", Nothing), r = cmd.ExecuteReader()
+                For Each c As Data.DataRow In r.GetSchemaTable().Rows
+                    If UCase(t.Columns(c("ColumnName"))) = "TEXT" AndAlso "" & c("CollationType") = "BINARY" Then t.Columns(c("ColumnName")) = "DATETIME"
+                Next
+            End Using
+            _tables(name) = t
             Return t
         End Function
     End Class
