@@ -139,7 +139,7 @@ Public Class AdminShellTests
         End Try
 
         ' The last step deletes the installer itself (and the not-installed flag); both are put back afterwards
-        Dim webRoot = IO.Path.GetFullPath(IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "002_solteTec", "site"))
+        Dim webRoot = IO.Path.Combine(Root(), "002_solteTec", "site")
         Dim kept = {"Install.aspx", "NotInsalled.txt"}.ToDictionary(Function(f) f, Function(f) IO.File.ReadAllBytes(IO.Path.Combine(webRoot, f)))
         Try
             Assert.Contains("删除此安装文件（Install.aspx）成功", site.GetPage("/Install.aspx?Action=Stepdel"))

@@ -339,7 +339,7 @@ Public Class MembersAdminTests
         End Try
         Assert.Equal(CStr(points - 10), PointsRow(admin, uid).Groups(2).Value)
 
-        Dim page = IO.Path.GetFullPath(IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "002_solteTec", "site", "Shopping", "detail_" & id & ".html"))
+        Dim page = IO.Path.Combine(Root(), "002_solteTec", "site", "Shopping", "detail_" & id & ".html")
         admin.GetPage("/Admin/Admin_MakeHtml.aspx?action=1&channel=Shopping&id=" & id)
         For i = 1 To 60
             If IO.File.Exists(page) Then Exit For
