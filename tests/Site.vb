@@ -54,8 +54,10 @@ Public Class Site
     End Function
 
     Public Function Post(ByVal path As String, ByVal ParamArray fields As String()) As String
-        Dim html = Read(client.PostAsync(BaseUrl & path, New FormUrlEncodedContent(Pairs(fields))).Result)
-        If html.Contains(CompilerFlake) Then html = Read(client.PostAsync(BaseUrl & path, New FormUrlEncodedContent(Pairs(fields))).Result)
+        Dim response = client.PostAsync(BaseUrl & path, New FormUrlEncodedContent(Pairs(fields))).Result
+        Dim html = Read(response)
+        ' as GetPage; a post caught by the site's own restart (a saved setting, a new tag DLL) ends in Mono's 500
+        If html.Contains(CompilerFlake) OrElse response.StatusCode = HttpStatusCode.InternalServerError Then html = Read(client.PostAsync(BaseUrl & path, New FormUrlEncodedContent(Pairs(fields))).Result)
         Return html
     End Function
 
