@@ -149,7 +149,7 @@ Public Class ContentAdminTests
         Dim id = AddChannel(site, dir)
         Try
             ' No page uploads into a channel, so the file is put where the editor's uploads go.
-            Dim folder = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "002_solteTec", "site", dir, "UploadFiles"))
+            Dim folder = Path.Combine(Root(), "002_solteTec", "site", dir, "UploadFiles")
             Directory.CreateDirectory(folder)
             File.WriteAllText(Path.Combine(folder, "photo.jpg"), "x")
             Dim html = site.GetPage("/Admin/Article_uploadfile.aspx?channelid=" & id)
@@ -325,7 +325,7 @@ Public Class ContentAdminTests
         Assert.Contains("&lt;p&gt;edited", html)
         Assert.DoesNotContain(name, site.Post("/Admin/Member_templetlist.aspx?action=del", "id", id))
         ' deleting a template leaves its folder: remove the one this test wrote
-        Directory.Delete(Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "002_solteTec", "site", "Sitemb", "testtemplate")), True)
+        Directory.Delete(Path.Combine(Root(), "002_solteTec", "site", "Sitemb", "testtemplate"), True)
     End Sub
 
     <Fact>
