@@ -30,6 +30,7 @@ start() {
     mkdir -p "$RUN_DIR/logs" "$RUN_DIR/tmp" "$RUN_DIR/mail/tmp" "$RUN_DIR/mail/new" "$RUN_DIR/mail/cur"
     cat > "$RUN_DIR/nginx.conf" <<CONF
 daemon on;
+user $(id -un) $(id -gn);
 worker_processes 1;
 pid $RUN_DIR/nginx.pid;
 error_log $RUN_DIR/logs/error.log warn;

@@ -75,16 +75,20 @@ Public Class AdsAdminTests
         Dim list = "/Admin/Admin_Adv_list.aspx?typeid=" & typeid & "&unit="
         Dim id = Find(RowOf(admin.GetPage(list & "0"), web), "Admin_adv_edit.aspx\?id=(\d+)")
         Assert.Contains("value=""" & web & """", admin.GetPage("/Admin/Admin_adv_edit.aspx?id=" & id & "&typeid=" & typeid & "&unit=0"))
+        ' the member's picture, uploaded as on user_adv_sendphoto.aspx, is shown on the slot and deleted with the ad
+        Dim pic = Find(New Site().AsMember(member).PostBack("/upload/imageShowload.aspx?imgvalue=A_pic", "btnUpload", {}, "file1", "ad.png", Png()), "FileName=([^&""]+\.png)")
 
         Assert.Contains("广告修改成功", admin.Post("/Admin/Admin_adv_edit.aspx?action=add&id=" & id & "&unit=0", "A_userid", member, "typeid", typeid,
             "sortid", slot, "A_jifen", "0", "A_rebate", "1", "A_starttime", Date.Today.AddDays(-1).ToString("yyyy-MM-dd"),
-            "A_endtime", Date.Today.AddDays(30).ToString("yyyy-MM-dd"), "A_pic", web & "x.gif", "A_webname", web & "x",
+            "A_endtime", Date.Today.AddDays(30).ToString("yyyy-MM-dd"), "A_pic", pic, "A_webname", web & "x",
             "A_website", "http://ad.example/", "A_explain", "", "A_unit", "0"))
         Assert.Contains("广告审核成功", admin.GetPage(list & "0&action=ok&id=" & id))
         Assert.Contains(web & "x", admin.GetPage(list & "1"))
-        Assert.Contains(web & "x.gif", New Site().GetPage("/AD/ad.aspx?typeid=" & slot & "&adnum=2"))
+        Assert.Contains("/Ad/Systemad/" & pic, New Site().GetPage("/AD/ad.aspx?typeid=" & slot & "&adnum=2"))
+        Assert.Contains("PNG", New Site().GetPage("/Ad/Systemad/" & pic))
 
         Assert.Contains("广告删除成功", admin.GetPage(list & "1&action=del&id=" & id))
+        Assert.DoesNotContain("PNG", New Site().GetPage("/Ad/Systemad/" & pic))
         Assert.DoesNotContain(web, admin.GetPage(list & "1"))
         admin.GetPage("/Admin/Admin_Adv_site.aspx?action=del&id=" & slot)
     End Sub

@@ -45,8 +45,8 @@ Public Class MiniSiteJobsTests
     End Function
 
     ''' <summary>A job seeker who signed up and signed in (cookie kept by the site object).</summary>
-    Private Shared Function SignUpSeeker(ByVal site As Site, Optional ByVal password As String = "pw1234") As String
-        Dim uname = Unique("js")
+    Private Shared Function SignUpSeeker(ByVal site As Site, Optional ByVal password As String = "pw1234", Optional ByVal prefix As String = "js") As String
+        Dim uname = Unique(prefix)
         site.Post("/jobs/Member.aspx", "send", "isok", "uname", uname, "pwd", password, "email", uname & "@example.com")
         site.Post("/jobs/person/checklogin.aspx", "uname", uname, "pwd", password)
         Return uname
@@ -294,7 +294,8 @@ Public Class MiniSiteJobsTests
         Dim owner = OwnerData.Value
         Dim jobId = AddJobAd(owner, Unique("铣工"))
         Dim seeker = New Site()
-        Dim uname = SignUpSeeker(seeker)
+        ' a name with a quote still finds the seeker's row
+        Dim uname = SignUpSeeker(seeker, prefix:="o'neil")
         Dim name = Unique("应聘者")
         FileResume(seeker, name, "铣工")
         Assert.Contains("person/sendmail.aspx?id=" & jobId, seeker.GetPage("/jobs/job.aspx?uid=" & owner & "&id=" & jobId))
@@ -305,7 +306,7 @@ Public Class MiniSiteJobsTests
         Assert.Contains(name, row)
         Dim mail = employer.GetPage("/user/User_work_mail.aspx?id=" & Find(row, "User_work_mail\.aspx\?id=(\d+)"))
         Assert.Contains("五年经验" & title, mail)
-        Assert.Contains("（" & uname & "）", mail)
+        Assert.Contains("（" & System.Net.WebUtility.HtmlEncode(uname) & "）", mail)
     End Sub
 
     <Fact>

@@ -21,7 +21,7 @@ Partial Public Class AppFun
         End Property
         '---------------------其他-----------------------------
         Private Function ReplaceProductsTag(ByVal match As Match) As String
-            Dim rs = DBMS.Execute("SELECT * from Asean_tagproducts WHERE id=" & match.Groups(1).Value, ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockReadOnly)
+            Dim rs = DBMS.ExecCommand("SELECT * from Asean_tagproducts WHERE id=?", match.Groups(1).Value)
             Dim val As Object
             If rs.EOF Then
                 val = match.Value
@@ -38,7 +38,7 @@ Partial Public Class AppFun
         End Function
 
         Private Function ReplaceCompanyTag(ByVal match As Match) As String
-            Dim rs = DBMS.Execute("SELECT * from Asean_tagcompany WHERE id=" & match.Groups(1).Value, ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockReadOnly)
+            Dim rs = DBMS.ExecCommand("SELECT * from Asean_tagcompany WHERE id=?", match.Groups(1).Value)
             Dim val As Object
             If rs.EOF Then
                 val = match.Value
@@ -54,7 +54,7 @@ Partial Public Class AppFun
         End Function
 
         Private Function ReplaceInfoTag(ByVal match As Match) As String
-            Dim rs = DBMS.Execute("SELECT * from Asean_taginfo WHERE id=" & match.Groups(1).Value, ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockReadOnly)
+            Dim rs = DBMS.ExecCommand("SELECT * from Asean_taginfo WHERE id=?", match.Groups(1).Value)
             Dim val As Object
             If rs.EOF Then
                 val = match.Value
@@ -71,7 +71,7 @@ Partial Public Class AppFun
         End Function
 
         Private Function ReplaceClassAdTag(ByVal match As Match) As String
-            Dim rs = DBMS.Execute("SELECT * from Asean_tagclassad WHERE id=" & match.Groups(1).Value, ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockReadOnly)
+            Dim rs = DBMS.ExecCommand("SELECT * from Asean_tagclassad WHERE id=?", match.Groups(1).Value)
             Dim val As Object
             If rs.EOF Then
                 val = match.Value

@@ -29,12 +29,12 @@ Public Class AppraiseEntity
     End Sub
 
     Private Shared Function Count(ByVal userid As Object, ByVal type As Integer, ByVal days As Integer) As Integer
-        Dim sql = "select count(id) from Asean_appraise where A_userid='{0}' and A_appraise IN ({1})"
+        Dim sql = "select count(id) from Asean_appraise where A_userid=? and A_appraise IN (?)"
         ' 不限天数时不加时间条件，未填 A_time 的评价也计入。
         If days > 0 Then
-            sql &= " and A_time>='{2:yyyy.MM.dd}'"
+            sql &= " and A_time>=?"
         End If
-        Dim value = DBMS.ExecScalar(sql, Replace(userid & "", "'", "''"), type, Date.Today.AddDays(-days))
+        Dim value = DBMS.ExecCommand(sql, userid & "", type, Date.Today.AddDays(-days))(0).Value
         If AppFun.IsNull(value) Then Return 0
         Return CInt(value)
     End Function

@@ -42,6 +42,17 @@ Public Module DBMS
         Return Execute(FormatSql(sqlFormat, args), cursorType, lockType)
     End Function
 
+    ''' <summary>
+    ''' Runs sql with its values bound as parameters, in order, to the ? marks in its text (an ADO Command); rows come
+    ''' back in a recordset, closed when the statement returns none.
+    ''' </summary>
+    Public Function ExecCommand(ByVal sql As String, ByVal ParamArray values As Object()) As ADODB.Recordset
+        Dim cmd As New ADODB.Command()
+        cmd.ActiveConnection = OpenConnection()
+        cmd.CommandText = sql
+        Return cmd.Execute(, values)
+    End Function
+
     ''' <summary>First column of the first row, Nothing when there is none.</summary>
     Public Function ExecScalar(ByVal sql As String, ByVal ParamArray args As Object()) As Object
         Dim rs As ADODB.Recordset = Execute(FormatSql(sql, args))

@@ -24,8 +24,7 @@ Public Class SqlRecordset
         If page > r._PageCount Then page = r._PageCount
         If page < 1 Then page = 1
         r._CurrentPage = page
-        r._rs = DBMS.Execute(sql & " LIMIT " & pageSize & " OFFSET " & CLng(page - 1) * pageSize,
-                             ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockReadOnly)
+        r._rs = DBMS.ExecCommand(sql & " LIMIT ? OFFSET ?", pageSize, CLng(page - 1) * pageSize)
         Return r
     End Function
 

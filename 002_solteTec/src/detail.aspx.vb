@@ -31,7 +31,7 @@ Public Class Info_detail
         ' Every load is counted, reloads included.
         hits = AppFun.IsNull(rslist.Fields("I_hits").Value, 0) + 1
         ' SQL_Info is a view, which SQLite cannot write through, so the hit goes to Asean_info.
-        DBMS.ExecNonQuery("update Asean_info set I_hits=" & hits & " where id=" & infoId)
+        DBMS.ExecCommand("update Asean_info set I_hits=? where id=?", hits, infoId)
 
         I_type = AppFun.IsNull(rslist.Fields("I_type").Value, 0)
         I_userid = rslist.Fields("I_userid").Value

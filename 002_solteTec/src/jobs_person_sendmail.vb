@@ -4,9 +4,11 @@ Public Class jobs_person_sendmail
         '求职者从职位页给招聘单位发求职信（Asean_worksbox）
         Dim reid, sendname, mailtext, cs
         Response.Buffer = True
-        reid = DBMS.ExecScalar("select uname from Asean_works where id={0}", Val(Request("id")))
+        cs = DBMS.ExecCommand("select uname from Asean_works where id=?", Val(Request("id")))
+        If Not cs.EOF Then reid = cs("uname").Value
         If AppFun.IsNull(reid) Then AppFun.ShowAlertMessage("对不起，该职位不存在或已被删除！", "history.go(-1)", True)
-        sendname = DBMS.ExecScalar("select iname from person where uname='{0}'", Replace(PersonId, "'", "''"))
+        cs = DBMS.ExecCommand("select iname from person where uname=?", PersonId)
+        If Not cs.EOF Then sendname = cs("iname").Value
 
         mailtext = Server.HtmlEncode(Request("mailtext"))
         If mailtext = "" Then

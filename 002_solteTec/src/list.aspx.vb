@@ -15,7 +15,7 @@ Public Class Admin_Job_person_list
         ' The account goes with its mailbox messages and favourite rows. Quotes are doubled so the
         ' name stays one SQL literal.
         if request("del")<>"" then
-            dbms.execute("delete  from cfavorite where fuid in (select id from person where uname='"& Replace(request("del"), "'", "''") &"')",1,1)
+            DBMS.ExecCommand("delete from cfavorite where fuid in (select id from person where uname=?)", request("del"))
             dbms.execute("delete  from person where uname='"& Replace(request("del"), "'", "''") &"'",1,1)
             dbms.execute("delete  from pmailbox where reid='"& Replace(request("del"), "'", "''") &"'",1,1)
             dbms.execute("delete  from pfavorite where uname='"& Replace(request("del"), "'", "''") &"'",1,1)

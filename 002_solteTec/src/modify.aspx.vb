@@ -6,7 +6,7 @@ Public Class jobs_person_modify
         Response.Buffer = True
         Dim uname As String = Replace(PersonId, "'", "''")
         If Request("del") = "true" Then '注销
-            DBMS.ExecNonQuery("delete from cfavorite where fuid in (select id from person where uname='" & uname & "')", CursorTypeEnum.adOpenKeyset, LockTypeEnum.adLockReadOnly)
+            DBMS.ExecCommand("delete from cfavorite where fuid in (select id from person where uname=?)", PersonId)
             DBMS.ExecNonQuery("delete from person where uname='" & uname & "'", CursorTypeEnum.adOpenKeyset, LockTypeEnum.adLockReadOnly)
             DBMS.ExecNonQuery("delete from pmailbox where reid='" & uname & "'", CursorTypeEnum.adOpenKeyset, LockTypeEnum.adLockReadOnly)
             DBMS.ExecNonQuery("delete from pfavorite where uname='" & uname & "'", CursorTypeEnum.adOpenKeyset, LockTypeEnum.adLockReadOnly)

@@ -101,14 +101,14 @@ Namespace ADODB
         ''' The query a Recordset opens: a bare table name means SELECT * FROM it. Returns Nothing when the
         ''' statement was not a query (it has run then).
         ''' </summary>
-        Friend Function Prepare(ByVal source As String) As String
+        Friend Function Prepare(ByVal source As String, Optional ByVal values As Object() = Nothing) As String
             Dim s As String = source.Trim()
             If Regex.IsMatch(s, "^\[?\w+\]?$") Then s = "SELECT * FROM " & s
             If Regex.IsMatch(s, "master\.\.sysdatabases", RegexOptions.IgnoreCase) Then
                 Return "SELECT '" & DatabasePath.Replace("'", "''") & "' AS fileName"
             End If
             If Not Regex.IsMatch(s, "^[\s(]*(select|with|pragma|values|explain)\b", RegexOptions.IgnoreCase) Then
-                ExecuteNonQuery(s)
+                If values Is Nothing Then ExecuteNonQuery(s) Else RunRaw(TSql.ToSqlite(s), values)
                 Return Nothing
             End If
             Return TSql.ToSqlite(s)

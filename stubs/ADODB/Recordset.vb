@@ -30,6 +30,8 @@ Namespace ADODB
         Public Property CursorType As CursorTypeEnum = CursorTypeEnum.adOpenForwardOnly
         Public Property LockType As LockTypeEnum = LockTypeEnum.adLockReadOnly
         Public ReadOnly Property Source As String
+        ''' <summary>The values a Command binds to the ? marks of Source.</summary>
+        Friend Values As Object()
 
         Public ReadOnly Property ActiveConnection As Connection
             Get
@@ -51,7 +53,7 @@ Namespace ADODB
             If CursorType <> CursorTypeEnum.adOpenUnspecified Then Me.CursorType = CursorType
             If LockType <> LockTypeEnum.adLockUnspecified Then Me.LockType = LockType
             Close()
-            Dim sql As String = _conn.Prepare(_Source)
+            Dim sql As String = _conn.Prepare(_Source, Values)
             If sql Is Nothing Then Return
             Dim m As Match = Regex.Match(sql, "\bfrom\s+(?:main\.)?[\[""]?(\w+)[\]""]?(?:\s+(?:as\s+)?(?!(?:where|order|group|having|limit|left|right|inner|outer|cross|full|natural|join)\b)(\w+))?", RegexOptions.IgnoreCase)
             _table = If(m.Success, m.Groups(1).Value, Nothing)
@@ -75,7 +77,7 @@ Namespace ADODB
         ''' <summary>Reads a query's rows; False when it returns no columns. A last column __rowid is kept out of the fields.</summary>
         Private Function Read(ByVal sql As String) As Boolean
             _names = New List(Of String) : _types = New List(Of Type) : _rows = New List(Of Object()) : _index.Clear() : _rowidCol = -1
-            Using cmd As SqliteCommand = _conn.NewCommand(sql, Nothing), r As SqliteDataReader = cmd.ExecuteReader()
+            Using cmd As SqliteCommand = _conn.NewCommand(sql, Values), r As SqliteDataReader = cmd.ExecuteReader()
                 If r.FieldCount = 0 Then Return False
                 For i As Integer = 0 To r.FieldCount - 1
                     _names.Add(r.GetName(i))

@@ -14,7 +14,7 @@
  | <a href="Article_Smallclassadd.aspx?channelid=<%= channelid %>&Bigclassid=<%= rsBigClass("ID").Value %>">添加子栏目</a>
  | <a href="Article_action.aspx?action=B_del&channelid=<%= channelid %>&id=<%= rsBigClass("ID").Value %>" onclick="return confirm('确定删除？');">删除</a></td>
 </tr>
-<% rsSmallClass = DBMS.Execute("select * from " & tableName & "smlclass where Bigclassid=" & rsBigClass("ID").Value & " order by ID", ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockReadOnly)
+<% rsSmallClass = DBMS.ExecCommand("select * from " & tableName & "smlclass where Bigclassid=? order by ID", rsBigClass("ID").Value)
    Do While Not rsSmallClass.EOF %>
 <tr>
 <td><%= rsSmallClass("ID").Value %></td>

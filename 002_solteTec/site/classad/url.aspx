@@ -1,4 +1,5 @@
 <%@ Page Language="VB" %>
-<% Dim u As String = "" & DBMS.ExecScalar("select url from Asean_classad where adid=" & Val(Request.QueryString("id")))
+<% Dim r = DBMS.ExecCommand("select url from Asean_classad where adid=?", Val(Request.QueryString("id")))
+Dim u As String = If(r.EOF, "", "" & r("url").Value)
 DBMS.Close()
 Response.Redirect(If(u = "", "index.aspx", u)) %>

@@ -12,7 +12,7 @@ Do While Not ct.EOF %><option value="<%= Server.HtmlEncode("" & ct("name").Value
 <tr><td>图片</td><td><select name="dispic"><option value="no">无图</option><option value="yes">有图</option></select> <input type="text" name="dpic" id="dpic" value="http://" /> <input type="hidden" name="dsmallpic" id="dsmallpic" /><br />
 <iframe src="../upload/imageShowload.aspx?imgvalue=dpic&amp;imgsmall=dsmallpic" width="400" height="40" frameborder="0"></iframe></td></tr>
 <tr><td>内容</td><td><textarea name="dtext" rows="8" cols="60"></textarea></td></tr>
-<% Dim m = DBMS.Execute("select M_name,M_tel from Asean_Member where M_userid='" & Replace(AppConst.CookieUserID, "'", "''") & "'") %>
+<% Dim m = DBMS.ExecCommand("select M_name,M_tel from Asean_Member where M_userid=?", AppConst.CookieUserID) %>
 <tr><td>联系人</td><td><input type="text" name="dusername" value="<%= Server.HtmlEncode("" & m("M_name").Value) %>" /></td></tr>
 <tr><td>电话</td><td><input type="text" name="dtel" value="<%= Server.HtmlEncode("" & m("M_tel").Value) %>" /></td></tr>
 <% m.Close() %>

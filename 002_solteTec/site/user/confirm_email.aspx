@@ -1,8 +1,8 @@
 <%@ Page Language="VB" %>
 <%
 Dim uid As String = "" & Request.QueryString("L_n_user_id")
-Dim n As Object = DBMS.ExecScalar("select count(1) from Asean_Member where M_Habitus=0 and M_userid='" & Replace(uid, "'", "''") & "'")
-If CInt(n) > 0 Then DBMS.ExecNonQuery("update Asean_Member set M_Habitus=3 where M_Habitus=0 and M_userid='" & Replace(uid, "'", "''") & "'")
+Dim n As Object = DBMS.ExecCommand("select count(1) from Asean_Member where M_Habitus=0 and M_userid=?", uid)(0).Value
+If CInt(n) > 0 Then DBMS.ExecCommand("update Asean_Member set M_Habitus=3 where M_Habitus=0 and M_userid=?", uid)
 DBMS.Close()
 %>
 <html>

@@ -3,7 +3,8 @@
 <head><title>推广企业</title></head>
 <body>
 <form name="adv" method="post" action="user_adv_sendcompany.aspx?action=add">
-<input type="hidden" name="companyid" value="<%= DBMS.ExecScalar("select id from Asean_Company where C_userid='" & Replace(AppConst.CookieUserID, "'", "''") & "'") %>" />
+<% Dim co = DBMS.ExecCommand("select id from Asean_Company where C_userid=?", AppConst.CookieUserID) %>
+<input type="hidden" name="companyid" value="<%= If(co.EOF, "", co("id").Value) %>" />
 <table>
 <tr><td>推广方式</td><td><select name="c_unit">
 <option value="1">推荐企业（<%= sRs("company_tj").Value %> 积分）</option>

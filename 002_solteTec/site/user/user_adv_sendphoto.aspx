@@ -2,7 +2,7 @@
 <html>
 <head><title>投放图片广告</title></head>
 <body>
-<% Dim ad = DBMS.Execute("select * from Asean_adclass where id=" & Val("" & Request("sortid")))
+<% Dim ad = DBMS.ExecCommand("select * from Asean_adclass where id=?", Val("" & Request("sortid")))
 If ad.EOF Then %>
 <p>请先在<a href="user_adv_site.aspx">广告位列表</a>中选择广告位。</p>
 <% Else %>
