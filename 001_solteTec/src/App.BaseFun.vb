@@ -106,7 +106,7 @@ Partial Public Class AppFun
 		' With static pages usable, page 1 is linked through the name without a page suffix.
 		If intCurrentPage = 2 AndAlso bSurl_f Then
 			StrTemp &= vbCrLf & "<a href='" & HttpUtility.HtmlEncode([String].Format(Surl_t, intCurrentPage - 1)) & "' title='上一页'>上一页</a>"
-		ElseIf intCurrentPage > 2 Then
+		ElseIf intCurrentPage > 1 Then
 			StrTemp &= vbCrLf & "<a href='" & HttpUtility.HtmlEncode([String].Format(IIf(bIsHtm, Surl, Surl_n), intCurrentPage - 1)) & "' title='上一页'>上一页</a>"
 		Else
 			StrTemp &= "上一页&nbsp;"
