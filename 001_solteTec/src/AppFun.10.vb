@@ -71,7 +71,7 @@ Partial Public Class AppFun
             End If
             rs = rs & "</div></TD></TR></TABLE></td></tr></table></td><td width=""75%"" align=""left"">"
             rs = rs & "<a href=""" & GetDetailUrl(rsU("id").Value, "info", Nothing, True) & """ style=""font:14px;font-weight: bold;"">" & rsU("I_title").Value & ""
-            If rsU("I_smallpic").Value <> "" Then rs = rs & "(图)"
+            If IsNull(rsU("I_smallpic").Value) = False AndAlso rsU("I_smallpic").Value <> "" Then rs = rs & "(图)"
             rs = rs & "</a><br>"
             userid = rsU("I_userid").Value
             rs = rs & GetCompanyHyperlink(GetMemberHabitus(userid), rsU("c_id").Value, userid, rsU("C_name").Value)
@@ -167,6 +167,7 @@ Partial Public Class AppFun
         If rs.EOF = True Then
             ShowErrorMessage("找不到数据，不能生成！")
         ElseIf rs.Fields("M_Habitus").Value < 6 Then
+            rs.Close()
             HttpContext.Current.Response.Redirect("User_system_error.aspx?action=system")
         End If
         tmp = IsNull(rs.Fields("C_mb").Value, "page1")
