@@ -46,11 +46,12 @@ Partial Public Class AppFun
         Do While Not rs.eof
             pic = IsNull(rs("p_pic").value, "")
             html = html & vbTab & "<image>" & vbCrLf
-            html = html & vbTab & vbTab & "<filename>" & pic & "</filename>" & vbCrLf
-            html = html & vbTab & vbTab & "<caption>" & Trim(rs("p_pattern").value) & "</caption>" & vbCrLf
+            html = html & vbTab & vbTab & "<filename>" & HttpUtility.HtmlEncode(pic & "") & "</filename>" & vbCrLf
+            html = html & vbTab & vbTab & "<caption>" & HttpUtility.HtmlEncode(Trim(rs("p_pattern").value)) & "</caption>" & vbCrLf
             html = html & vbTab & "</image>" & vbCrLf
             rs.MoveNext()
         Loop
+        rs.close()
         html = html & "</simpleviewergallery>" & vbCrLf
 
         WriteTextFile(filepath & "\gallery" & ".xml", html, System.Text.Encoding.UTF8)
