@@ -44,6 +44,8 @@ Partial Public Class AppFun
                         userBgColor = "0xF38FF1"
                 End Select
             End If
+            objCompany.Close()
+            objCompany = Nothing
 
             Dim aa_path
             aa_path = System.Web.HttpContext.Current.Server.MapPath("../" & AppConst.MemberPath & "/" & userid & "/flash/")
@@ -56,8 +58,8 @@ Partial Public Class AppFun
             While Not objRs.eof
                 pic = IsNull(objRs("p_pic").Value, "")
                 xmlContent &= vbTab & "<image>" & vbNewLine
-                xmlContent &= vbTab & vbTab & "<filename>" & pic & "</filename>" & vbNewLine
-                xmlContent &= vbTab & vbTab & "<caption>" & Trim(objRs("p_pattern").Value) & "</caption>" & vbNewLine
+                xmlContent &= vbTab & vbTab & "<filename>" & System.Security.SecurityElement.Escape(CStr(pic)) & "</filename>" & vbNewLine
+                xmlContent &= vbTab & vbTab & "<caption>" & System.Security.SecurityElement.Escape(Trim(objRs("p_pattern").Value)) & "</caption>" & vbNewLine
                 xmlContent &= vbTab & "</image>" & vbNewLine
                 objRs.MoveNext()
             End While
@@ -65,6 +67,8 @@ Partial Public Class AppFun
 
             System.IO.File.WriteAllText(aa_path & "\gallery" & ".xml", xmlContent, System.Text.Encoding.UTF8)
         End If
+        objRs.Close()
+        objRs = Nothing
     End Sub
 
     Public Shared Function GetFriendOptions(Optional ByVal userid As String = Nothing) As Object
@@ -73,7 +77,7 @@ Partial Public Class AppFun
         Dim objRs = DBMS.Execute("Select M_name,M_Userid from Asean_MemberFriend Left Join Asean_Member On(F_Userid=M_Userid) Where F_Myuserid='" & Replace(userid, "'", "''") & "' Order By F_Userid desc", CursorTypeEnum.adOpenKeyset, LockTypeEnum.adLockReadOnly)
         result = ""
         While Not objRs.Eof
-            result &= "<option value=""" & objRs("M_Userid").Value & """>" & objRs("M_Name").Value & "(" & objRs("M_Userid").Value & ")</option>" & vbNewLine
+            result &= "<option value=""" & objRs("M_Userid").Value & """>" & HttpUtility.HtmlEncode(CStr(IsNull(objRs("M_Name").Value, ""))) & "(" & objRs("M_Userid").Value & ")</option>" & vbNewLine
             objRs.MoveNext()
         End While
         objRs.Close()
