@@ -51,6 +51,7 @@ Partial Public Class AppFun
             rs.movenext()
             iiu2 = iiu2 + 1
         Loop
+        rs.close()
         rs = Nothing
         Return gpcolor
     End Function
@@ -63,6 +64,7 @@ Partial Public Class AppFun
             options = options & "<OPTION value=" & ws("id").Value & ">" & ws("MC_Name").Value & "</OPTION>"
             ws.MoveNext()
         Loop
+        ws.Close()
         ws = Nothing
         Return options
     End Function
@@ -130,15 +132,18 @@ Partial Public Class AppFun
             saveFile = HttpContext.Current.Server.MapPath(saveFile)
         End If
         sourceImage = Image.FromFile(sourceFile)
+        Try
         scale = Math.Min(imgWidth / sourceImage.Width, imgHeight / sourceImage.Height)
         thumbImage = sourceImage.GetThumbnailImage(CInt(sourceImage.Width * scale), CInt(sourceImage.Height * scale), Nothing, callbackData)
         If Not Directory.Exists(Path.GetDirectoryName(saveFile)) Then
             Directory.CreateDirectory(Path.GetDirectoryName(saveFile))
         End If
         thumbImage.Save(saveFile)
-        thumbImage.Dispose()
+        Finally
+            If thumbImage IsNot Nothing Then thumbImage.Dispose()
+            sourceImage.Dispose()
+        End Try
         thumbImage = Nothing
-        sourceImage.Dispose()
         sourceImage = Nothing
         CreateWaterMark(sourceFile, watermark)
     End Sub
@@ -170,9 +175,9 @@ Partial Public Class AppFun
             markFont.Dispose()
             g.Dispose()
             img.Dispose()
-            File.Delete(sourceFile)
-            File.Move(bakFile, sourceFile)
         End Try
+        File.Delete(sourceFile)
+        File.Move(bakFile, sourceFile)
     End Sub
 
     Public Shared Sub SaveFilenameToUserPic(ByVal StrFileName, ByVal Strfilename_small, ByVal FileSize)
