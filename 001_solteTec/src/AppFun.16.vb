@@ -52,7 +52,6 @@ Partial Public Class AppFun
                                            Optional ByVal dateFormat As String = Nothing, _
                                            Optional ByVal TableCss As String = "", _
                                            Optional ByVal TdCss As String = "")
-        On Error Resume Next
         Dim ReStr, ShowUrl, rs, sqlstr
         Dim ChannelType = GetChannelProperty(articleType, "ChannelType", "C_dir")
         ReStr = "<table width=""100%""  border=""0"" cellspacing=""1"" cellpadding=""1"" class=""" & TableCss & """>"
@@ -71,7 +70,7 @@ Partial Public Class AppFun
                     & FixedLenText(rs("title").Value, textLen, "…") _
                     & "</font></a>" _
                     & "</td>"
-            if NotNull(dateFormat) then
+            if NotNull(dateFormat) AndAlso Not IsDBNull(rs("inputtime").Value) then
                 ReStr = ReStr & "<td class=""" & TdCss & """><div align=""right""><font color=""#999999"">" _
                     & CDate(rs("inputtime").Value).ToString(dateFormat) _
                     & "</font></div></td>"
@@ -101,11 +100,11 @@ Public Shared Function CreateClassadList(Optional ByVal classNum As Integer = 50
             ReStr += "<td  class=""" & TdCss & """>"
             if (rs("url").Value <> "") Then
                 ReStr += "[" & rs("type").Value & "]<a href=""" & AppConst.SiteUrl & "/classad/url.aspx?id=" & rs("adid").Value & _
-                         """ target=_blank title=""" & rs("title").Value & """>" & _
+                         """ target=_blank title=""" & HttpUtility.HtmlEncode(rs("title").Value & "") & """>" & _
                             FixedLenText(rs("title").Value, textLength, "…") & "</a>" & vbcrlf
             Else
                 ReStr += "[" & rs("type").Value & "]<a href=""" & GetDetailUrl(rs("adid").Value, "classad", Nothing, True) & _
-                         """ target=_blank title=""" & rs("title").Value & """>" & _
+                         """ target=_blank title=""" & HttpUtility.HtmlEncode(rs("title").Value & "") & """>" & _
                             FixedLenText(rs("title").Value, textLength, "…") & "</a>" & vbCrLf
             End If
             ReStr += "</td>"
