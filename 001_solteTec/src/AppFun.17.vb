@@ -31,8 +31,8 @@ Partial Public Class AppFun
             ' i counts items from 1, so with colNum 2 the row markup is added after items 2, 4, 6
             ' and so on. colNum must not be zero, because Mod by zero throws.
             If (i Mod colNum) = 0 Then
-                Pubstr = Pubstr & "<tr>"
                 Pubstr = Pubstr & "</tr>"
+                Pubstr = Pubstr & "<tr>"
             End If
             chushuju.Movenext()
             i += 1
@@ -53,9 +53,10 @@ Partial Public Class AppFun
         Dim Pubstr = "<table width=""100%""  border=""0"" cellspacing=""1"" cellpadding=""1"">"
         Dim rs = DBMS.Execute("select top " & newsNum & " * from Asean_Iinfo where i_ontop=" & ontopType & " order by id desc", ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockReadOnly)
 
-        ' When there are no rows, a single placeholder row is returned in place of the list.
+        ' When there are no rows, a single placeholder row is written in place of the list.
         If rs.EOF Then
-            Pubstr = "<tr><td>暂无推荐信息...</td></tr>"
+            Pubstr = Pubstr & "<tr><td>暂无推荐信息...</td></tr>"
+            rs.Close()
         Else
             Dim infoDate
             Do While Not rs.eof
@@ -95,7 +96,8 @@ Partial Public Class AppFun
         rs = DBMS.Execute("select top " & ordersNum & " * from Sql_OrderFrom order by id desc", ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockReadOnly)
 
         If rs.EOF Then
-            Newstr = "<tr><td>暂无订单...</td></tr>"
+            Newstr = Newstr & "<tr><td>暂无订单...</td></tr>"
+            rs.Close()
         Else
             Do While Not rs.eof
                 ' ProductsID must be non-null and fit an Integer, or CInt throws.
@@ -103,8 +105,8 @@ Partial Public Class AppFun
                                           "Shopping", Nothing, True)
                 Newstr = Newstr & "<tr>"
                 Newstr = Newstr & "<td height=""22"">" & GetNavPicture(intNavPic) & "</td>"
-                Newstr = Newstr & "<td height=""22"" width=120><a href=""#"" title=""订单号：" & EncodeHtmlValue(rs("OrderFormNum").value) & """>" & EncodeHtmlValue(rs("OrderFormNum").value) & "</td>"
-                Newstr = Newstr & "<td height=""22""><a href=" & rsUrl & " target=""_Blank"" title=""产品名称：" & EncodeHtmlValue(rs("P_name").value) & """><div align=""left"">" & EncodeHtmlValue(FixedLenText(rs("P_name").value, textLength, "…")) & "</div></td>"
+                Newstr = Newstr & "<td height=""22"" width=120><a href=""#"" title=""订单号：" & EncodeHtmlValue(rs("OrderFormNum").value) & """>" & EncodeHtmlValue(rs("OrderFormNum").value) & "</a></td>"
+                Newstr = Newstr & "<td height=""22""><a href=" & rsUrl & " target=""_Blank"" title=""产品名称：" & EncodeHtmlValue(rs("P_name").value) & """><div align=""left"">" & EncodeHtmlValue(FixedLenText(rs("P_name").value, textLength, "…")) & "</div></a></td>"
                 ' Here dateFmt goes straight to ToString, so a numeric value is not mapped through
                 ' GetDateFormat.
                 Newstr = Newstr & "<td height=""22"" width=30><div align=""right"">" & CDate(rs("inputtime").value).ToString(dateFmt) & "</div></td>"
@@ -129,7 +131,7 @@ Partial Public Class AppFun
         ' Only approved stars (star_pass=1) are listed, most recent star_date first.
         Dim rs = DBMS.Execute("Select Top " & starNum & " * From Asean_star Where star_pass=1 Order By star_date desc", ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockReadOnly)
         If rs.EOF Then
-            bodystr = "<tr><td>暂无企业明星...</td></tr>"
+            bodystr = bodystr & "<td>暂无企业明星...</td></tr>"
         Else
             Do While Not rs.EOF
                 ' The name is cut to 13 characters before it is encoded and is reused as the link
@@ -139,11 +141,11 @@ Partial Public Class AppFun
                 bodystr = bodystr & Chr(13) & Chr(10) & "<td width=""12%"" valign=""top""><table width=""96%"" height=""128""  border=""0"" cellpadding=""0"" cellspacing=""1"" bgcolor=""#EBEBEB"">"
                 bodystr = bodystr & Chr(13) & Chr(10) & "<tr bgcolor=""#FFFFFF""><td height=""70"" align=""center"" bgcolor=""#FFFFFF"">"
                 bodystr = bodystr & Chr(13) & Chr(10) & "<a href=""" & GetDetailUrl(CInt(rs("star_id").value), "Company",
-                                                                                    "stardetail", True) & """ targer=""_blank""><img src=""/company/star/" & EncodeHtmlValue(rs("star_pic").value) & """ alt=""" & EncodeHtmlValue(rs("star_name").value) & """ width=80 height=80 border=0>"
+                                                                                    "stardetail", True) & """ target=""_blank""><img src=""/company/star/" & EncodeHtmlValue(rs("star_pic").value) & """ alt=""" & EncodeHtmlValue(rs("star_name").value) & """ width=80 height=80 border=0>"
                 bodystr = bodystr & Chr(13) & Chr(10) & "</a></td>"
                 bodystr = bodystr & Chr(13) & Chr(10) & "</tr><tr>"
                 bodystr = bodystr & Chr(13) & Chr(10) & "<td height=""29"" align=""center"" bgcolor=""#FFFFFF"">姓名：<a href=""" & GetDetailUrl(CInt(rs("star_id").value), "Company",
-                                                                                                                                            "stardetail", True) & """ title=""" & EncodeHtmlValue(rs("star_name").value) & """ targer=""_blank"">" & rsUrl & "</a></td>"
+                                                                                                                                            "stardetail", True) & """ title=""" & EncodeHtmlValue(rs("star_name").value) & """ target=""_blank"">" & rsUrl & "</a></td>"
                 bodystr = bodystr & Chr(13) & Chr(10) & "</tr></table></td>"
                 rs.MoveNext()
             Loop
