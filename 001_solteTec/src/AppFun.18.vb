@@ -121,7 +121,7 @@ partial public Class AppFun
                 str = str & "<table width=""100%"" border=""0"" cellspacing=""0"" cellpadding=""0"">"
                 str = str & "<tr>"
                 str = str & "<td align=""center""><a href=""" & GetDetailUrl(rs("id").Value, Nothing, "products_detail", True)
-                str = str & """ target=""_blank""><img src=""/upload/info/" & HttpUtility.HtmlEncode(rs("p_smallpic").Value) & """ border=""0"" style=""border:1px #999999 solid"" height=""90"" width=""90""></a></td>"
+                str = str & """ target=""_blank""><img src=""" & AppConst.SiteUrl & "/upload/info/" & HttpUtility.HtmlEncode(rs("p_smallpic").Value) & """ border=""0"" style=""border:1px #999999 solid"" height=""90"" width=""90""></a></td>"
                 str = str & "</tr>"
                 str = str & "<tr>"
                 str = str & "<td height=""22"" align=""center""><a href="""
@@ -196,7 +196,7 @@ partial public Class AppFun
         End If
         ' The MailAddress constructor throws on an empty or malformed emailto, and nothing here
         ' catches it.
-        SendMail(New System.Net.Mail.MailAddress(emailto), Title, Mailbody, fromAddress, cc)
+        Return SendMail(New System.Net.Mail.MailAddress(emailto), Title, Mailbody, fromAddress, cc)
     End Function
 
 End Class
