@@ -7,6 +7,8 @@ Partial Public Class AppFun
     Public Shared Function SendMail(ByVal mailto As MailAddress, ByVal title As String, ByVal mailBody As String, Optional ByVal sender As MailAddress = Nothing, Optional ByVal cc As String = Nothing) As Object
         Dim rs = DBMS.Execute("SELECT C_emailserver, C_emailuser, C_emailpass FROM Asean_config", ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockReadOnly)
         If rs.EOF OrElse IsNull(rs("C_emailserver").Value) OrElse IsNull(rs("C_emailuser").Value) OrElse IsNull(rs("C_emailpass").Value) Then
+            rs.Close()
+            rs = Nothing
             ShowErrorMessage("请先在 <a href=""" & AppConst.SiteUrl & "/" & AppConst.ManagePath & "/Admin_site_config.aspx"">网站系统配置</a> 中设置邮件服务器及帐号密码！|")
             Return False
         End If
@@ -194,7 +196,7 @@ Partial Public Class AppFun
         Private Function ReplaceFunctionTag(ByVal match As Match) As String
             ' Set here because function tags carry a second group; LoopReplaceTag sets it back to
             ' "$1" for each pass.
-            _replacement = "$1($2)"
+            _replacement = "$1$2"
             Dim target, methodName, val As Object
             Dim targetType As Type
             If match.Value.StartsWith("[P") Then
