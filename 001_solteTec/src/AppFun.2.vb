@@ -135,6 +135,8 @@ Partial Public Class AppFun
                 Return False
             Else
                 If (rs.Fields("M_Habitus").Value < habitus) Then
+                    rs.Close()
+                    rs = Nothing
                     If Redirect Then
                         System.Web.HttpContext.Current.Response.Redirect("~/" & AppConst.UserPath & "/User_system_error.aspx?action=system")
                         System.Web.HttpContext.Current.Response.End()
@@ -142,6 +144,8 @@ Partial Public Class AppFun
                     Return False
                 Else
                     If checkConfirm AndAlso (rs.Fields("M_Habitus").Value = 0) AndAlso (Redirect) Then
+                        rs.Close()
+                        rs = Nothing
                         System.Web.HttpContext.Current.Response.Redirect("~/" & AppConst.UserPath & "/confirm.aspx")
                         Return False
                     End If
@@ -306,7 +310,7 @@ Partial Public Class AppFun
 
     Public Shared Function GetAlertMessageScript(ByVal StrMSG As String, Optional ByVal StrURL As String = Nothing)
         Dim t = "<script type='text/javascript'>" & vbCrLf
-        t = t & "alert(""" & StrMSG.Replace("\", "\\").Replace(vbCrLf, "\r\n") & """);" & vbCrLf
+        t = t & "alert(""" & StrMSG.Replace("\", "\\").Replace("""", "\""").Replace(vbCrLf, "\r\n") & """);" & vbCrLf
         If Not IsNull(StrURL) Then
             If StrURL.ToLower().StartsWith("history.go") Then
                 '如果有多个语句,防止最后的分号遗漏,特处理
