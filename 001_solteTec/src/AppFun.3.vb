@@ -36,10 +36,14 @@ Partial Public Class AppFun
         Dim sqlStr As String
 
         ' When no slot has this id, the result is Nothing, not an empty string.
-        If classRs.EOF Then Return Nothing
+        If classRs.EOF Then
+            classRs.Close()
+            Return Nothing
+        End If
         s_w = classRs.Fields("S_w").Value
         s_h = classRs.Fields("S_H").Value
         num = classRs.Fields("S_num").Value
+        classRs.Close()
         ' A value of 0 or less becomes 1, so the Mod tests below never divide by zero.
         colnum = IIf(colnum > 0, colnum, 1)
         ' Style 102 renders today's date as yyyy.mm.dd text before the range test against
@@ -72,10 +76,12 @@ Partial Public Class AppFun
         Next
         ' Pads num up to a full row. For example, num=5 and colnum=3 give 5 Mod 3 = 2, so num
         ' becomes 5+3-2 = 6.
-        colnum = Math.Min(num, colnum)
+        colnum = Math.Max(Math.Min(num, colnum), 1)
         If num Mod colnum > 0 Then
             num = num + colnum - (num Mod colnum)
-        Else
+        End If
+        ' A row of real ads that ends on a column break is closed before the placeholder cells.
+        If rs.RecordCount > 0 AndAlso rs.RecordCount < num AndAlso rs.RecordCount Mod colnum = 0 Then
             retStr &= vbNewLine & "    </tr>"
             retStr &= vbNewLine & "    <tr height=""5""></tr><tr>"
         End If
@@ -107,7 +113,10 @@ Partial Public Class AppFun
         sqlStr = "select * from Asean_keywordad where keyword='" & Replace(keyword, "'", "''") & "' and typeid=" & typeid & " and menuid=" & menuid & " and unit=1"
         rs = DBMS.Execute(sqlStr, ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockReadOnly)
         ' When no active ad matches, the result is Nothing.
-        If rs.EOF Then Return Nothing
+        If rs.EOF Then
+            rs.close()
+            Return Nothing
+        End If
 
         retStr = ""
         s_w = ""
@@ -182,6 +191,7 @@ Partial Public Class AppFun
             retStr &= "<option value=""" & EncodeAdValue(rs.Fields(valueColumn).Value) & """>" & EncodeAdValue(rs.Fields("name").Value) & "</option>" & vbNewLine
             rs.MoveNext()
         End While
+        rs.Close()
 
 
         Return retStr
