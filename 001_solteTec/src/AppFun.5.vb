@@ -28,6 +28,7 @@ Partial Public Class AppFun
         If infoType > 0 Then sql &= " and I_type=" & infoType
         sql &= GetInClassWhere(classes, "I_bigclassid", "I_smallclassid") & " order by id desc"
         rs = DBMS.Execute(sql, CursorTypeEnum.adOpenKeyset, LockTypeEnum.adLockReadOnly)
+        Try
         html = "<table width=""100%"" border=0 cellspacing=0 cellpadding=0><tr>"
         ' Stops early when fewer than rowCount records come back.
         For i As Integer = 1 To rowCount
@@ -119,6 +120,9 @@ Partial Public Class AppFun
         Next
         html &= vbCrLf & "</tr></table>"
         Return html
+        Finally
+            rs.Close()
+        End Try
     End Function
 
     Private Shared Function EncodeInfoText(ByVal value As Object) As String
