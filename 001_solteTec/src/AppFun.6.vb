@@ -130,6 +130,7 @@ Partial Public Class AppFun
             If (i Mod columnCount = 0) AndAlso Not rs.EOF Then text = text & vbcrlf & "</tr><tr>"
         Next
         text = text & vbcrlf & "</tr></table>"
+        rs.Close()
         Return text
     End Function
 
