@@ -45,10 +45,10 @@ Partial Public Class AppFun
                 content &= "<table width=""100%"" border=""0"" cellspacing=""1"" cellpadding=""1""  class=" & TableCss & ">"
                 content &= "<tr>"
                 '输出导航的图片或符号 
-                content = content & "<td clase=""" & TdCss & """>" & GetNavPicture(intNavPic) & "<A href=""" & GetDetailUrl(CInt(info("id").Value), "shopping", Nothing, True) & """ target=_blank>" & CovtTitle(FixedLenText(info("P_name").Value, textLength, "…")) & "</A></td>"
-                content = content & "<td clase=""" & TdCss & """><font color=#cc0000>[" & HttpUtility.HtmlEncode(Convert.ToString(info("P_price").Value)) & "元]</font></td>"
+                content = content & "<td class=""" & TdCss & """>" & GetNavPicture(intNavPic) & "<A href=""" & GetDetailUrl(CInt(info("id").Value), "shopping", Nothing, True) & """ target=_blank>" & CovtTitle(FixedLenText(info("P_name").Value, textLength, "…")) & "</A></td>"
+                content = content & "<td class=""" & TdCss & """><font color=#cc0000>[" & HttpUtility.HtmlEncode(Convert.ToString(info("P_price").Value)) & "元]</font></td>"
                 If onlineBuy = True Then
-                    content &= "<td align=""right"" width=""50px"" clase=""" & TdCss & """><a href=" & SiteUrl & "/shopping/ShoppingForm.aspx?id=" & info("id").Value & "><font color=" & onlineBuyColor & ">在线订购</font></a></td>"
+                    content &= "<td align=""right"" width=""50px"" class=""" & TdCss & """><a href=" & SiteUrl & "/shopping/ShoppingForm.aspx?id=" & info("id").Value & "><font color=" & onlineBuyColor & ">在线订购</font></a></td>"
                 End If
                 content &= "</tr></table>"
                 '内容结束 
@@ -108,6 +108,7 @@ Partial Public Class AppFun
             End If
 
         Next i
+        info.Close()
 
         content = content & vbCrLf & "</tr></table>"
 
