@@ -120,6 +120,7 @@ Partial Public Class AppFun
             'columnCount=2时，如果是奇数则到第二列，一行显示完了则退出循环，否则会导致空的td
             If i Mod columnCount = 0 AndAlso Not rs.EOF Then strContent &= vbCrLf & "</tr><tr>"
         Next
+        rs.Close()
         strContent &= vbCrLf & "</tr></table>"
         Return strContent
     End Function
