@@ -82,6 +82,8 @@ Partial Public Class AppFun
 			javaStr = javaStr & "</li>"
 			companyRs.MoveNext()
 		Loop
+		companyRs.close()
+		companyRs = Nothing
 		Return javaStr
 	End Function
 
@@ -93,7 +95,7 @@ Partial Public Class AppFun
 		companyRs = DBMS.Execute("select top " & rowCount & " C_name,C_info,C.id,C.C_userid,C_mb,M_Habitus from Asean_Company C left join Asean_Member M ON(C.c_userid=M.M_userid) Where M.M_Habitus<>0 order by C.id desc", 1, 1)
 		Do While Not companyRs.eof
 			javaStr = javaStr & "<li>"
-			javaStr = javaStr & GetCompanyHyperlink(companyRs("M_Habitus").Value, companyRs("id").Value, companyRs("C_userid").Value, companyRs("C_Name").Value)
+			javaStr = javaStr & GetCompanyHyperlink(companyRs("M_Habitus").Value, companyRs("id").Value, companyRs("C_userid").Value, companyRs("C_Name").Value, textLen, False)
 			javaStr = javaStr & "</li>"
 			companyRs.movenext()
 		Loop
