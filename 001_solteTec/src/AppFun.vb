@@ -67,7 +67,7 @@ Partial Public Class AppFun
         Dim code As String = "var " & varName & " = """";"
         For Each s As String In strs
             If s = "" Then Continue For
-            code &= vbCrLf & varName & " += """ & s.Replace("""", "\""") & """;"
+            code &= vbCrLf & varName & " += """ & s.Replace("\", "\\").Replace("""", "\""") & """;"
         Next
         code &= vbCrLf & "document.write(" & varName & ");" & vbCrLf
 
