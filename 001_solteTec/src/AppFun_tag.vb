@@ -52,6 +52,7 @@ Partial Public Class AppFun
         sql += GetInClassWhere(classes, "P_bigclassid", "P_smallclassid") & " order by id desc"
 
         rs = DBMS.Execute(sql, CursorTypeEnum.adOpenKeyset, LockTypeEnum.adLockReadOnly)
+        Try
 
         '创建单列产品列表
         sb = "<table style='width:100%;margin-top:1px' border=0 cellspacing=0 cellpadding=0><tr>"
@@ -99,7 +100,7 @@ Partial Public Class AppFun
                 If Not textRight Then
                     sb += "<td class=" & TdCss & "><a href=""" & GetDetailUrl(rs!id.Value, "products", Nothing, True) & """ target=_blank>" & CovtTitle(FixedLenText(rs!P_name.Value, textLength, "…")) & "</a></td>"
                 Else
-                    sb += "<td class=" & TdCss & "><a href=""" & GetDetailUrl(rs!id.Value, "products", Nothing, True) & """ target=_blank><span class=font14b>" & CovtTitle(FixedLenText(rs!P_name.Value, textLength, "…")) & "<span></a></td>"
+                    sb += "<td class=" & TdCss & "><a href=""" & GetDetailUrl(rs!id.Value, "products", Nothing, True) & """ target=_blank><span class=font14b>" & CovtTitle(FixedLenText(rs!P_name.Value, textLength, "…")) & "</span></a></td>"
                 End If
                 sb += "</tr>"
                 ' Company, contact and phone are shown only beside the picture.
@@ -134,6 +135,9 @@ Partial Public Class AppFun
             End If
         Next
         sb += vbCrLf & "</tr></table>"
+        Finally
+            rs.Close()
+        End Try
 
         Return sb
 
