@@ -94,7 +94,9 @@ Public MustInherit Class ChannelPage
         strFind = Text.RegularExpressions.Regex.Replace(strFind, "\|+", "|")
         ' Trimming the outer bars keeps empty alternatives out of the group. For example,
         ' "steel|pipe|" becomes "(steel|pipe)".
-        strFind = "(" + strFind.Trim("|"c) + ")"
+        strFind = strFind.Trim("|"c)
+        If strFind.Length = 0 Then Return strText
+        strFind = "(" + strFind + ")"
 
         ' IgnoreCase matches any casing, and $1 in HighlightFormat writes back the text as found,
         ' so its original case is kept.
