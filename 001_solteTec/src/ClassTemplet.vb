@@ -27,9 +27,9 @@ Public Class ClassTemplet
         templet = "~/" & AppConst.MBPath & "/" & GetChannel() & "/" & templet
         If Not IO.File.Exists(HttpContext.Current.Server.MapPath(templet)) Then Return False
 
-        ' The query string is not empty here because the class id was read from it, so it already
-        ' starts with "?" and "&" can be appended.
-        HttpContext.Current.RewritePath(templet, "", HttpContext.Current.Request.Url.Query & "&Redirect=true", True)
+        ' The query string is not empty here because the class id was read from it, so once its
+        ' leading "?" is removed "&" can be appended.
+        HttpContext.Current.RewritePath(templet, "", HttpContext.Current.Request.Url.Query.TrimStart("?"c) & "&Redirect=true", True)
 
         HttpContext.Current.Server.Transfer(templet)
 
