@@ -121,7 +121,7 @@ Public MustInherit Class DynamicTag
 
     Public Shared Function GetContext(ByVal tagnName As String, ByVal sqlselect As String, ByVal html As String, ByVal args As Object(), ByVal lng As CodeLanguage) As String
         Dim strClassName As String = ""
-        Dim tag As SQLTagBase = TryCast(BuildCore(tagnName, sqlselect, html, CodeLanguage.VB, True, strClassName).CompiledAssembly.CreateInstance(strClassName), SQLTagBase)
+        Dim tag As SQLTagBase = TryCast(BuildCore(tagnName, sqlselect, html, lng, True, strClassName).CompiledAssembly.CreateInstance(strClassName), SQLTagBase)
         tag.SetParams(args)
         Return tag.GetContext()
     End Function
