@@ -167,6 +167,7 @@ Public Class MakeHtml
             entry.AddMakeEntity(channelDir & "/index.aspx", channelDir & "/index.html", True, False, Nothing)
             rst.MoveNext()
         End While
+        rst.Close()
 
         AddTask(entry, startupMake)
     End Sub
@@ -296,7 +297,9 @@ Public Class MakeHtml
 
         ' Each task calls StartupMakeHtml when it finishes, which chains the queue.
         task.MakeFinished = New ThreadStart(AddressOf StartupMakeHtml)
-        makingTask.Add(task)
+        SyncLock makingTask
+            makingTask.Add(task)
+        End SyncLock
         If startupMake Then StartupMakeHtml()
     End Sub
 
@@ -306,7 +309,9 @@ Public Class MakeHtml
             If t.HasTask Then
                 hasTask = True
                 t.MakeFinished = New ThreadStart(AddressOf StartupMakeHtml)
-                makingTask.Add(t)
+                SyncLock makingTask
+                    makingTask.Add(t)
+                End SyncLock
             End If
         Next
         If startupMake AndAlso hasTask Then StartupMakeHtml()
@@ -472,9 +477,11 @@ Public Class MakeHtml
 
     Public Shared ReadOnly Property IsBusy() As Boolean
         Get
-            For Each t As MakeTask In makingTask
-                If t.IsBusy Then Return True
-            Next
+            SyncLock makingTask
+                For Each t As MakeTask In makingTask
+                    If t.IsBusy Then Return True
+                Next
+            End SyncLock
             Return False
         End Get
     End Property
