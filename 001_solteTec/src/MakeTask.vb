@@ -55,7 +55,7 @@ Public Class MakeTask
     End Property
     Public ReadOnly Property IsBusy() As Boolean
         Get
-            If CanContinue Then Return False Else Return (currentAction And (MakeAction.AddEntity Or MakeAction.MakeHtml)) <> 0
+            If Not CanContinue OrElse IsFinished Then Return False Else Return (currentAction And (MakeAction.AddEntity Or MakeAction.MakeHtml)) <> 0
         End Get
     End Property
 
@@ -113,7 +113,7 @@ Public Class MakeTask
 
     Public Sub StartTask()
         If IsBusy Then Exit Sub
-        Me.currentAction = Me.currentAction And (Not (MakeAction.Cancel Or MakeAction.Suspend))
+        Me.currentAction = Me.currentAction And (Not (MakeAction.Cancel Or MakeAction.Suspend Or MakeAction.Finished))
         Dim th As Threading.Thread
         If AppFun.NotNull(sqlSelect) Then
             th = New Threading.Thread(AddressOf StartTaskCore)
@@ -124,12 +124,13 @@ Public Class MakeTask
     End Sub
 
     Private Sub StartTaskCore()
-        If AppFun.IsNull(channel) Then Throw New ArgumentNullException("频道类型不允许为空！")
-        Dim tmp = AppConst.SiteRootPath & channel
-        If Not IO.Directory.Exists(tmp) Then Throw New ArgumentOutOfRangeException("无效的频道类型！")
+        Try
         Dim rst As Recordset = Nothing
         Me.currentAction = Me.currentAction Or MakeAction.AddEntity
         Try
+            If AppFun.IsNull(channel) Then Throw New ArgumentNullException("频道类型不允许为空！")
+            Dim tmp = AppConst.SiteRootPath & channel
+            If Not IO.Directory.Exists(tmp) Then Throw New ArgumentOutOfRangeException("无效的频道类型！")
             Dim srcurl = channel & "/" & pageName & ".aspx?id={0}"
             Dim dests = channel & "/" & MakeHtml.GetColumnHtml(pageName, "{0}", iType, Nothing, Nothing)
             makingList.Clear() : rst = DBMS.Execute(sqlSelect, CursorTypeEnum.adOpenKeyset, LockTypeEnum.adLockReadOnly)
@@ -145,9 +146,14 @@ Public Class MakeTask
                 StartMakeCore()
             Else
                 makingList.Clear()
+                Me.currentAction = Me.currentAction And Not MakeAction.AddEntity
                 Dim th As New Threading.Thread(MakeFinished)
                 th.Start()
             End If
+        End Try
+        Catch ex As Exception
+            AppFun.WriteException(ex)
+            If Not IsFinished Then Me.currentAction = Me.currentAction And Not (MakeAction.AddEntity Or MakeAction.MakeHtml)
         End Try
     End Sub
 
@@ -159,14 +165,14 @@ Public Class MakeTask
     ''' <param name="overwriteFile">如果文件存在是否覆盖原文件，默认为true。</param>
     ''' <param name="checkList">是否检查重复(相同页面会重复生成)。</param>
     Public Sub AddMakeEntity(ByVal strUrl As String, Optional ByVal strFile As String = Nothing, Optional ByVal overwriteFile As Boolean = True, Optional ByVal checkList As Boolean = False, Optional ByVal strHtml As String = Nothing)
-        If checkList Then
-            SyncLock makingList
+        SyncLock makingList
+            If checkList Then
                 For Each m As MakeEntity In makingList
                     If String.Compare(m.Url, strUrl, True) = 0 Then Exit Sub
                 Next
-            End SyncLock
-        End If
-        makingList.Add(New MakeEntity(strUrl, strFile, strHtml, overwriteFile))
+            End If
+            makingList.Add(New MakeEntity(strUrl, strFile, strHtml, overwriteFile))
+        End SyncLock
         Threading.Thread.Sleep(10)
     End Sub
     ''' <summary>添加要生成的栏目页面。</summary>
@@ -185,10 +191,24 @@ Public Class MakeTask
         Me.currentAction = (Me.currentAction And Not (MakeAction.Cancel Or MakeAction.Suspend)) Or MakeAction.AddEntity Or MakeAction.MakeHtml
         Try
             While makingList.Count > 0 AndAlso CanContinue
-                Dim m As MakeEntity = makingList(0)
-                m.Make()
-                madeList.Add(m)
-                makingList.Remove(m)
+                Dim m As MakeEntity = Nothing
+                SyncLock makingList
+                    If makingList.Count = 0 Then Exit While
+                    m = makingList(0)
+                End SyncLock
+                Try
+                    m.Make()
+                Catch ex As Exception When Not MakeHtml.ExceptionStop
+                    AppFun.WriteException(Name & "：" & Me.channel & "：" & Me.pageName)
+                    AppFun.WriteException(m.Url & "，" & m.HtmlUrl)
+                    AppFun.WriteException(ex)
+                End Try
+                SyncLock madeList
+                    madeList.Add(m)
+                End SyncLock
+                SyncLock makingList
+                    makingList.Remove(m)
+                End SyncLock
                 If MakeHtml.IntervalPages > 0 AndAlso _
                     MakeHtml.MakeSleep > 0 AndAlso madeList.Count Mod MakeHtml.IntervalPages = 0 Then
                     Threading.Thread.Sleep(MakeHtml.MakeSleep * 1000)
@@ -205,9 +225,8 @@ Public Class MakeTask
             AppFun.WriteException(ex)
             If MakeHtml.ExceptionStop Then Throw ex
         Finally
-            madeList.Clear()
             If IsCancel Then madeList.Clear()
-            If CanContinue Then currentAction = currentAction Or MakeAction.Finished
+            If CanContinue Then currentAction = currentAction Or MakeAction.Finished Else currentAction = currentAction And Not (MakeAction.AddEntity Or MakeAction.MakeHtml)
             Dim th As New Thread(MakeFinished)
             th.Start()
         End Try
@@ -250,7 +269,9 @@ Public Class MakeTask
     ''' 将任务设为取消状态，终止生成进程。</summary>
     Public Sub Cancel()
         Me.currentAction = Me.currentAction Or MakeAction.Cancel
-        Me.makingList.Clear()
+        SyncLock Me.makingList
+            Me.makingList.Clear()
+        End SyncLock
     End Sub
     ''' <summary>暂停生成任务。
     ''' 将任务设为暂停状态，任务可继续。</summary>
