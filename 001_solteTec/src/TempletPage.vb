@@ -161,7 +161,9 @@ Public MustInherit Class TempletPage
                             ' query value, which defaults to 0. It is then stored as the
                             ' "ThreeClassId" variable.
                             Dim bid As Object = AppFun.IsNull(Request.QueryString("id"), 0)
-                            bid = GetThreeClassId(bid)
+                            Dim detailId As Integer
+                            Integer.TryParse(CStr(bid), detailId)
+                            bid = GetThreeClassId(detailId)
                             SetVariable("ThreeClassId", bid)
                             Return id & "." & bid
                         End If
@@ -256,7 +258,7 @@ Public MustInherit Class TempletPage
         ' Mod throws.
         Dim i As Object = 1
         Dim rs As Object = DBMS.Execute("select * from Asean_SmallClass where PSC_bigid=" & BigClassId & " order by PSC_reorder Asc,id desc", ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockReadOnly)
-        Dim html As Object = "<table widht=""100%"" cellpadding=""0"" cellspacing=""0"" boder=""0""><tr>"
+        Dim html As Object = "<table width=""100%"" cellpadding=""0"" cellspacing=""0"" border=""0""><tr>"
         While Not rs.eof
             html = html & "<td width=""10%"" height=""23"" >·<a href=""" & AppFun.GetSortUrl(BigClassId, rs("id").Value) & """ class=""0008"">" & HttpUtility.HtmlEncode(rs("PSC_name").Value) & "</a>"
             If showCounts Then
