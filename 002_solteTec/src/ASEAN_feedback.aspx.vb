@@ -32,8 +32,12 @@ Public Class Question
         sql &= " order by showye desc, id desc"
         rs = DBMS.Execute(sql, CursorTypeEnum.adOpenKeyset, LockTypeEnum.adLockReadOnly)
         rs.PageSize = AppConst.SiteListnum
-        ' A missing page number means page 1; an empty result keeps its position.
-        If Not rs.EOF Then rs.AbsolutePage = AppFun.IsNull(Request("page"), 1)
+        ' A missing, non-numeric or below-one page number means page 1, one past the end means
+        ' the last page; an empty result keeps its position.
+        Dim page As Integer
+        If Not Integer.TryParse(Request("page"), page) OrElse page < 1 Then page = 1
+        If page > rs.PageCount Then page = rs.PageCount
+        If Not rs.EOF Then rs.AbsolutePage = page
     End Sub
 
     Protected Sub Send()
