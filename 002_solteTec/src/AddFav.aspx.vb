@@ -13,7 +13,7 @@ Public Class user_user_person_AddFav
                 response.Write("javascript:history.go(-1);</SCRIPT>")
                 response.End()
             End If
-            iname = cs("iname").value
+            iname = System.Web.HttpUtility.JavaScriptStringEncode(Convert.ToString(cs("iname").value))
             cs.close
             cs = Nothing
             sql = "select * from cfavorite" _
