@@ -36,6 +36,8 @@ Public Class Admin_Admin_SQLTag_Add
                 rs.Fields("T_Type").Value = type
                 rs.Update()
                 Me.Response.Redirect("Admin_SQLTag.aspx")
+            Catch ex As System.Threading.ThreadAbortException
+                Throw
             Catch ex As Exception
                 AppFun.ShowAlertMessage(ex.Message, "history.go(-1);", True)
                 Return
