@@ -35,8 +35,8 @@ Public Class Admin_Admin_votemodify
     End Sub
 
     Sub Modify()
-        Dim id = AppFun.IsNull(Me.Request("classid"), 0)
-        Call DBMS.ExecNonQuery("update Asean_voteclass set title='" & Replace(Me.Request("Title"), "'", "''") & "',style='" & Replace(Me.Request("style"), "'", "''") & "',kg=" & AppFun.IsNull(Me.Request("kg"), 0) & ",overtime='" & Replace(AppFun.IsNull(Me.Request("overtime"), "2100.01.01"), "'", "''") & "' where id=" & id, CursorTypeEnum.adOpenKeyset, LockTypeEnum.adLockReadOnly)
+        Dim id = Val(AppFun.IsNull(Me.Request("classid"), 0))
+        Call DBMS.ExecNonQuery("update Asean_voteclass set title='" & Replace(Me.Request("Title"), "'", "''") & "',style='" & Replace(Me.Request("style"), "'", "''") & "',kg=" & Val(AppFun.IsNull(Me.Request("kg"), 0)) & ",overtime='" & Replace(AppFun.IsNull(Me.Request("overtime"), "2100.01.01"), "'", "''") & "' where id=" & id, CursorTypeEnum.adOpenKeyset, LockTypeEnum.adLockReadOnly)
 
         ' 保存候选项
         Dim ColorList As String() = Me.Request("color").Split(",")
