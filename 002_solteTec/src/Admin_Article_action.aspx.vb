@@ -192,11 +192,12 @@ Public Class Admin_Article_action
         Dim oRs As ADODB.Recordset = DBMS.Execute("select * from " & tableName & "bigclass", ADODB.CursorTypeEnum.adOpenDynamic, ADODB.LockTypeEnum.adLockPessimistic)
         oRs.AddNew()
         oRs.Fields("ClassName").Value = Request.Form("ClassName")
-        ' From here to the end of the sub, errors are resumed. A failing Channelid assignment
+        ' Errors are resumed only for the Channelid assignment. A failing Channelid assignment
         ' is discarded by Err.Clear, and the row is still saved without it.
         On Error Resume Next
         oRs.Fields("Channelid").Value = channelid
         Err.Clear()
+        On Error GoTo 0
         oRs.Update()
         oRs.Close()
         oRs = Nothing
