@@ -18,14 +18,14 @@ Public Class Admin_Admin_Backup_data
         Select Case LCase(Request("act"))
             Case "backup"
                 Try
-                    DBMS.ExecNonQuery("BACKUP DATABASE {0} TO DISK=N'{1}", databasename, bak_file)
+                    DBMS.ExecNonQuery("BACKUP DATABASE [{0}] TO DISK=N'{1}'", Replace(databasename, "]", "]]"), Replace(bak_file, "'", "''"))
                     AppFun.ShowAlertMessage("数据库备份成功！")
                 Catch ex As Exception
                     AppFun.ShowAlertMessage("<font color=red>" & ex.Message & "</font>")
                 End Try
             Case "restore"
                 Try
-                    DBMS.ExecNonQuery("RESTORE DATABASE {0} FROM DISK=N'{1}", databasename, bak_file)
+                    DBMS.ExecNonQuery("RESTORE DATABASE [{0}] FROM DISK=N'{1}'", Replace(databasename, "]", "]]"), Replace(bak_file, "'", "''"))
                     AppFun.ShowAlertMessage("数据库恢复成功！")
                 Catch ex As Exception
                     AppFun.ShowAlertMessage("<font color=red>" & ex.Message & "</font>")
