@@ -81,6 +81,7 @@ Public Class Admin_Company_MakeHtml
 			uid = Replace(uid & "", "'", "''")
 			id = Arr(i)
 			DBMS.Execute("delete from Asean_company where id=" & CLng(id), CursorTypeEnum.adOpenKeyset, LockTypeEnum.adLockReadOnly)
+			If uid = "" Then Continue For
 			DBMS.Execute("delete from Asean_Member where M_userid='" & uid & "'", CursorTypeEnum.adOpenKeyset, LockTypeEnum.adLockReadOnly)
 			DBMS.Execute("delete from Asean_jifeng where D_userid='" & uid & "'", CursorTypeEnum.adOpenKeyset, LockTypeEnum.adLockReadOnly)
 			DBMS.Execute("delete from Asean_info where I_userid='" & uid & "'", CursorTypeEnum.adOpenKeyset, LockTypeEnum.adLockReadOnly)
