@@ -8,6 +8,7 @@ Public Class Admin_MakeHtml
     Protected Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         '取消
         If AppFun.NotNull(Request.QueryString("cancel")) Then
+            AppFun.CheckAdminLogin("Ghtml", True)
             ' The query value is turned into a boolean and passed as it is to MakeHtml.Cancel.
             Dim obj = AppFun.IsTrue(Request.QueryString("cancel"))
             MakeHtml.Cancel(obj)
@@ -16,6 +17,7 @@ Public Class Admin_MakeHtml
         End If
         '暂停
         If AppFun.NotNull(Request.QueryString("suspend")) Then
+            AppFun.CheckAdminLogin("Ghtml", True)
             Dim obj = AppFun.IsTrue(Request.QueryString("suspend"))
             MakeHtml.Suspend(obj)
             Response.Redirect("Admin_MakeHtml.aspx?action=0")
@@ -23,6 +25,7 @@ Public Class Admin_MakeHtml
         End If
         '重新开始
         If AppFun.NotNull(Request.QueryString("resume")) Then
+            AppFun.CheckAdminLogin("Ghtml", True)
             MakeHtml.ResumeAll()
             Response.Redirect("Admin_MakeHtml.aspx?action=0")
             Return
