@@ -101,7 +101,7 @@ Public Class Admin_SQLTag
         Dim binPath = Path.Combine(AppConst.SiteRootPath, "bin")
 
         For Each dllFile As String In Directory.GetFiles(binPath, "b2b.ST_*.dll")
-            On Error Resume Next
+            Try
             Dim assembly = System.Reflection.Assembly.LoadFile(dllFile)
 
             If assembly Is Nothing Then Continue For
@@ -128,6 +128,8 @@ Public Class Admin_SQLTag
                     tag = Nothing
                 End If
             Next
+            Catch ex As Exception
+            End Try
         Next
         AppFun.ShowAlertMessage("共有" & count & "标签导入成功！", "Admin_SQLTag.aspx", True)
     End Sub
