@@ -32,6 +32,8 @@ Partial Class Admin_SelectClass
                     lstClasses.Items.Add(itm)
                     rsSmall.MoveNext()
                 End While
+                rsSmall.Close()
+                rsSmall = Nothing
                 Rs.MoveNext()
             End While
             Rs.Close()
