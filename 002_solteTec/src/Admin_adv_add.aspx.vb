@@ -46,6 +46,7 @@ Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBas
                 Rs("A_unit").Value = 0
             end if
             Rs.update
+            Rs.close
                 ShowAlertMessage("广告投放成功", "Admin_adv_add.aspx", True)
     End Select
 
