@@ -39,6 +39,8 @@ Public Class Admin_Admin_adv_edit
             ' Only A_unit gets a default of 0. The other fields are stored exactly as submitted.
             rs("A_unit").Value = AppFun.IsNull(Request("A_unit"), 0)
             rs.update()
+            rs.Close()
+            rs = Nothing
 
             ' typeid and unit are carried back to the list page.
             AppFun.ShowAlertMessage("广告修改成功", "Admin_Adv_list.aspx?typeid=" & _typeid & "&unit=" & _unit & "", True)
