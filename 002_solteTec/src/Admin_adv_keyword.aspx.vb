@@ -139,12 +139,16 @@ Public Class Admin_Admin_adv_keyword
 
         If rprs.eof Then
             AppFun.ShowAlertMessage("此会员的还没有产生积分!")
+            rprs.close()
+            adrs.close()
         Else
             ' Whole days from datatimeT to datatimeD; 200 points over 45 days costs 200 / 30 * 45
             ' = 300.
             Dim jifeng = CLng(adrs("jifeng").Value / 30 * cd)
             Dim jifenged = AppFun.IsNull(rprs("D_num").Value, 0)
             If jifenged < jifeng Then
+                rprs.close()
+                adrs.close()
                 AppFun.ShowAlertMessage("此会员的积分点数不足", "Admin_adv_keyword.aspx?menuid=" & menuid & "&typeid=" & typeid & "", True)
                 ' Ends the request, so neither the points nor the approval flag change.
                 Response.End()
