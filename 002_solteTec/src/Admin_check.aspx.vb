@@ -20,7 +20,9 @@ Public Class Admin_Admin_check
         A_userid = Request.Form("A_userid")
         A_pass = AppFun.MD5Encrypt(Request.Form("A_pass"), A_userid)
         lngsafetynumber = LCase(Request.Form("lngsafetynumber"))
-        If LCase(Session("GetCode")) <> lngsafetynumber Then
+        Dim savedCode As String = LCase(Session("GetCode"))
+        Session.Remove("GetCode")
+        If savedCode = "" OrElse savedCode <> lngsafetynumber Then
             AppFun.ShowErrorMessage("安全码不正确！|")
             Exit Sub
         End If
