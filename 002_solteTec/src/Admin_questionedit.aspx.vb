@@ -14,8 +14,8 @@ Partial Public Class Admin_Admin_questionedit
         If Request("act") = "save" Then
             Rs.Fields("comment").Value = Request.Form("comment")
             Rs.Fields("title").Value = Request.Form("title")
-            ' Every save resets both f_datetime and retime to the current time.
-            Rs.Fields("f_datetime").Value = DateTime.Now
+            ' Every save sets retime to the current time; f_datetime is only filled in when it is empty.
+            If IsDBNull(Rs.Fields("f_datetime").Value) Then Rs.Fields("f_datetime").Value = DateTime.Now
             Rs.Fields("pass").Value = Request.Form("pass")
             Rs.Fields("recontent").Value = Request.Form("recontent")
             Rs.Fields("retime").Value = DateTime.Now
