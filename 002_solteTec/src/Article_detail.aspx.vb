@@ -92,7 +92,7 @@ Public Class Article_detail
         GetRelevance = ""
         On Error Resume Next
         SearchKeyword = IsNull(Rs("keyword").value, "")
-        If SearchKeyword = "" Then GetRelevance = "没有相关" & ChannelSortName & "！<br>"
+        If SearchKeyword = "" Then Return "没有相关" & ChannelSortName & "！<br>"
         Sql = "Select top 10 id,Title,inputtime from Aldano_" & ChannelType & " where ("
         KeywordArray = Split(Trim(SearchKeyword), ",")
         For i = 0 To UBound(KeywordArray)
