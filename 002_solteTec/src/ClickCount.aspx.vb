@@ -12,7 +12,7 @@ Public Class Article_ClickCount
         If Id = 0 Then Response.End()
 
         rs = DBMS.Execute("SELECT id, hits FROM Aldano_" & ChannelType & " WHERE id=" & Id, adOpenDynamic, adLockPessimistic)
-        If rs.eof Then Response.End()
+        If rs.eof Then rs.close() : Response.End()
         rs("hits").Value = IsNull(rs("hits").Value, 0) + 1
 
         rs.Update()
