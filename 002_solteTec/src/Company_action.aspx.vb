@@ -21,7 +21,7 @@ Public Class Admin_Company_action
                 Rs.update
                 Rs.close
                 Rs = Nothing
-                Response.Write("<script language=javascript>" & vbCrLf & "alert('取消推荐成功！');" & vbCrLf & "location='Company_list.aspx?page=" & pageNo & "&tj=" & Tj & "';" & vbCrLf & "</script>")
+                Response.Write("<script language=javascript>" & vbCrLf & "alert('取消推荐成功！');" & vbCrLf & "location='Company_list.aspx?page=" & HttpUtility.JavaScriptStringEncode(pageNo & "") & "&tj=" & HttpUtility.JavaScriptStringEncode(Tj & "") & "';" & vbCrLf & "</script>")
             End If
 
         ElseIf Request("action") = "tjpass" Then '广告推荐
@@ -53,12 +53,18 @@ Public Class Admin_Company_action
             If AppFun.ContainStr(roptjunit, "7", ","c) Then
                 roptjnum = roptjnum + surplusdate * rsjfset("company_hot").Value
             End If
+            rsjfset.close
+            rsjfset = Nothing
             RsJF = DBMS.Execute("select * from Asean_jifeng where D_userid='" & Replace(rs2("c_userid").Value & "", "'", "''") & "'", 1, 2)
             If RsJF.eof Then
                 Response.Write("<script language=javascript>alert('此会员的还没有产生积分!');history.go(-1);</script>")
+                RsJF.close
+                rs2.close
                 Response.End
             ElseIf RsJF("D_num").Value < roptjnum Then
                 Response.Write("<script language=javascript>alert('此会员的积分不够提交本次广告!');history.go(-1);</script>")
+                RsJF.close
+                rs2.close
                 Response.End
             Else
                 RsJF("D_num").Value = RsJF("D_num").Value - roptjnum
@@ -69,7 +75,7 @@ Public Class Admin_Company_action
                 rs2.update
                 rs2.close
                 rs2 = Nothing
-                Response.Write("<script language=javascript>" & vbCrLf & "alert('审核推荐成功！');" & vbCrLf & "location='Company_list.aspx?page=" & pageNo & "&tj=" & Tj & "';" & vbCrLf & "</script>")
+                Response.Write("<script language=javascript>" & vbCrLf & "alert('审核推荐成功！');" & vbCrLf & "location='Company_list.aspx?page=" & HttpUtility.JavaScriptStringEncode(pageNo & "") & "&tj=" & HttpUtility.JavaScriptStringEncode(Tj & "") & "';" & vbCrLf & "</script>")
             End If
         End If
     End Sub
