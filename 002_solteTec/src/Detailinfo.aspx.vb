@@ -44,6 +44,7 @@ Public Class DetailInfo
         ' With no matching row the fixed message is returned before any field is read. It goes
         ' through the same JavaScript conversion as a normal fragment.
         If Rs.EOF Then
+            Rs.Close()
             Return "无效的商机编号！"
         End If
 
@@ -282,6 +283,7 @@ Public Class DetailInfo
             strResult += vbCrLf & "</table>"
         End If
 
+        Rs.Close()
         Return strResult
     End Function
 
@@ -295,6 +297,7 @@ Public Class DetailInfo
         Long.TryParse(Request("id"), infoId)
         Rs = DBMS.Execute("select * from SQL_info WHERE ID=" & infoId, ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockReadOnly)
         If Rs.EOF Then
+            Rs.Close()
             Return "无效的商机编号！"
         End If
 
@@ -482,6 +485,7 @@ Public Class DetailInfo
             strResult += vbCrLf & "</table>"
         End If
 
+        Rs.Close()
         Return strResult
     End Function
 
@@ -495,6 +499,7 @@ Public Class DetailInfo
         Long.TryParse(Request("id"), infoId)
         Rs = DBMS.Execute("select * from SQL_info WHERE ID=" & infoId, ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockReadOnly)
         If Rs.EOF Then
+            Rs.Close()
             Return "无效的商机编号！"
         End If
 
@@ -541,6 +546,7 @@ Public Class DetailInfo
         strResult += vbCrLf & "</tr>"
         strResult += vbCrLf & "</table>"
 
+        Rs.Close()
         Return strResult
     End Function
 
