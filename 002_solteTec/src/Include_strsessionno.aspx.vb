@@ -4,7 +4,7 @@ Public Class Include_strsessionno
         Dim User_Title, rs, strsessionno
         If AppConst.CookieUserID <> "" Then
             rs = DBMS.Execute("select * From Asean_Member Where M_userid='" & Replace(AppConst.CookieUserID, "'", "''") & "'", ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockReadOnly)
-            User_Title = rs("M_Habitus").Value
+            If Not rs.EOF Then User_Title = rs("M_Habitus").Value
             Select Case User_Title
                 Case 3
                     User_Title = "免费会员"
