@@ -59,7 +59,10 @@ Partial Public Class Info_list
         ' Setting AbsolutePage on an empty result raises an error, so an empty list keeps the
         ' cursor at EOF and renders only the header and footer rows.
         If Not rslist.EOF Then
-            rslist.AbsolutePage = IsNull(Request("page"), 1)
+            Dim pageNo As Integer = IsNull(Request("page"), 1)
+            If pageNo > rslist.PageCount Then pageNo = rslist.PageCount
+            If pageNo < 1 Then pageNo = 1
+            rslist.AbsolutePage = pageNo
         End If
         Recordsets.Add(rslist)
     End Sub
@@ -158,7 +161,7 @@ Partial Public Class Info_list
             strs = strs & vbCrLf & "<br><font color=""#999999"">Uptime:" & FormatDateTime(rslist.Fields("I_FBtime").Value, DateFormat.ShortDate) & " Hit:" & rslist.Fields("I_hits").Value & "</font>"
             strs = strs & vbCrLf & "<br>"
             ' CountInfo runs once for each listed lead.
-            strs = strs & vbCrLf & "<a href=""search.aspx?keyword=" & HtmlText(rslist.Fields("C_name").Value) & """>查看该会员所有供求信息</a>[共<span class=""ClassTitle14""><font face=""Verdana, Arial, Helvetica, sans-serif"">" & CountInfo(rslist.Fields("I_userid").Value, True) & "</font></span>条]"
+            strs = strs & vbCrLf & "<a href=""search.aspx?keyword=" & HtmlText(System.Web.HttpUtility.UrlEncode(Convert.ToString(rslist.Fields("C_name").Value), Request.ContentEncoding)) & """>查看该会员所有供求信息</a>[共<span class=""ClassTitle14""><font face=""Verdana, Arial, Helvetica, sans-serif"">" & CountInfo(rslist.Fields("I_userid").Value, True) & "</font></span>条]"
             strs = strs & vbCrLf & "<div style=""float:right;padding-right:10px;padding-top:5px;"">" & GetMemberTypeLogo(rslist.Fields("M_Habitus").Value) & "</div>"
             strs = strs & vbCrLf & "</div>"
             strs = strs & vbCrLf & "</td>"
