@@ -30,6 +30,7 @@ Public Class Admin_Info_manage_add
         ' anything is inserted.
         if r2.eof Then
             Response.Write("<script>alert('该用户还没有创建公司库');history.go(-1);</script>")
+            r2.close
             Response.End
         end if
         r2.close
