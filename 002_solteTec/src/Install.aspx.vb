@@ -128,6 +128,7 @@ End Sub
 			FoundErr = True
 			ErrMsg = ErrMsg & "<br><li>您输入的确认码和系统产生的不一致，请重新输入。</li>"
 		End If
+		Session("GetCode") = ""
 		
         If FoundErr = True Then
             Exit Sub
@@ -224,6 +225,7 @@ End Sub
         End If
         If Err.Number <> 0 Then
             ErrMsg = ErrMsg & "<br><li>删除此安装文件（Install.aspx）失败，错误原因：" & Err.Description & "<br>请手动删除此文件。"
+            Response.Write(ErrMsg)
             Err.Clear()
         Else
             Response.Write("删除此安装文件（Install.aspx）成功！<br><br><a href='Index.aspx'>点此开始使用系统</a>")
