@@ -38,7 +38,12 @@ Public Class Admin_Links_set
         ' A dynamic cursor with a pessimistic lock lets the fetched row be written back through
         ' Update.
         Dim rsslink As Object = DBMS.Execute("select * from Asean_friendlink where id=" & Val(id), ADODB.CursorTypeEnum.adOpenDynamic, ADODB.LockTypeEnum.adLockPessimistic)
-
+        If rsslink.EOF Then
+            rsslink.close
+            rsslink = Nothing
+            AppFun.ShowAlertMessage("记录不存在!", "Links_manger.aspx", True)
+            Exit Sub
+        End If
         rsslink("l_name").Value = l_name
         rsslink("l_url").Value = L_url
         rsslink("L_order").Value = L_order
