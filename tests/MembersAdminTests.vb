@@ -114,6 +114,7 @@ Public Class MembersAdminTests
         Assert.Contains("此用户名已被占用", admin.GetPage("/Admin/Member_add_check.aspx?u=" & uid))
         Assert.Contains("公司" & uid, admin.Post("/Admin/Member_manage.aspx?usertype=3", "keyword", uid))
         Assert.Contains("User_system_main.aspx", New Site().Login(uid, "pw" & uid))
+        Assert.Contains("value=""2000-1-1""", admin.GetPage("/Admin/Company_edit.aspx?id=" & CompanyId(New Site(), uid))) ' the founding date is kept
     End Sub
 
     <Fact>

@@ -75,7 +75,7 @@ Public Class Admin_Member_add
             Dim aaa
             aaa = Split(arr2(j), "|")
             bclasList = bclasList & aaa(0) & ","
-            sclasList = sclasList & aaa(1) & ","
+            sclasList = sclasList & If(UBound(aaa) >= 1, aaa(1), "") & ","
         Next
         c_ProductsBclas = Left(bclasList, Len(bclasList) - 1)
         c_ProductsSclas = Left(sclasList, Len(sclasList) - 1)
@@ -109,6 +109,7 @@ Public Class Admin_Member_add
             checkcompany("C_PeopleCount").Value = c_peoplecount
             checkcompany("C_Turnover").Value = c_turnover
             checkcompany("C_CEO").Value = c_ceo
+            checkcompany("C_CreateTime").Value = c_createtime
             checkcompany("C_Certificate").Value = c_certificate
             checkcompany("C_RegFund").Value = c_regfund
             checkcompany("C_Url").Value = c_companyurl
