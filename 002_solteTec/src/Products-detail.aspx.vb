@@ -16,6 +16,13 @@ Public Class Products_detail
         rslist = New ADODB.Recordset()
         rslist = DBMS.Execute("select P_name,P_pattern,P_smallPic,p_hits,P_BigClassID,p_smallclassID,P_from,P_Explain,P_pic,Aldano_Productscn.id,Aldano_Productscn.Isprice,Aldano_Productscn.P_Price,P_Userid,Aldano_Company.C_name,Aldano_Company.c_ceo,Aldano_Company.C_logo,Aldano_Company.C_cy,Aldano_Company.C_CreateTime from Aldano_Productscn left join Aldano_Company on(Aldano_Company.C_userid=Aldano_Productscn.P_userid) where Aldano_Productscn.id=" & DetailId, CursorTypeEnum.adOpenKeyset, LockTypeEnum.adLockPessimistic)
 
+        If rslist.EOF Then
+            rslist.Close()
+            DBMS.Close()
+            Response.StatusCode = 404
+            Response.End()
+        End If
+
         SetVariable("BigClassId", rslist.Fields("P_BigClassID").Value)
         SetVariable("SmallClassId", rslist.Fields("p_smallclassID").Value)
 
@@ -153,6 +160,7 @@ Public Class Products_detail
 
     <PageTag("公司信息")> _
     Protected Function CompanyInfo() As [String]
+        On Error Resume Next
         Dim the_html = ""
         the_html = the_html & vbNewLine & "<table style=""width:100%; height:38"" class=""boardMain"" id=""mainTable"" cellspacing=""0"" cellpadding=""0"" border=""0"">"
         the_html = the_html & vbNewLine & "<tbody style=""DISPLAY: none"">"
@@ -241,7 +249,7 @@ Public Class Products_detail
         the_html = the_html & vbNewLine & "</tr>"
         the_html = the_html & vbNewLine & "<tr>"
         the_html = the_html & vbNewLine & "<td style=""height:20""><div align=""center""><B>公司主页：</b></div></td>"
-        the_html = the_html & vbNewLine & "<td><a href=""" & rsc.Fields("C_url").Value & """ target=""_blank"">" & rsc.Fields("C_url").Value & "</a></td>"
+        the_html = the_html & vbNewLine & "<td><a href=""" & SafeUrl(rsc.Fields("C_url").Value) & """ target=""_blank"">" & HttpUtility.HtmlEncode(Convert.ToString(rsc.Fields("C_url").Value)) & "</a></td>"
         the_html = the_html & vbNewLine & "</tr>"
         the_html = the_html & vbNewLine & "</table></td>"
         the_html = the_html & vbNewLine & "</tr>"
@@ -256,12 +264,12 @@ Public Class Products_detail
         Dim the_html = ""
         the_html = the_html & vbNewLine & "<table style=""width:100%""  border=""0"" cellspacing=""0"" cellpadding=""0"">"
         the_html = the_html & vbNewLine & "<tr>"
-        the_html = the_html & vbNewLine & "<td style=""height:24"" colspan=""2"" class=""Font14b"">产品名称：" & rslist.Fields("P_name").Value & "</td>"
+        the_html = the_html & vbNewLine & "<td style=""height:24"" colspan=""2"" class=""Font14b"">产品名称：" & HttpUtility.HtmlEncode(Convert.ToString(rslist.Fields("P_name").Value)) & "</td>"
         the_html = the_html & vbNewLine & "</tr>"
-        If AppFun.IsNull(rslist.Fields("P_pattern").Value) = False Then the_html = the_html & vbNewLine & "<tr><td style=""height:12"" colspan=""2"">产品型号：" & rslist.Fields("P_pattern").Value & "</td></tr>"
-        If AppFun.IsNull(rslist.Fields("P_from").Value) = False Then the_html = the_html & vbNewLine & "<tr><td style=""height:12"" colspan=""2"">产品产地：" & rslist.Fields("P_from").Value & "</td></tr>"
+        If AppFun.IsNull(rslist.Fields("P_pattern").Value) = False Then the_html = the_html & vbNewLine & "<tr><td style=""height:12"" colspan=""2"">产品型号：" & HttpUtility.HtmlEncode(Convert.ToString(rslist.Fields("P_pattern").Value)) & "</td></tr>"
+        If AppFun.IsNull(rslist.Fields("P_from").Value) = False Then the_html = the_html & vbNewLine & "<tr><td style=""height:12"" colspan=""2"">产品产地：" & HttpUtility.HtmlEncode(Convert.ToString(rslist.Fields("P_from").Value)) & "</td></tr>"
         the_html = the_html & vbNewLine & "<tr>"
-        the_html = the_html & vbNewLine & "<td style=""height:24"">公&nbsp;&nbsp;&nbsp;&nbsp;司：" & rslist.Fields("C_name").Value & "</td>"
+        the_html = the_html & vbNewLine & "<td style=""height:24"">公&nbsp;&nbsp;&nbsp;&nbsp;司：" & HttpUtility.HtmlEncode(Convert.ToString(rslist.Fields("C_name").Value)) & "</td>"
         the_html = the_html & vbNewLine & "<td style=""width:150"" rowspan=""4""><div align=""center"">"
         the_html = the_html & vbNewLine & "<script type=""Text/JavaScript"" src=""../Include/online_style1.aspx?Aseanec_userid=" & p_userid & """></script>"
         the_html = the_html & vbNewLine & "</div></td>"
@@ -304,6 +312,14 @@ Public Class Products_detail
 
     Function GetCompUrl(ByVal onlyDetail)
         GetCompUrl = AppFun.GetCompanyUrl(rsmm.Fields("M_Habitus").Value, rsc.Fields("id").Value, rsmm.Fields("M_userid").Value, onlyDetail)
+    End Function
+
+    Private Function SafeUrl(ByVal url As Object) As String
+        Dim s As String = Trim(Convert.ToString(url))
+        Dim colon As Integer = s.IndexOf(":"c)
+        Dim slash As Integer = s.IndexOf("/"c)
+        If colon >= 0 AndAlso (slash < 0 OrElse colon < slash) AndAlso Not s.StartsWith("http:", StringComparison.OrdinalIgnoreCase) AndAlso Not s.StartsWith("https:", StringComparison.OrdinalIgnoreCase) Then s = ""
+        Return HttpUtility.HtmlAttributeEncode(s)
     End Function
 
     <PageTag("企业LOGO")> _
@@ -377,7 +393,7 @@ Public Class Products_detail
     <PageTag("记录总数")> _
     Protected ReadOnly Property RecordCount() As Int32
         Get
-            Return rslist.RecordCount
+            Return Strs.RecordCount
         End Get
     End Property
 
