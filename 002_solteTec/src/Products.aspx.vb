@@ -62,7 +62,10 @@ Public Class Sitemb_Products
         Else
 
             rsp.PageSize = 18
-            rsp.AbsolutePage = AppFun.IsNull(Request("page"), 1)
+            Dim pageNo As Integer
+            If Not Integer.TryParse(Request("page"), pageNo) OrElse pageNo < 1 Then pageNo = 1
+            If pageNo > rsp.PageCount Then pageNo = rsp.PageCount
+            rsp.AbsolutePage = pageNo
 
             For k = 1 To rsp.PageSize
                 If rsp.EOF Then Exit For
