@@ -191,16 +191,16 @@ Public Class Products_sendjx_msg
         Dim MM_editRedirectUrl As Object = fromemail
 
         Dim sFromName As Object = "留言询价"
+        If title = "" Or id = "" Then
+            Response.Write("<script>alert('对不起，由于系统原因您发送的邮件不成功\n请返回重新发送!');history.go(-1);</script>")
+            Response.End()
+        End If
         AppFun.SendMail(toemail, subject, body, MM_editRedirectUrl, fromname)
 
         Dim strSelect As Object
         Dim rs As Object
         strSelect = "select * from Asean_xunjia"
         rs = DBMS.Execute(strSelect, CursorTypeEnum.adOpenDynamic, LockTypeEnum.adLockOptimistic)
-        If subject = "" Or id = "" Then
-            Response.Write("<script>alert('对不起，由于系统原因您发送的邮件不成功\n请返回重新发送!');history.go(-1);</script>")
-            Response.End()
-        End If
         rs.addnew()
         rs("Title").Value = subject
         rs("I_id").Value = id
