@@ -30,7 +30,7 @@ Public Class Admin_Article_Recyclebin
         sqlOrder = Request.QueryString("Order")
         sql = "select {0}.*, {0}bigclass.ClassName from {0} left join {0}bigclass on ({0}bigclass.id={0}.BigClassID) where Deled=1 "
         If Passed <> "" Then sql = sql & "and passed=" & Val(Passed) & " "
-        If sqlc <> 0 Then sql = sql & "and {0}.BigClassID=" & Val(sqlc) & " " '栏目搜索
+        If Val("" & sqlc) <> 0 Then sql = sql & "and {0}.BigClassID=" & Val(sqlc) & " " '栏目搜索
         If sqlk <> "" Then sqlk = Replace(sqlk, "'", "''")
         If sqlk <> "" Then sql = sql & "and ({0}.Title like '%" & sqlk & "%' or EditAuthor like '" & sqlk & "' or keyword like '%" & sqlk & "%' or Author like '" & sqlk & "') " ' 关键字
         If Channeltype = "article" Then sql = sql & " and {0}.Channelid=" & channelid & " "
