@@ -4,13 +4,13 @@ Public Class SMS_addfriend
   Protected u_id, f_id
   Public Sub Page_Load(sender As Object, e As EventArgs) Handles Me.Load
     dim action = request("action")
-    if action = "message" then addfriend()
     u_id = AppConst.CookieUserID : f_id = request.querystring("id")
   if u_id = "" or f_id = "" then
     response.write("<script language='Javascript'>alert('未知错误！');history.back(1)</script>") : response.End()
   elseif u_id = f_id then
     response.write("<script language='Javascript'>alert('对不起，自己不能添加自己');window.close();</script>") : response.End()
   end if
+    if action = "message" then addfriend()
   end sub
 
  Public sub addfriend()
