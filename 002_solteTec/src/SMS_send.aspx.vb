@@ -16,12 +16,14 @@ Public Class SMS_send : Inherits MemberSmsPage
 		' so this must run before any of them render.
 		Session("recvid") = recvid
 		Dim rs = DBMS.Execute("select M_name,M_face,M_Email,C_name from Asean_Member left join Asean_Company on(Asean_Company.c_userid=Asean_Member.m_userid) where M_userid='" & SqlText(Session("recvid")) & "'", ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockReadOnly)
-		recvname = rs("M_name").Value
-		' An empty name is shown as a fixed placeholder instead of a blank.
-		If recvname = "" Then recvname = "匿名"
-		recvmail = rs("M_Email").Value
-		recvface = rs("M_face").Value
-		C_name = rs("c_name").Value
+		If Not rs.eof Then
+			recvname = rs("M_name").Value
+			' An empty name is shown as a fixed placeholder instead of a blank.
+			If recvname = "" Then recvname = "匿名"
+			recvmail = rs("M_Email").Value
+			recvface = rs("M_face").Value
+			C_name = rs("c_name").Value
+		End If
 
 	End Sub
 	Private Function SqlText(ByVal value As Object) As String
@@ -36,6 +38,7 @@ Public Class SMS_send : Inherits MemberSmsPage
 	Function namecard()
 		Dim m_userid = Session("recvid")
 		Dim rs = DBMS.Execute("select Asean_Member.m_habitus,Asean_Member.M_name,M_sex,C_name,C_logo,C_mode,Asean_Company.id as c_id,C_PurveyProducts,C_BuyProducts,C_mb from Asean_Member left join Asean_Company on (Asean_Member.M_userid=Asean_Company.C_userid) where M_userid='" & SqlText(m_userid) & "'", ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockReadOnly)
+		If rs.eof Then rs.close() : Return ""
 		Dim cwurl = AppFun.GetCompanyUrl(rs("m_habitus").Value, rs("c_id").Value, m_userid)
 		Dim strTemp
 		strTemp = ""
