@@ -4,7 +4,7 @@ Public Class user_User_Info_action
     Sub Page_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         ' Only S values 1 to 4 act. Any other value does nothing. The page number defaults to 1.
         Dim page = IsNull(Request.QueryString("page"), 1), _Action As Object = Request.QueryString("S")
-        Select Case _Action
+        Select Case Val(_Action & "")
             Case 1
                 Del(page)
             Case 2
@@ -37,12 +37,16 @@ Public Class user_User_Info_action
                 JFRS("D_endtime").Value = DateTime.Now.AddDays(1)
                 JFRS("D_ip").Value = Request.ServerVariables("LOCAL_ADDR")
                 JFRS.update()
+                JFRS.close
+                JFRS = Nothing
             Else
                 ' The counter drops by one only while the deleted listing's deadline has not yet
                 ' passed. Expired listings leave the count unchanged.
                 If Now() <= j Then
                     JFRS("D_num").Value = JFRS("D_num").Value - 1
                     JFRS.update()
+                    JFRS.close
+                    JFRS = Nothing
                 Else
                     JFRS("D_num").Value = JFRS("D_num").Value
                     JFRS.update()
@@ -53,10 +57,10 @@ Public Class user_User_Info_action
 
 
             If Not RS.Eof Then
+                MakeHtml.DeleteHtmlPage("Info", "detail", _Id, Nothing)
                 RS.Delete()
                 ShowAlertMessage("记录删除成功！", "User_info_list.aspx?page=" & page & "", True)
             Else
-                MakeHtml.DeleteHtmlPage("Info", "detail", _Id, Nothing)
                 ShowAlertMessage("找不到相应记录！", "User_info_list.aspx?page=" & page & "", True)
             End If
             RS.Close() : RS = Nothing
@@ -80,7 +84,9 @@ Public Class user_User_Info_action
                 RS.Close() : RS = Nothing
                 ShowAlertMessage("您的供求商机已重发成功,截止时间是：" & _EndTime & "。\n经过我们的审核后您的信息将正式对外公布，请稍等!", "User_info_list.aspx?page=" & page & "", True)
             Else
+                RS.Close() : RS = Nothing
                 ShowAlertMessage("找不到相应记录！", "User_info_list.aspx?page=" & page & "", True)
+                Exit Sub
             End If
 
             JFRS = DBMS.Execute("select * from Asean_jifeng where D_userid='" & Replace(CookieUserID, "'", "''") & "'", 1, 2)
@@ -92,6 +98,8 @@ Public Class user_User_Info_action
                 JFRS("D_endtime").Value = DateTime.Now.AddDays(1)
                 JFRS("D_ip").Value = Request.ServerVariables("LOCAL_ADDR")
                 JFRS.update()
+                JFRS.close
+                JFRS = Nothing
             Else
                 JFRS("D_num").Value = JFRS("D_num").Value + 1
                 JFRS.update()
