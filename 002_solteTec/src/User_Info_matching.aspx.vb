@@ -6,8 +6,15 @@ Public Class user_User_Info_matching
         Dim id = Request.QueryString("ID")
         Dim rs, temp, [type], ys, keywords
         Rs = Execute("select I_keyword,I_type from Asean_info where ID=" & Val(ID))
+        If Rs.EOF Then
+            Rs.close
+            Rs = nothing
+            Exit Sub
+        End If
         temp = Rs("I_keyword").Value
         [type] = Rs("I_type").Value
+        Rs.close
+        Rs = nothing
         If [type] = 1 Then
             ys = 2
         Else
@@ -18,8 +25,6 @@ Public Class user_User_Info_matching
         For i = 0 To UBound(keywords)
             Response.Redirect("../Info/search.aspx?keyword=" & keywords(i) & "&I_type=" & ys & "")
         Next
-        Rs.close
-        Rs = nothing
     End Sub
 
 End Class
