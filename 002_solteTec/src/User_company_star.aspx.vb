@@ -20,7 +20,8 @@ Public Class user_user_company_star
 			If AppFun.IsNull(rsstar("star_pic")) Then
 				Response.Write("<img src=""images/noworkshop.gif""  name=""pic"" width=""100"" border=0 height=""100"" id=""pic"">")
 			Else
-				Response.Write("<a href=" & AppConst.SiteUrl & "/company/star/" & rsstar("star_pic").Value & " target=_blank><img src=""/company/star/" & rsstar("star_pic").Value & """ alt=""浏览大图""  name=""pic"" width=""100"" height=""100"" id=""pic"" border=""0""></a>")
+				Dim picName As String = Server.HtmlEncode(CStr(rsstar("star_pic").Value))
+				Response.Write("<a href=""" & AppConst.SiteUrl & "/company/star/" & picName & """ target=_blank><img src=""/company/star/" & picName & """ alt=""浏览大图""  name=""pic"" width=""100"" height=""100"" id=""pic"" border=""0""></a>")
 			End If
 		End If
 	End Sub
