@@ -39,6 +39,8 @@ Public Class user_User_guest_Send
         AppFun.ShowAlertMessage("留言已成功发送给了 : " & userSend, "User_guest_company.aspx", True)
     End Sub
 
+    Private Shared ReadOnly KeepExts As String() = {".jpg", ".jpeg", ".gif", ".png", ".bmp", ".txt", ".pdf", ".doc", ".docx", ".xls", ".xlsx", ".ppt", ".pptx", ".zip", ".rar"}
+
     Function UploadFile(ByVal upload As FileUpload, ByVal fileIdx As Integer) As Object
         If AppFun.IsNull(upload.FileName) Then Return ""
 
@@ -47,7 +49,8 @@ Public Class user_User_guest_Send
         If Not Directory.Exists(saveDir) Then Directory.CreateDirectory(saveDir)
 
         fileName = (DateTime.Now.ToString("yyyyMMddHHmmssfff") & fileIdx & ".bak")
-        fileName = Path.ChangeExtension(fileName, Path.GetExtension(upload.FileName))
+        Dim upExt As String = Path.GetExtension(upload.FileName).ToLowerInvariant()
+        If Array.IndexOf(KeepExts, upExt) >= 0 Then fileName = Path.ChangeExtension(fileName, upExt)
         upload.SaveAs(Path.Combine(saveDir, fileName))
 
         Return (upload.FileName & ":" & fileName & "|")
