@@ -15,11 +15,11 @@ Public Class user_User_info_paixu
 
     Sub paixu()
         Check
-        ExecNonQuery("update Asean_info Set I_paixu=5 where I_userid='" & CookieUserID & "' and id=" & Val(request("id")))
+        ExecNonQuery("update Asean_info Set I_paixu=5 where I_userid='" & Replace(CookieUserID, "'", "''") & "' and id=" & Val(request("id")))
         ShowAlertMessage("商机推荐设置成功", "User_info_list.aspx")
     End Sub
     Sub cancel()
-        ExecNonQuery("update Asean_info Set I_paixu=0 where I_userid='" & CookieUserID & "' and id=" & Val(request("id")))
+        ExecNonQuery("update Asean_info Set I_paixu=0 where I_userid='" & Replace(CookieUserID, "'", "''") & "' and id=" & Val(request("id")))
         ShowAlertMessage("商机推荐取消成功", "User_info_list.aspx")
     End Sub
 
@@ -27,13 +27,13 @@ Public Class user_User_info_paixu
     Sub Check()
         Dim num, m_num, rs, habitus, scid
         scid = request("scid")
-        Dim id = ExecScalar("select count(id) as s_id from Asean_info where I_userid='" & CookieUserID & "'" & " and I_SmallClassId=" & Val(scid) & " and I_paixu=5")
+        Dim id = ExecScalar("select count(id) as s_id from Asean_info where I_userid='" & Replace(CookieUserID, "'", "''") & "'" & " and I_SmallClassId=" & Val(scid) & " and I_paixu=5")
         if id >= 1 then
             response.Write("<script language=javascript>alert(""不能重复推荐同一行业的信息.详细信息请查看帮助文档!"");history.go(-1);</script>")
             response.End()
         end if
-        m_num = ExecScalar("select count(Id) as I_id from Asean_info where I_userid='" & CookieUserID & "' and I_paixu=5")
-        rs = ExecScalar("select M_Habitus,id from Asean_Member where M_userid='" & CookieUserID & "'")
+        m_num = ExecScalar("select count(Id) as I_id from Asean_info where I_userid='" & Replace(CookieUserID, "'", "''") & "' and I_paixu=5")
+        rs = ExecScalar("select M_Habitus,id from Asean_Member where M_userid='" & Replace(CookieUserID, "'", "''") & "'")
         habitus = 0
         select case rs
             case 3
