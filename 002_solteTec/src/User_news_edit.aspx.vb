@@ -11,7 +11,7 @@ Public Class user_User_news_edit
         Dim id As Object = IsNull(Me.Request.QueryString("id"), 0)
         If id = 0 Then ShowErrorMessage("ID号不正确！")
         ers = execute("select * from Asean_CoNews where id=" & CLng(id), adOpenKeyset, adLockPessimistic)
-        If ers.eof Then ShowErrorMessage("没有找到相应的新闻记录！|")
+        If ers.eof OrElse ers.Fields("userid").value.ToString() <> CookieUserID.ToString() Then ShowErrorMessage("没有找到相应的新闻记录！|")
         If Me.Request.Form("Send") = "ok" Then
             ers.Fields("BigClassID").value = CLng(Me.Request.Form("BigClassID"))
             ers.Fields("Title").value = Me.Request.Form("Title")
