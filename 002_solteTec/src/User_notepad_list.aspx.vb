@@ -36,7 +36,7 @@ Public Class user_user_notepad_list
                 AppFun.ShowAlertMessage("找不到相应记录！", "User_notepad_list.aspx", True)
                 Me.Response.End()
             End If
-            DBMS.Execute("Delete From Asean_Notepad Where Id=" & CLng(intId), adOpenKeyset, adLockReadOnly)
+            DBMS.Execute("Delete From Asean_Notepad Where Id=" & CLng(intId) & " and userid='" & Replace(CookieUserID, "'", "''") & "'", adOpenKeyset, adLockReadOnly)
             Me.Response.Write("<script language=javascript>" & vbCrLf & _
              "alert(""记录已成功删除！"");" & vbCrLf & _
              "location='User_notepad_list.aspx'" & vbCrLf & _
