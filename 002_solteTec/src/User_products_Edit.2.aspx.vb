@@ -17,7 +17,7 @@ Public Class user_User_products_EditClass
         If theId = 0 Then
             ShowAlertMessage("找不到相应记录！", "User_products_Class.aspx", True)
         End If
-        Rs = DBMS.Execute("Select * From Asean_MemberClass Where Mc_Userid='" & CookieUserID & "' And Id=" & theId, CursorTypeEnum.adOpenKeyset, LockTypeEnum.adLockReadOnly)
+        Rs = DBMS.Execute("Select * From Asean_MemberClass Where Mc_Userid='" & CStr(CookieUserID).Replace("'", "''") & "' And Id=" & theId, CursorTypeEnum.adOpenKeyset, LockTypeEnum.adLockReadOnly)
         If Rs.EOF Then
             ShowAlertMessage("找不到相应记录！", "User_products_Class.aspx", True)
         End If
@@ -46,6 +46,12 @@ Public Class user_User_products_EditClass
         Dim Mc_Explain = Request.Form("MC_Explain")
         Dim theId = IsNull(Request.Form("theId"), 0)
         Dim Rs As Object = DBMS.Execute("Select * From Asean_MemberClass Where MC_Userid='" & CookieUserID & "' And Id=" & Val(theId), CursorTypeEnum.adOpenDynamic, LockTypeEnum.adLockPessimistic)
+        If Rs.EOF Then
+            Rs.Close()
+            Rs = Nothing
+            Call ShowAlertMessage("找不到相应记录！", "User_products_Class.aspx", True)
+            Exit Sub
+        End If
         Rs("MC_Name").Value = Mc_Name
         Rs("MC_Explain").Value = Mc_Explain
         Rs.Update()
