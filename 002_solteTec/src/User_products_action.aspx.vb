@@ -5,7 +5,7 @@ Public Class user_User_products_action
     Public Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Dim strpage, iStatus
         strpage = IsNull(Request.QueryString("page"), 1)
-        iStatus = CLng(Request.QueryString("Action"))
+        iStatus = Val(IsNull(Request.QueryString("Action"), "0"))
         Select Case iStatus
             Case 1 '上架
                 Rest(strpage)
@@ -34,7 +34,7 @@ Public Class user_User_products_action
             Call ShowAlertMessage("找不到相应记录！", "User_products_list.aspx?page=" & page & "", True)
             Exit Sub
         End If
-        rs = DBMS.Execute("Select P_Unit,id From Asean_Productscn Where P_Userid='" & CookieUserID & "' And Id=" & ID, CursorTypeEnum.adOpenDynamic, LockTypeEnum.adLockPessimistic)
+        rs = DBMS.Execute("Select P_Unit,id From Asean_Productscn Where P_Userid='" & Replace(CookieUserID, "'", "''") & "' And Id=" & ID, CursorTypeEnum.adOpenDynamic, LockTypeEnum.adLockPessimistic)
         If Not rs.Eof Then
             rs("P_Unit").Value = 1
             rs.Update()
@@ -54,7 +54,7 @@ Public Class user_User_products_action
             Call ShowAlertMessage("找不到相应记录！", "User_products_list.aspx?page=" & page & "", True)
             Exit Sub
         End If
-        rs = DBMS.Execute("Select P_Unit,id From Asean_Productscn Where P_Userid='" & CookieUserID & "' And Id=" & ID, CursorTypeEnum.adOpenDynamic, LockTypeEnum.adLockPessimistic)
+        rs = DBMS.Execute("Select P_Unit,id From Asean_Productscn Where P_Userid='" & Replace(CookieUserID, "'", "''") & "' And Id=" & ID, CursorTypeEnum.adOpenDynamic, LockTypeEnum.adLockPessimistic)
         If Not rs.Eof Then
             rs("P_Unit").Value = 2
             rs.Update()
@@ -74,9 +74,9 @@ Public Class user_User_products_action
             Call ShowAlertMessage("找不到相应记录！", "User_products_list.aspx?page=" & page & "", True)
             Exit Sub
         End If
-        rs = DBMS.Execute("Select id,P_Pic From Asean_Productscn Where P_Userid='" & CookieUserID & "' And Id=" & ID, CursorTypeEnum.adOpenDynamic, LockTypeEnum.adLockPessimistic)
+        rs = DBMS.Execute("Select id,P_Pic From Asean_Productscn Where P_Userid='" & Replace(CookieUserID, "'", "''") & "' And Id=" & ID, CursorTypeEnum.adOpenDynamic, LockTypeEnum.adLockPessimistic)
         '---判断是否购买积分---
-        rs2 = DBMS.Execute("select * from Asean_jifeng where D_userid='" & CookieUserID & "'", CursorTypeEnum.adOpenKeyset, LockTypeEnum.adLockPessimistic)
+        rs2 = DBMS.Execute("select * from Asean_jifeng where D_userid='" & Replace(CookieUserID, "'", "''") & "'", CursorTypeEnum.adOpenKeyset, LockTypeEnum.adLockPessimistic)
         If rs2.eof Then
             rs2.addnew()
             rs2("D_userid").value = CookieUserID
@@ -117,9 +117,11 @@ Public Class user_User_products_action
             Call ShowAlertMessage("找不到相应记录！", "User_products_Class.aspx", True)
             Exit Sub
         End If
-        rs = DBMS.Execute("Select * From Asean_MemberClass Where Mc_Userid='" & CookieUserID & "' And Id=" & ID, CursorTypeEnum.adOpenDynamic, LockTypeEnum.adLockPessimistic)
-        rs("MC_OrderBy").Value = CLng(rs("MC_OrderBy").Value) + 1
-        rs.Update()
+        rs = DBMS.Execute("Select * From Asean_MemberClass Where Mc_Userid='" & Replace(CookieUserID, "'", "''") & "' And Id=" & ID, CursorTypeEnum.adOpenDynamic, LockTypeEnum.adLockPessimistic)
+        If Not rs.Eof Then
+            rs("MC_OrderBy").Value = CLng(rs("MC_OrderBy").Value) + 1
+            rs.Update()
+        End If
         rs.Close()
         rs = Nothing
         Response.Redirect("User_products_Class.aspx")
@@ -132,9 +134,11 @@ Public Class user_User_products_action
             Call ShowAlertMessage("找不到相应记录！", "User_products_Class.aspx", True)
             Exit Sub
         End If
-        rs = DBMS.Execute("Select * From Asean_MemberClass Where Mc_Userid='" & CookieUserID & "' And Id=" & ID, CursorTypeEnum.adOpenDynamic, LockTypeEnum.adLockPessimistic)
-        rs("MC_OrderBy").Value = CLng(rs("MC_OrderBy").Value) - 1
-        rs.Update()
+        rs = DBMS.Execute("Select * From Asean_MemberClass Where Mc_Userid='" & Replace(CookieUserID, "'", "''") & "' And Id=" & ID, CursorTypeEnum.adOpenDynamic, LockTypeEnum.adLockPessimistic)
+        If Not rs.Eof Then
+            rs("MC_OrderBy").Value = CLng(rs("MC_OrderBy").Value) - 1
+            rs.Update()
+        End If
         rs.Close()
         rs = Nothing
         Response.Redirect("User_products_Class.aspx")
@@ -146,14 +150,16 @@ Public Class user_User_products_action
             Call ShowAlertMessage("找不到相应记录！", "User_products_list.aspx?page=" & page & "", True)
             Exit Sub
         End If
-        rs = DBMS.Execute("Select id From Asean_MemberClass Where Mc_Userid='" & CookieUserID & "' And Id=" & ID, CursorTypeEnum.adOpenDynamic, LockTypeEnum.adLockPessimistic)
+        rs = DBMS.Execute("Select id From Asean_MemberClass Where Mc_Userid='" & Replace(CookieUserID, "'", "''") & "' And Id=" & ID, CursorTypeEnum.adOpenDynamic, LockTypeEnum.adLockPessimistic)
         If Not rs.Eof Then
-            DBMS.Execute("Update Asean_Productscn Set P_MyClassID=0 Where P_Userid='" & CookieUserID & "' And P_MyClassID=" & ID, CursorTypeEnum.adOpenKeyset, LockTypeEnum.adLockReadOnly)
+            DBMS.Execute("Update Asean_Productscn Set P_MyClassID=0 Where P_Userid='" & Replace(CookieUserID, "'", "''") & "' And P_MyClassID=" & ID, CursorTypeEnum.adOpenKeyset, LockTypeEnum.adLockReadOnly)
             rs.Delete()
             Call ShowAlertMessage("分类删除成功，该分类下的所有产品已转移至未分类！", "User_products_Class.aspx", True)
         Else
             Call ShowAlertMessage("找不到相应记录！", "User_products_list.aspx?page=" & page & "", True)
         End If
+        rs.Close()
+        rs = Nothing
     End Sub
     '设为推荐
     Public Sub setflash(ByVal strpage)
@@ -169,17 +175,17 @@ Public Class user_User_products_action
             Call P_mb_tj_sum(rs)
         End If
 
-        DBMS.ExecNonQuery("update Asean_Productscn set P_mb_tj=1 where P_userid='" & CookieUserID & "' and id=" & ID & "", CursorTypeEnum.adOpenKeyset, LockTypeEnum.adLockReadOnly)
+        DBMS.ExecNonQuery("update Asean_Productscn set P_mb_tj=1 where P_userid='" & Replace(CookieUserID, "'", "''") & "' and id=" & ID & "", CursorTypeEnum.adOpenKeyset, LockTypeEnum.adLockReadOnly)
         AppFun.CreateMemberProductXML(CookieUserID)
         Call ShowAlertMessage("设置成功！", "User_products_list.aspx?page=" & strpage & "", True)
     End Sub
     Public Sub P_mb_tj_sum(ByVal Strsum)
         Dim rs
-        rs = DBMS.ExecScalar("select count(id) from Asean_Productscn Where P_userid='" & CookieUserID & "' and P_mb_tj=1")
-        If Strsum = 11 AndAlso rs > 12 Then
+        rs = DBMS.ExecScalar("select count(id) from Asean_Productscn Where P_userid='" & Replace(CookieUserID, "'", "''") & "' and P_mb_tj=1")
+        If Strsum = 11 AndAlso rs >= 12 Then
             Response.Write("<script language='javascript'>alert(""对不起，您推荐的产品数量已经超过12个了."");history.go(-1);</script>")
             Response.End()
-        ElseIf Strsum = 6 AndAlso rs > 8 Then
+        ElseIf Strsum = 6 AndAlso rs >= 8 Then
             Response.Write("<script language='javascript'>alert(""对不起，您推荐的产品数量已经超过8个了."");history.go(-1);</script>")
             Response.End()
         End If
