@@ -43,6 +43,7 @@ Public Class PublicSiteTests
             "C_ProductssClas2", s.BigClass & "|" & s.SmallClass, "C_Info", "专业生产水泵" & s.Tag,
             "C_CreateTimeY", "2000", "C_CreateTimeM", "1", "C_CreateTimeD", "1")
         If Not html.Contains("信息修改成功") Then Throw New InvalidOperationException("company profile failed: " & html)
+        SetLevel(s.UserId, 6) ' a paying member's products show without approval
         Return s
     End Function
 

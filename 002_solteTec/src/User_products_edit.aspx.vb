@@ -57,7 +57,7 @@ Public Class user_User_products_edit
         P_Unit = Request.Form("P_Unit")
         P_Userid = AppConst.CookieUserID
         StrM_email = Request("StrM_email")
-        P_M_Habitus = Request.Form("P_M_Habitus")
+        P_M_Habitus = Me.P_M_Habitus
         P_safe = Request.Form("P_safe")
         P_mb_tj = Request.Form("P_mb_tj") '企业推荐
         P_price = Request.Form("P_price") '价格
@@ -72,6 +72,7 @@ Public Class user_User_products_edit
         End If
         If P_safe = "" Then P_safe = 0
 
+        Err.Clear()
         Dim Rs: Rs = DBMS.Execute("Select * From Asean_Productscn Where P_Userid='" & Replace(CStr(AppConst.CookieUserID), "'", "''") & "' And Id=" & ID, ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockOptimistic)
         If Rs.EOF Then Rs.AddNew()
         Rs.Fields("P_name").Value = P_classname
@@ -101,6 +102,10 @@ Public Class user_User_products_edit
         End If
 		Rs.Fields("P_mb_tj").Value = P_mb_tj
         Rs.Update()
+        If Err.Number <> 0 Then
+            Response.Write("<script language='javascript'>alert(""对不起，产品修改失败."");history.go(-1);</script>")
+            Response.End()
+        End If
         Call UpPic(P_Pic) 'P_Pic 产品图片使用
         Rs.Close()
         Rs = Nothing
