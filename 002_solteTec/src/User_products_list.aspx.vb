@@ -11,8 +11,8 @@ Public Class user_User_products_list
     Protected Rs As Recordset
     Protected Hibit,HibitAlt,P_type,P_typeAlt As Object
     Sub Page_Load(sender As Object, e As EventArgs) Handles Me.Load
-        Dim M_Habitus = DBMS.ExecScalar("select M_Habitus from Asean_Member where M_userid='" & CookieUserID & "'")
-        Dim productsnum = DBMS.ExecScalar("select count(1) from Asean_Productscn where P_userid='" & CookieUserID & "'")
+        Dim M_Habitus = DBMS.ExecScalar("select M_Habitus from Asean_Member where M_userid='" & Replace(CookieUserID, "'", "''") & "'")
+        Dim productsnum = DBMS.ExecScalar("select count(1) from Asean_Productscn where P_userid='" & Replace(CookieUserID, "'", "''") & "'")
         Select Case M_Habitus
             Case 11
                 If productsnum >= productsnum03 Then
@@ -37,7 +37,10 @@ Public Class user_User_products_list
         Rs = DBMS.Execute(sql, CursorTypeEnum.adOpenKeyset, LockTypeEnum.adLockReadOnly)
         Rs.PageSize = 10
         If Rs.EOF = False Then
-            Rs.AbsolutePage = IsNull(Request("page"), 1)
+            Dim page = Int(Val(IsNull(Request("page"), "1")))
+            If page < 1 Then page = 1
+            If page > Rs.PageCount Then page = Rs.PageCount
+            Rs.AbsolutePage = page
         End If
     End Sub
 
