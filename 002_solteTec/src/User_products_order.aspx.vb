@@ -11,7 +11,7 @@ Public Class user_User_products_order
     Protected rs As Recordset
     Protected lngPage As Int32
     Sub Page_Load(sender As Object, e As EventArgs) Handles Me.Load
-        Rs = DBMS.Execute("select * from Sql_OrderFrom where UserName='" & CookieUserID & "' order by ID desc", CursorTypeEnum.adOpenKeyset, LockTypeEnum.adLockReadOnly)
+        Rs = DBMS.Execute("select * from Sql_OrderFrom where UserName='" & CStr(CookieUserID).Replace("'", "''") & "' order by ID desc", CursorTypeEnum.adOpenKeyset, LockTypeEnum.adLockReadOnly)
         lngPage = IsNull(Request("page"), 1)
         Rs.PageSize = 20
         If Rs.EOF = False Then
