@@ -15,7 +15,7 @@ Public Class user_User_products_photo
             Case "TotallyDel"
                 Call TotallyDel()
         End Select
-        Rs = DBMS.Execute("select * from Asean_memberpic Where P_Userid='" & CookieUserID & "' Order By Id desc", CursorTypeEnum.adOpenKeyset, LockTypeEnum.adLockReadOnly)
+        Rs = DBMS.Execute("select * from Asean_memberpic Where P_Userid='" & Replace(CookieUserID, "'", "''") & "' Order By Id desc", CursorTypeEnum.adOpenKeyset, LockTypeEnum.adLockReadOnly)
         Rs.PageSize = SiteListnum
         If Rs.EOF = False Then Rs.AbsolutePage = IsNull(Request("page"), 1)
     End Sub
@@ -28,16 +28,19 @@ Public Class user_User_products_photo
         a = Request.Form("id")
         Dim Arr = Split(a, ",")
         Dim i
+        Dim n As Integer = 0
         For i = 0 To UBound(Arr)
-            Rss = DBMS.Execute("Select P_Filename,P_Filename_small,ID from Asean_memberpic where id=" & Val(Arr(i)), 2, 2)
+            Err.Clear()
+            Rss = DBMS.Execute("Select P_Filename,P_Filename_small,ID from Asean_memberpic where id=" & Val(Arr(i)) & " and P_Userid='" & Replace(CookieUserID, "'", "''") & "'", 2, 2)
             ImgUrl = Server.MapPath("../upload/info/" & Rss("P_Filename").Value)
             SmallImgUrl = Server.MapPath("../upload/info/" & Rss("P_Filename_small").Value)
             If System.IO.File.Exists(ImgUrl) Then System.IO.File.Delete(ImgUrl) '删除图片
             If System.IO.File.Exists(SmallImgUrl) Then System.IO.File.Delete(SmallImgUrl) '删除缩图
             Rss.Delete()
+            If Err.Number = 0 Then n = n + 1
             Rss.Close()
         Next i
-        ShowAlertMessage("删除了 (" & UBound(Arr) + 1 & ") 张图片！")
+        ShowAlertMessage("删除了 (" & n & ") 张图片！")
     End Sub
 
     Protected Sub Page_Loaded()
