@@ -11,8 +11,8 @@ Public Class user_User_products_price
     Protected Rs As Recordset
     Protected M_Habitus,Hibit,HibitAlt,P_type,P_typeAlt As Object
     Sub Page_Load(sender As Object, e As EventArgs) Handles Me.Load
-        M_Habitus = DBMS.ExecScalar("select M_Habitus from Asean_Member where M_userid='" & CookieUserID & "'")
-        Dim productsnum = DBMS.ExecScalar("select count(1) from Asean_Productscn where P_userid='" & CookieUserID & "'")
+        M_Habitus = DBMS.ExecScalar("select M_Habitus from Asean_Member where M_userid='" & Replace(CookieUserID, "'", "''") & "'")
+        Dim productsnum = DBMS.ExecScalar("select count(1) from Asean_Productscn where P_userid='" & Replace(CookieUserID, "'", "''") & "'")
         Select Case M_Habitus
             Case 11
                 If productsnum >= productsnum03 Then
@@ -30,7 +30,7 @@ Public Class user_User_products_price
                     Response.End()
                 End If
         End Select
-         Dim sql="Select P.id,P.P_Name,P.Isprice,P.P_smallPic,P.P_price,P.P_danwei,P.P_type,P.P_Explain,P.P_Unit,p.p_safe,p.P_mb_tj,Mc.MC_Name From Asean_Productscn P Left Join Asean_MemberClass Mc On(P.P_MyClassID=Mc.id) Where Isprice='1' and P_Userid='" & CookieUserID & "' "
+         Dim sql="Select P.id,P.P_Name,P.Isprice,P.P_smallPic,P.P_price,P.P_danwei,P.P_type,P.P_Explain,P.P_Unit,p.p_safe,p.P_mb_tj,Mc.MC_Name From Asean_Productscn P Left Join Asean_MemberClass Mc On(P.P_MyClassID=Mc.id) Where Isprice='1' and P_Userid='" & Replace(CookieUserID, "'", "''") & "' "
         Dim C= Val(IsNull(Request("C"), 0))
         If C<>0 Then sql=sql &"And P_MyClassID="& C &" "
         sql=sql &"Order By P.Id desc"
@@ -86,6 +86,7 @@ Public Class user_User_products_price
     End Sub
 
     Protected Sub Page_Loaded()
+        If Rs IsNot Nothing Then Rs.Close()
         DBMS.Close()
     End Sub
 End Class
