@@ -11,6 +11,7 @@ Public Class user_User_system_main
         Dim rs As Object = DBMS.Execute("Select C_unit,c_logo from Asean_Company where C_userid='" & Replace(AppConst.CookieUserID, "'", "''") & "'", ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockReadOnly)
         C_unit = rs("C_unit").Value
         C_logo = rs("C_logo").Value
+        rs.Close()
 
         rs = DBMS.Execute("Select M_Fax,M_Zipcode,M_Combined from Asean_Member where M_Userid='" & Replace(AppConst.CookieUserID, "'", "''") & "'", ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockReadOnly)
         M_Combined = rs("M_Combined").Value
@@ -39,7 +40,7 @@ Public Class user_User_system_main
         Else
             Dim NowDay As Integer = Now.Day
             Dim StartDay As Date = Convert.ToDateTime(rs.Fields("D_starttime").Value)
-            If NowDay <> StartDay.Day Then
+            If Now.Date <> StartDay.Date Then
                 rs.Fields("D_num").Value = rs.Fields("D_num").Value + 1
                 rs.Fields("D_starttime").Value = Now
                 rs.Fields("D_hits").Value = AppFun.IsNull(rs.Fields("D_hits").Value, 0) + 1
