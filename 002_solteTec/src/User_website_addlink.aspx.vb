@@ -19,9 +19,11 @@ Public Class user_user_website_addlink
           ' The end time is midnight at the start of tomorrow, whatever time of day the row is
           ' created.
           rs("D_endtime").Value = Date.Today.AddDays(1)
-          ' LOCAL_ADDR is the server's own address, not the member's.
-          rs("D_ip").Value=Me.Request.ServerVariables("LOCAL_ADDR")
+          ' REMOTE_ADDR is the member's address.
+          rs("D_ip").Value=Me.Request.ServerVariables("REMOTE_ADDR")
           rs.update 
+          rs.close
+          rs = nothing
         else
           rs("D_num").Value=rs("D_num").Value+1
           rs.update
