@@ -21,6 +21,7 @@ Public Class user_User_work_list
     End Sub
 
     Protected Sub Page_Loaded()
+        If Rs IsNot Nothing AndAlso (Rs.State And ObjectStateEnum.adStateOpen) <> 0 Then Rs.Close()
         DBMS.Close()
     End Sub
 
