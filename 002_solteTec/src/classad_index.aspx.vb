@@ -13,7 +13,7 @@ Public Class classad_index
     Public Class ClassListType
         Protected Rs As ADODB.Recordset
         Function GetListType() As String
-            On Error Resume Next
+            On Error GoTo 0
             rs = DBMS.Execute("select * from Asean_classadtype", ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockReadOnly)
             Dim sc As String, i
             sc = ""
