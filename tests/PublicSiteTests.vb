@@ -252,6 +252,9 @@ Public Class PublicSiteTests
         Assert.Contains(title, New Site().GetPage("/classad/type.aspx?name=" & type))
         Dim found = New Site().GetPage("/classad/search.aspx?item=" & Uri.EscapeDataString("全部") & "&keyword=" & Uri.EscapeDataString(title))
         Dim id = Regex.Match(found, "detail\.aspx\?id=(\d+)").Groups(1).Value
+        Dim inType = "/classad/search.aspx?keyword=" & Uri.EscapeDataString(title) & "&item="
+        Assert.Contains("detail.aspx?id=" & id, New Site().GetPage(inType & type))
+        Assert.DoesNotContain("detail.aspx?id=" & id, New Site().GetPage(inType & Uri.EscapeDataString("其他" & tag))) ' searched within another category
         Dim detail = New Site().GetPage("/classad/detail.aspx?id=" & id)
         Assert.Contains("九成新" & tag, detail)
         Assert.Contains("13800000000", detail)

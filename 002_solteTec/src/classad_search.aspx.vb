@@ -10,8 +10,11 @@ Public Class classad_search
     Protected rs As ADODB.Recordset
     Public Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Dim keyword, item
-        keyword = Server.HtmlEncode(Trim(Request("keyword")))
-        item = Server.HtmlEncode(Trim(Request("item")))
+        keyword = Trim(Request("keyword"))
+        item = Trim(Request("item"))
+        If NotNull(item) Then
+            thename = item
+        End If
 
         Dim sql As Object
         sql = "select * from Asean_classad where mark=1 "
@@ -35,7 +38,14 @@ Public Class classad_search
         If Not rs.eof Then
             ' The page number is set only when there are rows; an empty recordset is left as it
             ' is. Without a page parameter, the first page is shown.
-            rs.AbsolutePage = IsNull(Request("page"), 1)
+            Dim pg As Object = IsNull(Request("page"), "1")
+            If Not IsNumeric(pg) OrElse CDbl(pg) < 1 Then
+                rs.AbsolutePage = 1
+            ElseIf CDbl(pg) > rs.PageCount Then
+                rs.AbsolutePage = rs.PageCount
+            Else
+                rs.AbsolutePage = CInt(pg)
+            End If
         End If
         Recordsets.Add(rs)
     End Sub
