@@ -12,7 +12,12 @@ Public Class classad_type : Inherits TempletPage
         sqlstr = sqlstr & " order by money desc,ontop desc,adid desc"
         rs = Execute(sqlstr, ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockReadOnly)
         rs.PageSize = 40
-        If Not rs.EOF Then rs.AbsolutePage = IsNull(Request("page"), 1)
+        If Not rs.EOF Then
+            Dim pageNo As Integer
+            If Not Integer.TryParse(IsNull(Request("page"), "1"), pageNo) OrElse pageNo < 1 Then pageNo = 1
+            If pageNo > rs.PageCount Then pageNo = rs.PageCount
+            rs.AbsolutePage = pageNo
+        End If
         Recordsets.add(rs)
     End Sub
 
@@ -63,11 +68,11 @@ Public Class classad_type : Inherits TempletPage
             str = str & vbCrLf & "</tr>"
             str = str & vbCrLf & "<tr>"
             str = str & vbCrLf & "<td style=""background-color:#EFF7FE; width:100%"" align=""center""><font color=""#FF0000"">发布时间:</font> <font color=""#008000"">" & FormatDateTime(rs.Fields("date").value, DateFormat.ShortDate) & "</font> <font color=""#FF0000"">&nbsp;点击：" & rs.Fields("hits").value & "</font><br>"
-            If IsTrue(rs.Fields("ontop")) Then
+            If IsTrue(rs.Fields("ontop").Value) Then
                 str = str & vbCrLf & "<font color=""#FF0000"">固顶信息</font>"
-            ElseIf IsTrue(rs.Fields("money")) Then
+            ElseIf IsTrue(rs.Fields("money").Value) Then
                 str = str & vbCrLf & "<font color=""#FF6600"">竞价信息</font>"
-            ElseIf NotNull(rs.Fields("uid")) Then
+            ElseIf NotNull(rs.Fields("uid").Value) Then
                 str = str & vbCrLf & "<font color=""#FF0000"">会员</font>"
             Else
                 str = str & vbCrLf & "<font color=""#990000"">游客</font>"
