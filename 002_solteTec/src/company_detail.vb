@@ -9,6 +9,12 @@ Public Class company_detail : Inherits TempletPage
         If Request("action") = "add" Then add()
         cid = IsNull(Request("Id"), 0)
         Rs = Execute("select Asean_Company.id as c_id, Asean_Member.id As m_id, * from Asean_Member left join Asean_Company on(Asean_Member.M_userid=Asean_Company.C_userid) where Asean_Company.id=" & Val(cid), ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockReadOnly)
+        If Rs.EOF Then
+            Rs.Close()
+            Close()
+            Response.StatusCode = 404
+            Response.End()
+        End If
         userid = Trim(Rs.Fields("m_userid").value)
 
         Dim sqlstr = "select I_title,id,I_smallpic,I_FbTime from Asean_info where I_Unit<>0 and I_userid='" & Replace(userid, "'", "''") & "' "
@@ -109,7 +115,7 @@ Public Class company_detail : Inherits TempletPage
             End If
             str = str & "</div></TD></TR></TABLE></td></tr></table></td><td width=""75%"" align=""left"">"
             str = str & "<a href=""" & GetDetailUrl(Rsp.Fields("id").value, "info", Nothing, True) & """ style=""font:14px;font-weight: bold;"">" & HtmlText(Rsp.Fields("I_title").value) & ""
-            If Rsp.Fields("I_smallpic").value <> "" Then
+            If Convert.ToString(Rsp.Fields("I_smallpic").value) <> "" Then
                 str = str & "(图)"
             End If
             str = str & "</a><br>"
