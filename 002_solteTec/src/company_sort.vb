@@ -17,6 +17,8 @@ Public Class company_sort
                 myorderby = " order by Asean_Member.M_Habitus desc"
             Case "date"
                 myorderby = " order by Asean_Company.C_Time desc"
+            Case "hits"
+                myorderby = " order by Asean_Company.C_hits desc"
             Case Else
                 myorderby = " order by Asean_Member.M_Habitus desc,Asean_Company.C_Time desc"
         End Select
@@ -121,7 +123,7 @@ Public Class company_sort
             strStr &= vbCrLf & "</div>"
             strStr &= vbCrLf & "<div style=""padding-left:3px;padding-right:5px;"">" & GetMemberTypeLogo(rslist("M_Habitus").Value) & "</div>"
             strStr &= vbCrLf & "</div>"
-            strStr &= vbCrLf & "<span class=""style2"">(" & rslist("M_Province").Value & "" & rslist("M_city").Value & ")(" & rslist("C_Mode").Value & ")<img src=""../images/icon_tianjiasy.gif"" width=""13"" height=""12"" />&nbsp;<a href=""../" & AppConst.UserPath & "/User_system_index.aspx?jumpurl=user_Friend_add.aspx?F_Userid=" & rslist("C_userid").Value & """ class=""my""><font color=""#FF6633"">添加为商业伙伴</font></a><br>"
+            strStr &= vbCrLf & "<span class=""style2"">(" & System.Web.HttpUtility.HtmlEncode(Convert.ToString(rslist("M_Province").Value)) & "" & System.Web.HttpUtility.HtmlEncode(Convert.ToString(rslist("M_city").Value)) & ")(" & System.Web.HttpUtility.HtmlEncode(Convert.ToString(rslist("C_Mode").Value)) & ")<img src=""../images/icon_tianjiasy.gif"" width=""13"" height=""12"" />&nbsp;<a href=""../" & AppConst.UserPath & "/User_system_index.aspx?jumpurl=user_Friend_add.aspx?F_Userid=" & rslist("C_userid").Value & """ class=""my""><font color=""#FF6633"">添加为商业伙伴</font></a><br>"
             strStr &= vbCrLf & "主营：" & AppFun.GetCompanyHyperlink(rslist("M_Habitus").Value, rslist("id").Value, rslist("C_userid").Value, "" & rslist("C_PurveyProducts").Value, 35, False) & ""
             strStr &= vbCrLf & "<br>"
             Dim Appraise = New AppraiseEntity(rslist("C_userid").Value)
