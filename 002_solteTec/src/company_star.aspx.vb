@@ -86,6 +86,8 @@ tmp = a(i)
             cname = DBMS.ExecScalar("select C_userid from Asean_company where id=" & CLng(tmp))
 
             DBMS.ExecNonQuery("delete from Asean_company where id=" & tmp, CursorTypeEnum.adOpenKeyset, LockTypeEnum.adLockReadOnly)
+            If IsNothing(cname) OrElse IsDBNull(cname) OrElse CStr(cname) = "" Then Continue For
+            cname = Replace(CStr(cname), "'", "''")
             DBMS.ExecNonQuery("delete from Asean_Member where M_userid='" & cname & "'", CursorTypeEnum.adOpenKeyset, LockTypeEnum.adLockReadOnly)
             DBMS.ExecNonQuery("delete from Asean_jifeng where D_userid='" & cname & "'", CursorTypeEnum.adOpenKeyset, LockTypeEnum.adLockReadOnly)
             DBMS.ExecNonQuery("delete from Asean_info where I_userid='" & cname & "'", CursorTypeEnum.adOpenKeyset, LockTypeEnum.adLockReadOnly)
