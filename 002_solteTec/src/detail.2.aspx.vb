@@ -23,6 +23,9 @@ Public Class shopping_detail
     Sub Page_Load(ByVal sender As Object, ByVal e As EventArgs) Handles Me.Load
         rslist = New ADODB.Recordset()
         rslist = DBMS.Execute("select P_name,P_pattern,P_smallPic,p_hits,P_BigClassID,p_smallclassID,P_from,P_Explain,P_pic,Asean_Productscn.id,Asean_Productscn.Isprice,Asean_Productscn.P_Price,P_Userid,Asean_Company.C_name,Asean_Company.c_ceo,Asean_Company.C_logo,Asean_Company.C_cy,Asean_Company.C_CreateTime from Asean_Productscn left join Asean_Company on(Asean_Company.C_userid=Asean_Productscn.P_userid) where Asean_Productscn.id=" & DetailId, CursorTypeEnum.adOpenKeyset, LockTypeEnum.adLockPessimistic)
+        If rslist.EOF Then
+            Throw New HttpException(404, "Not Found")
+        End If
         SetVariable("BigClassId", rslist.Fields("P_BigClassID").Value)
         SetVariable("SmallClassId", rslist.Fields("p_smallclassID").Value)
 
@@ -45,7 +48,10 @@ Public Class shopping_detail
 
         Strs.PageSize = 10
         If Strs.EOF = False Then
-            Strs.AbsolutePage = IsNull(Request("page"), 1)
+            Dim page As Integer
+            If Not Integer.TryParse(Convert.ToString(Request("page")), page) OrElse page < 1 Then page = 1
+            If page > Strs.PageCount Then page = Strs.PageCount
+            Strs.AbsolutePage = page
         End If
 
         Recordsets.Add(Strs)
@@ -133,7 +139,7 @@ Public Class shopping_detail
         CompanyNameCard = CompanyNameCard & vbNewLine & "</table></td>"
         CompanyNameCard = CompanyNameCard & vbNewLine & "<td style=""width:180"" valign=""middle"">"
         If IsNull(rslist.Fields("C_logo").Value) Then
-            CompanyNameCard = CompanyNameCard & vbNewLine & "<img src=""../images/Nopic.gif"" width=""180"" height=""60"" border=""1"" style=""border-color:#999999 "" />"
+            CompanyNameCard = CompanyNameCard & vbNewLine & "<img src=""../images/Nopic.gif"" width=""180"" height=""60"" border=""1"" style=""border-color:#999999 "" /></td>"
         Else
             CompanyNameCard = CompanyNameCard & vbNewLine & "<a href=""" & GetCompUrl(False) & """><img src=""" & SiteUrl & "/company/Logo/" & HtmlText(rslist.Fields("C_logo").Value) & """ alt="""" width=""180"" height=""60"" border=""1"" style=""border-color:#999999 "" /></a></td>"
         End If
@@ -261,7 +267,7 @@ Public Class shopping_detail
         CompanyInfo = CompanyInfo & vbNewLine & "</tr>"
         CompanyInfo = CompanyInfo & vbNewLine & "<tr>"
         CompanyInfo = CompanyInfo & vbNewLine & "<td style=""height:20""><div align=""center""><B>公司主页：</b></div></td>"
-        CompanyInfo = CompanyInfo & vbNewLine & "<td><a href=""" & HtmlText(rsc.Fields("C_url").Value) & """ target=""_blank"">" & HtmlText(rsc.Fields("C_url").Value) & "</a></td>"
+        CompanyInfo = CompanyInfo & vbNewLine & "<td><a href=""" & SafeHref(rsc.Fields("C_url").Value) & """ target=""_blank"">" & HtmlText(rsc.Fields("C_url").Value) & "</a></td>"
         CompanyInfo = CompanyInfo & vbNewLine & "</tr>"
         CompanyInfo = CompanyInfo & vbNewLine & "</table></td>"
         CompanyInfo = CompanyInfo & vbNewLine & "</tr>"
@@ -397,6 +403,12 @@ Public Class shopping_detail
     Private Function HtmlText(ByVal value As Object) As String
         If value Is Nothing OrElse IsDBNull(value) Then Return ""
         Return HttpUtility.HtmlEncode(Convert.ToString(value))
+    End Function
+
+    Private Function SafeHref(ByVal value As Object) As String
+        Dim url As String = Convert.ToString(value).Trim()
+        If url = "" OrElse url.StartsWith("http://", StringComparison.OrdinalIgnoreCase) OrElse url.StartsWith("https://", StringComparison.OrdinalIgnoreCase) Then Return HtmlText(url)
+        Return HtmlText("http://" & url)
     End Function
 
     Function GetCompUrl(ByVal onlyDetail)
