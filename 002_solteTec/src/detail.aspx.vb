@@ -57,7 +57,12 @@ Public Class Info_detail
         ' an empty recordset. RecordList and Pagination both rely on this page size and cursor
         ' position.
         Strs.PageSize = 10
-        If Not Strs.EOF Then Strs.AbsolutePage = AppFun.IsNull(Request("page"), 1)
+        Dim page As Integer
+        If Not Integer.TryParse(Request("page"), page) OrElse page < 1 Then page = 1
+        If Not Strs.EOF Then
+            If page > Strs.PageCount Then page = Strs.PageCount
+            Strs.AbsolutePage = page
+        End If
 
         Me.Recordsets.Add(Strs)
 
@@ -84,7 +89,7 @@ Public Class Info_detail
             str = str & vbCrLf & "<tr>"
             str = str & vbCrLf & "<td style=""background-color:#ffffff; height:100; width:100"" nowrap=""nowrap"" align=""middle"">"
 
-            If AppFun.IsNull(Strs.Fields("I_pic")) Then
+            If AppFun.IsNull(Strs.Fields("I_pic").Value) Then
                 str = str & vbCrLf & "<font color=""#666666"">无图</font>"
             Else
                 ' The onload script scales the thumbnail so that its longer side is 64 px.
