@@ -8,7 +8,7 @@ Public Class user_User_expo_edit
 
     Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
 
-        Rs = DBMS.Execute("select * from Asean_expo where id=" & Val(AppFun.IsNull(Me.Request("id"), 0)), ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockPessimistic)
+        Rs = DBMS.ExecCommand("select * from Asean_expo where id=" & Val(AppFun.IsNull(Me.Request("id"), 0)) & " and userid=?", AppConst.CookieUserID)
 
         If Me.Request.Form.Item("Send") = "ok" Then
 
@@ -18,7 +18,6 @@ Public Class user_User_expo_edit
             Rs("Source").Value = AppFun.IsNull(Me.Request.Form.Item("Source"), "不详")
             Rs("EditAuthor").Value = AppFun.IsNull(Me.Request.Form.Item("EditAuthor"), "不详")
             Rs("keyword").Value = Me.Request.Form.Item("keyword")
-            Rs("hits").Value = 0
             Rs("Content").Value = Me.Request.Form.Item("Content")
 
             Rs("Rate").Value = Me.Request.Form.Item("Rate")
