@@ -29,7 +29,7 @@ Public Class user_User_Expo_list
         If Passed <> "" Then
             Sql = Sql & "and passed=" & Val(Passed) & " "
         End If
-        If ClassID <> 0 Then
+        If Val(CStr(ClassID)) <> 0 Then
             Sql = Sql & "and Asean_expo.BigClassID=" & Val(ClassID) & " "
         End If
         If Key <> "" Then
