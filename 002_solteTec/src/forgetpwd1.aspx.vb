@@ -119,7 +119,7 @@ Public Class forgetpwd1
         Else
             Response.Write("<script language=""javascript"">alert(""您输入的邮箱地址有误的，请重新输入！"");history.go(-1);</script>")
         End If
-
+        rs.close()
     End Sub
     Protected Sub Page_Loaded()
         rs.close()
