@@ -25,7 +25,7 @@ Public Class getpwd
             password = AppFun.MD5Encrypt(newpassword, username)
             sql = "UPDATE Asean_Member SET M_password='" & password & "' WHERE id=" & id
             DBMS.ExecNonQuery(sql)
-            Response.Write("<script>alert('密码修改成功，请记住你的新密码:" & newpassword & "');window.open('/','_self')</script>")
+            Response.Write("<script>alert('密码修改成功，请记住你的新密码:" & System.Web.HttpUtility.JavaScriptStringEncode(newpassword) & "');window.open('/','_self')</script>")
         End If
     End Sub
 
