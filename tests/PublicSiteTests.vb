@@ -323,7 +323,9 @@ Public Class PublicSiteTests
         Assert.Contains("关于我们", New Site().GetPage("/Aboutme.aspx"))
         Assert.Contains("法律声明", New Site().GetPage("/Law/index.aspx"))
         Assert.Contains("Copyright", New Site().GetPage("/copyright.aspx"))
-        Assert.Contains("top1.gif", New Site().GetPage("/head_995.aspx"))
+        Dim head = New Site().GetPage("/head_995.aspx")
+        Assert.Contains("top2.gif", head)
+        Assert.DoesNotContain("top1.gif", head) ' no section tab is lit outside its section
     End Sub
 
     <Fact>

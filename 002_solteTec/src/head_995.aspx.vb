@@ -21,21 +21,21 @@ Public Class Head_995
             infopic = "top2.gif"
             infofont = ""
         End If
-        If (String.Compare(temp, "products", True) <> 0) Then
+        If (String.Compare(temp, "products", True) = 0) Then
             Productspic = "top1.gif"
             Productsfont = "#FFFFFF"
         Else
             Productspic = "top2.gif"
             Productsfont = ""
         End If
-        If (String.Compare(temp, "company", True) <> 0) Then
+        If (String.Compare(temp, "company", True) = 0) Then
             Companypic = "top1.gif"
             Companyfont = "#FFFFFF"
         Else
             Companypic = "top2.gif"
             Companyfont = ""
         End If
-        If (String.Compare(temp, "shopping", True) <> 0) Then
+        If (String.Compare(temp, "shopping", True) = 0) Then
             Shoppingfont = "#FFFFFF"
             Shoppingpic = "top1.gif"
         Else
