@@ -6,6 +6,7 @@ Public Class Include_link_js
         Dim rs, userid, html, i
         userid = Trim(Request.QueryString("userid"))
         rs = DBMS.Execute("SELECT TOP 8 * FROM Asean_UserfriendLink WHERE L_unit=1 AND L_userid='" & Replace(userid, "'", "''") & "' ORDER BY L_type DESC", CursorTypeEnum.adOpenKeyset, LockTypeEnum.adLockReadOnly)
+        userid = Server.UrlEncode(userid)
 
         html = "<table style=""width:100%""  border=""0"" align=""center"" cellpadding=""0"" cellspacing=""0"">" & vbCrLf
         html = html & "<tr>" & vbCrLf
