@@ -445,7 +445,7 @@ Public Class PublicSiteTests
                                                                 "EditName", "I_Pic", "imgname", ""}, "file1", fileName, gif)
         Dim html = Send("dot.gif")
         Assert.Contains("上传成功", html)
-        Dim saved = Regex.Match(html, "I_Pic\.value='([^']+)'").Groups(1).Value
+        Dim saved = Regex.Match(html, "\['I_Pic'\]\.value='([^']+)'").Groups(1).Value
         Assert.Contains("GIF89a", New Site().GetPage("/upload/info/" & saved))
         Assert.Contains("GIF89a", New Site().GetPage("/Ad/Info/" & saved)) ' where keyword ads link their uploaded picture
         Assert.Contains("只能上传jpg、gif、png格式的图片", Send("script.txt"))

@@ -1,4 +1,5 @@
 Imports ADODB
+Imports System.Web
 Public Class Include_load
     Inherits BasePage
 
@@ -55,6 +56,10 @@ Public Class Include_load
             End If
 
             filePath = Request.Form("filePath")
+            If CStr(filePath).Contains("..") Then
+                Response.Write("<span style=""font-family: 宋体; font-size: 9pt"">上传路径不正确！　[ <a href=# onclick=history.go(-1)>重新上传</a> ]</span>")
+                Response.End()
+            End If
             folder = Server.MapPath(filePath)
             fileName = Request.QueryString("FileName")
             If AppFun.IsNull(fileName) = False Then
@@ -76,9 +81,9 @@ Public Class Include_load
             file1.SaveAs((System.IO.Path.Combine(CStr(folder), CStr(fileName))))
 
             If filelx = "swf" Then
-                Response.Write("<script>window.opener.document." & Request.Form("FormName") & ".size.value='" & Int(file1.FileContent.Length / 1024) & " K'</script>")
+                Response.Write("<script>window.opener.document['" & HttpUtility.JavaScriptStringEncode(Request.Form("FormName")) & "'].size.value='" & Int(file1.FileContent.Length / 1024) & " K'</script>")
             End If
-            Response.Write("<script>window.opener.document." & Request.Form("FormName") & "." & Request.Form("EditName") & ".value='" & fileName & "'</script>")
+            Response.Write("<script>window.opener.document['" & HttpUtility.JavaScriptStringEncode(Request.Form("FormName")) & "']['" & HttpUtility.JavaScriptStringEncode(Request.Form("EditName")) & "'].value='" & HttpUtility.JavaScriptStringEncode(CStr(fileName)) & "'</script>")
 
             rs = DBMS.Execute("select * from Asean_otherpicture", CursorTypeEnum.adOpenKeyset, LockTypeEnum.adLockOptimistic)
             rs.AddNew()
@@ -92,7 +97,7 @@ Public Class Include_load
             rs.Close()
             rs = Nothing
             If Request.Form("imgname") <> "" Then
-                Response.Write("<script>window.opener.document." & Request.Form("imgname") & ".src='" & filePath & "/" & fileName & "'</script>")
+                Response.Write("<script>window.opener.document['" & HttpUtility.JavaScriptStringEncode(Request.Form("imgname")) & "'].src='" & HttpUtility.JavaScriptStringEncode(CStr(filePath) & "/" & CStr(fileName)) & "'</script>")
             End If
             Response.Write("<script language=""javascript"">window.alert(""上传成功，请不要修改文本框中的地址!"");window.close();</script>")
 
