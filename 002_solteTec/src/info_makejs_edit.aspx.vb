@@ -93,6 +93,8 @@ Public Class Admin_info_editjs
                
                 rs.update()
             End If
+            rs.Close()
+            rs = Nothing
            
     ' Runs after the update and sends the user back to the widget list.
     AppFun.ShowAlertMessage("JS修改成功！点击返回", "info_makejs.aspx", True)
