@@ -121,7 +121,7 @@ Public Class Admin_Info_manage
         Next
         ' Only keyword, page, M_user and I_type are carried back, so the I_unit, I_paixu and last
         ' filters are not restored.
-        Response.Redirect("info_manage.aspx?keyword=" & keyword & "&page=" & page & "&M_user=" & M_user & "&I_type=" & I_type & "")
+        Response.Redirect("info_manage.aspx?keyword=" & Server.UrlEncode(keyword) & "&page=" & Server.UrlEncode(page) & "&M_user=" & Server.UrlEncode(M_user) & "&I_type=" & Server.UrlEncode(I_type) & "")
     End Sub
 
     Sub shenheall()
@@ -138,7 +138,7 @@ Public Class Admin_Info_manage
             ' and 3 (urgent).
             DBMS.Execute("update Asean_info set I_unit=1 where id=" & CLng(b(num)), CursorTypeEnum.adOpenKeyset, LockTypeEnum.adLockReadOnly)
         Next
-        Response.Redirect("info_manage.aspx?keyword=" & keyword & "&page=" & page & "&M_user=" & M_user & "&I_type=" & I_type & "")
+        Response.Redirect("info_manage.aspx?keyword=" & Server.UrlEncode(keyword) & "&page=" & Server.UrlEncode(page) & "&M_user=" & Server.UrlEncode(M_user) & "&I_type=" & Server.UrlEncode(I_type) & "")
     End Sub
 
     Sub cshenheall()
@@ -153,7 +153,7 @@ Public Class Admin_Info_manage
         For num = 0 To UBound(b) Step 1
             DBMS.Execute("update Asean_info set I_unit=0 where id=" & CLng(b(num)), CursorTypeEnum.adOpenKeyset, LockTypeEnum.adLockReadOnly)
         Next
-        Response.Redirect("info_manage.aspx?keyword=" & keyword & "&page=" & page & "&M_user=" & M_user & "&I_type=" & I_type & "")
+        Response.Redirect("info_manage.aspx?keyword=" & Server.UrlEncode(keyword) & "&page=" & Server.UrlEncode(page) & "&M_user=" & Server.UrlEncode(M_user) & "&I_type=" & Server.UrlEncode(I_type) & "")
     End Sub
 
     Sub tuijianall()
@@ -168,7 +168,7 @@ Public Class Admin_Info_manage
         For num = 0 To UBound(b) Step 1
             DBMS.Execute("update Asean_info set I_unit=2 where id=" & CLng(b(num)), CursorTypeEnum.adOpenKeyset, LockTypeEnum.adLockReadOnly)
         Next
-        Response.Redirect("info_manage.aspx?keyword=" & keyword & "&page=" & page & "&M_user=" & M_user & "&I_type=" & I_type & "")
+        Response.Redirect("info_manage.aspx?keyword=" & Server.UrlEncode(keyword) & "&page=" & Server.UrlEncode(page) & "&M_user=" & Server.UrlEncode(M_user) & "&I_type=" & Server.UrlEncode(I_type) & "")
     End Sub
 
     Sub hotall()
@@ -184,7 +184,7 @@ Public Class Admin_Info_manage
         For num = 0 To UBound(b) Step 1
             DBMS.Execute("update Asean_info set I_unit=3 where id=" & CLng(b(num)), CursorTypeEnum.adOpenKeyset, LockTypeEnum.adLockReadOnly)
         Next
-        Response.Redirect("info_manage.aspx?keyword=" & keyword & "&page=" & page & "&M_user=" & M_user & "&I_type=" & I_type & "")
+        Response.Redirect("info_manage.aspx?keyword=" & Server.UrlEncode(keyword) & "&page=" & Server.UrlEncode(page) & "&M_user=" & Server.UrlEncode(M_user) & "&I_type=" & Server.UrlEncode(I_type) & "")
     End Sub
 
     Function GetClassName(ByVal Gid, ByVal Gstr)
