@@ -185,7 +185,7 @@ Public Class Info_search : Inherits solteTec.TempletPage
             strPut = strPut & vbCrLf & "<br>" & GetCompanyLink(rslist.Fields("M_Habitus").Value, rslist.Fields("c_id").Value, rslist.Fields("M_userid").Value, rslist.Fields("C_name").Value, 36, Keyword) & ""
             strPut = strPut & vbCrLf & "<br><font color=""#999999"">Uptime:" & FormatDateTime(rslist.Fields("I_FBtime").Value, DateFormat.ShortDate) & " Hit:" & rslist.Fields("I_hits").Value & "</font>"
             strPut = strPut & vbCrLf & "<br>"
-            strPut = strPut & vbCrLf & "<a href=""search.aspx?keyword=" & rslist.Fields("C_name").Value & """>查看该会员所有供求信息</a>[共<span class=""ClassTitle14""><font face=""Verdana, Arial, Helvetica, sans-serif"">" & AppFun.CountInfo(rslist.Fields("I_userid").Value, True) & "</font></span>条]</div>"
+            strPut = strPut & vbCrLf & "<a href=""search.aspx?keyword=" & Server.UrlEncode(rslist.Fields("C_name").Value & "") & """>查看该会员所有供求信息</a>[共<span class=""ClassTitle14""><font face=""Verdana, Arial, Helvetica, sans-serif"">" & AppFun.CountInfo(rslist.Fields("I_userid").Value, True) & "</font></span>条]</div>"
             strPut = strPut & vbCrLf & "<div style=""float:right;padding-right:10px;padding-top:5px;"">" & GetMemberTypeLogo(rslist.Fields("M_Habitus").Value) & "</div>"
             strPut = strPut & vbCrLf & "</div>"
             strPut = strPut & vbCrLf & "</td>"
