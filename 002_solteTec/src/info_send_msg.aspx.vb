@@ -32,6 +32,10 @@ Public Class Info_send_msg
         M_userid = Request.Form("M_userid")
         content = Request.Form("object")
         fromemail = Request.Form("from")
+        If title = "" Or Not Integer.TryParse(CStr(InfoID), Nothing) Then
+            Response.Write("<script>alert('对不起，由于系统原因您发送的邮件不成功\n请返回重新发送!');history.go(-1);</script>")
+            Response.End()
+        End If
         str = "<html>" & vbCrLf
         str = str & "<head>" & vbCrLf
         str = str & "<meta http-equiv=""Content-Type"" content=""text/html; charset=gb2312"">" & vbCrLf
