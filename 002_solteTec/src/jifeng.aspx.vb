@@ -55,10 +55,12 @@ Public Class Admin_Member_jifeng
         RS = DBMS.Execute("select * from Asean_Member where M_userid='" & Replace(CStr(D_userid), "'", "''") & "'", CursorTypeEnum.adOpenKeyset, LockTypeEnum.adLockReadOnly)
         '验证用户登录名
         If RS.eof And RS.bof Then
+            RS.Close()
             AppFun.ShowAlertMessage("错误提示：您输入的用户登录名或不正确!", "Member_jifeng.aspx", True)
             Response.End()
         End If
         D_num = Request.Form("D_num")   '获取积分
+        RS.Close()
 
         RS = DBMS.Execute("select * from Asean_jifeng where D_userid='" & Replace(CStr(D_userid), "'", "''") & "'", CursorTypeEnum.adOpenDynamic, LockTypeEnum.adLockOptimistic)
 
@@ -71,6 +73,7 @@ Public Class Admin_Member_jifeng
             RS("D_starttime").Value = Now '购买日期 开通时间
             RS("D_endtime").Value = Now '到期日期 过期时间
             RS.update()
+            RS.Close()
             AppFun.ShowAlertMessage("提示：充点成功！", "Member_jifeng.aspx", True)
         Else
             RS("D_userid").Value = D_userid '获取用户登录名
@@ -79,6 +82,7 @@ Public Class Admin_Member_jifeng
             RS("D_num").Value = RS("D_num").Value + D_num
             RS("D_endtime").Value = Now '到期日期 过期时间
             RS.update()
+            RS.Close()
             AppFun.ShowAlertMessage("提示：修改点数成功！", "Member_jifeng.aspx", True)
         End If
     End Sub
