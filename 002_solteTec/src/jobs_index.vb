@@ -25,7 +25,7 @@ Public Class jobs_index
     End Property
     <PageTag()> Protected ReadOnly Property JobCount()
         Get
-            Return DBMS.ExecScalar("select count(id) as jid from person where job<>'""' ")
+            Return DBMS.ExecScalar("select count(id) as jid from person where IsNull(job,'')<>'' ")
         End Get
     End Property
 
@@ -52,10 +52,10 @@ Public Class jobs_index
 
         Do While Not rs.EOF
             NewPersons = NewPersons & "" & vbCrLf & "<tr>"
-            NewPersons = NewPersons & "" & vbCrLf & "<td style=""width:15%"" align=""center""><a href=""person.aspx?id=" & rs.Fields("id").Value & """ target=""_blank"">" & rs.Fields("iname").Value & "</a></td>"
-            NewPersons = NewPersons & "" & vbCrLf & "<td style=""width:11%"" align=""center"">[" & rs.Fields("sex").Value & "]</td>"
-            NewPersons = NewPersons & "" & vbCrLf & "<td style=""width:15%"" align=""center"">[" & rs.Fields("edu").Value & "]</td>"
-            NewPersons = NewPersons & "" & vbCrLf & "<td style=""width:41%"" align=""center""><a href=""person.aspx?id=" & rs.Fields("id").Value & """ target=""_blank"">" & rs.Fields("job").Value & "</a></td>"
+            NewPersons = NewPersons & "" & vbCrLf & "<td style=""width:15%"" align=""center""><a href=""person.aspx?id=" & rs.Fields("id").Value & """ target=""_blank"">" & System.Web.HttpUtility.HtmlEncode(Convert.ToString(rs.Fields("iname").Value)) & "</a></td>"
+            NewPersons = NewPersons & "" & vbCrLf & "<td style=""width:11%"" align=""center"">[" & System.Web.HttpUtility.HtmlEncode(Convert.ToString(rs.Fields("sex").Value)) & "]</td>"
+            NewPersons = NewPersons & "" & vbCrLf & "<td style=""width:15%"" align=""center"">[" & System.Web.HttpUtility.HtmlEncode(Convert.ToString(rs.Fields("edu").Value)) & "]</td>"
+            NewPersons = NewPersons & "" & vbCrLf & "<td style=""width:41%"" align=""center""><a href=""person.aspx?id=" & rs.Fields("id").Value & """ target=""_blank"">" & System.Web.HttpUtility.HtmlEncode(Convert.ToString(rs.Fields("job").Value)) & "</a></td>"
             NewPersons = NewPersons & "" & vbCrLf & "<td style=""width:15%"" align=""center"">" & FormatDateTime(rs.Fields("idate").Value, DateFormat.ShortDate) & "</td>"
             NewPersons = NewPersons & "" & vbCrLf & "</tr>"
             rs.MoveNext()
