@@ -5,7 +5,7 @@ Public Class jobs_person_mailbox
     Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Response.Buffer = True
         If AppFun.NotNull(Request("del")) Then
-            DBMS.ExecNonQuery("delete from pmailbox where id=" & Val(Request("del")), CursorTypeEnum.adOpenKeyset, LockTypeEnum.adLockReadOnly)
+            DBMS.ExecCommand("delete from pmailbox where id=" & Val(Request("del")) & " and reid=?", PersonId)
         End If
         Dim uname As String = Replace(PersonId, "'", "''")
         mailnum = DBMS.ExecScalar("select count(1) from pmailbox where reid='" & uname & "'and newmail=0")
