@@ -22,6 +22,8 @@ Public Class Admin_shopping_manage_set
         Dim RsExp As Object = DBMS.Execute("select M_name,M_email from Asean_Member where M_userid='" & Replace(CStr(struserid), "'", "''") & "'", ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockReadOnly)
         stremail = RsExp("M_email").Value
         strmname = RsExp("M_name").Value
+        RsExp.Close()
+        RsExp = Nothing
     End Sub
 
 
