@@ -24,7 +24,7 @@ Public Class Admin_Member_manage_set
 
         Dim M_Habitus = CInt(Request("M_Habitus"))
         DBMS.Execute("update Asean_Member set M_Habitus='" & M_Habitus & "' where id=" & CInt(Request("id")), 1, 1)
-        AppFun.ShowAlertMessage("会员级别修改成功！", "Member_manage.aspx?usertype=" & M_Habitus & "&page=" & page & "&keyword=" & keyword & "", True)
+        AppFun.ShowAlertMessage("会员级别修改成功！", "Member_manage.aspx?usertype=" & IIf(AppFun.IsNull(usertype), M_Habitus, Val(usertype)) & "&page=" & page & "&keyword=" & keyword & "", True)
     End Sub
 
     Protected Sub Page_Loaded()
