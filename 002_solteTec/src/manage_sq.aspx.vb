@@ -38,6 +38,10 @@ Public Class Admin_Member_manage_sq
     End Function
 
     Protected Sub Page_Loaded()
+        If rs IsNot Nothing Then
+            rs.Close()
+            rs = Nothing
+        End If
         DBMS.Close()
     End Sub
 
