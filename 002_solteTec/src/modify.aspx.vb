@@ -12,6 +12,7 @@ Public Class jobs_person_modify
             DBMS.ExecNonQuery("delete from pfavorite where uname='" & uname & "'", CursorTypeEnum.adOpenKeyset, LockTypeEnum.adLockReadOnly)
             Response.Write("<SCRIPT language=JavaScript>alert('用户注销成功！');")
             Response.Write("this.location.href='../';</SCRIPT>")
+            Response.End()
         End If
         rs = DBMS.Execute("select * from person where uname='" & uname & "'and job<>'""'", CursorTypeEnum.adOpenKeyset, LockTypeEnum.adLockReadOnly)
         If rs.EOF Or rs.BOF Then
