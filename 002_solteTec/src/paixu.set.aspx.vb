@@ -18,8 +18,8 @@ Public Class Admin_Info_manage_paixu_set
         dim page,I_unit,I_paixu
         page=Request.Form("page")
         I_unit=Request.Form("I_unit")
-        ' CInt throws on an empty or non-numeric sort value instead of storing 0.
-        I_paixu=cint(Request("paixu"))
+        ' Val turns an empty or non-numeric sort value into 0 before CInt.
+        I_paixu=cint(Val(Request("paixu")))
         dbms.execute("update Asean_info set I_paixu='" & I_paixu & "'where id=" & CLng(Val(Request("id"))),1,1)
         ' URL-encoded first, then escaped for the single-quoted script string, so the list reopens
         ' on the same page and filter.
