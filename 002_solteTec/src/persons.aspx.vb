@@ -6,7 +6,12 @@ Public Class jobs_persons : Inherits ChannelPage
     Public Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         rs = Execute("select * from person where IsNull(job, '')<>'' order by id desc", ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockReadOnly)
         rs.PageSize = SiteListnum
-        If Not rs.EOF Then rs.AbsolutePage = IsNull(Request("page"), 1)
+        If Not rs.EOF Then
+            Dim pageNum As Integer
+            If Not Integer.TryParse(Request("page"), pageNum) OrElse pageNum < 1 Then pageNum = 1
+            If pageNum > rs.PageCount Then pageNum = rs.PageCount
+            rs.AbsolutePage = pageNum
+        End If
     End Sub
 
 
