@@ -32,6 +32,7 @@ Public Class Admin_products_makehtml : Inherits AdminPurviewPage
         For I As Object = 0 To UBound(Sqlarr)
             Sql = "delete from Asean_Productscn where id=" & CLng(Sqlarr(I))
             dbms.execute(sql, ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockReadOnly)
+            MakeHtml.DeleteHtmlPage("Products", "detail", CLng(Sqlarr(I)), Nothing)
         Next
         Response.redirect("products_manage_passed.aspx")
     End Sub
