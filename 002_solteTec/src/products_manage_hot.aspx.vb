@@ -24,6 +24,8 @@ Public Class Admin_products_manage_hot : Inherits AdminPurviewPage
             rsjifeng = dbms.execute("select * from Asean_Productscn where id=" & CLng(id), ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockPessimistic)
             jifengset = dbms.execute("select * from Asean_jifengset", ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockPessimistic)
 			Pline = jifengset("products_hot").value
+			jifengset.close
+			jifengset=nothing
 			dim Ptime
 			Ptime=rsjifeng("p_dqtime").value
 			' Cost is products_hot times the duration: products_hot 10 with p_dqtime 6 costs 60.
@@ -45,11 +47,15 @@ Public Class Admin_products_manage_hot : Inherits AdminPurviewPage
 			rsPoints=dbms.execute("select * from Asean_jifeng where D_userid='" & Replace(rsjifeng("p_userid").value & "", "'", "''") & "'", ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockPessimistic)
 			' A member with no points row cannot pay; Response.End stops the page here.
 			if rsPoints.eof then
+				rsPoints.close
+				rsjifeng.close
 				response.write ("<script language=javascript>alert('此会员的还没有产生积分!');history.go(-1);</script>")
 				response.end 
 			else
 			' Equal balance is enough and leaves zero points.
 			if rsPoints("D_num").value < pline then
+				rsPoints.close
+				rsjifeng.close
 				response.write ("<script language=javascript>alert('此会员的积分不够提交本次广告!');history.go(-1);</script>")
 				response.end  
 			else
