@@ -12,6 +12,7 @@ Public Class jobs_person_register
        If Not modify AndAlso NotNull(rs("job").Value) Then
                 Response.Write("<SCRIPT language=JavaScript>alert('你已经登录个人简历，请不要重复登录！');")
            Response.Write("javascript:history.go(-1)</SCRIPT>")
+           Response.End()
        end if
         bday = Request("bday")
         If Not IsNull(bday) Then
