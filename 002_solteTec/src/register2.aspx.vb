@@ -11,10 +11,12 @@ Public Class jobs_person_register2
         If IsNull(rs.Fields("iname").Value) Then
             Response.Write("<SCRIPT language=JavaScript>alert('用户非法操作，请按照顺序填写求职简历！');")
             Response.Write("javascript:history.go(-1)</SCRIPT>")
+            Response.End()
         End If
         If Not modify AndAlso NotNull(rs.Fields("job").Value) Then
             Response.Write("<SCRIPT language=JavaScript>alert('你已经登录个人简历，请不要重复登录！');")
             Response.Write("javascript:history.go(-1)</SCRIPT>")
+            Response.End()
         End If
         Dim gzjl
         gzjl = htmlencode2(Request("gzjl"))
@@ -41,6 +43,7 @@ Public Class jobs_person_register2
         If othertc = "" Then
             othertc = "无其他特长"
         End If
+        rs.Close()
         rs = Execute("select * from person where uname='" & Replace(PersonId, "'", "''") & "'", 3, 3)
         rs.Fields("gznum").Value = gznum
         rs.Fields("mubiao").Value = mubiao
