@@ -17,10 +17,12 @@ Public Class jobs_person_register3 : Inherits JobLoginPage
         If IsNull(rs("gzjl").Value) Then
             Response.Write("<SCRIPT language=JavaScript>alert('用户非法操作，请按照顺序填写求职简历！');")
             Response.Write("javascript:history.go(-1)</SCRIPT>")
+            Return
         End If
         If Not modify AndAlso NotNull(rs("job").Value) Then
             Response.Write("<SCRIPT language=JavaScript>alert('你已经登录个人简历，请不要重复登录！');")
             Response.Write("javascript:history.go(-1)</SCRIPT>")
+            Return
         End If
 
         Dim cname = Request("cname")
@@ -41,6 +43,7 @@ Public Class jobs_person_register3 : Inherits JobLoginPage
         If oicq = "" Then oicq = "未知"
         If http = "" Then http = "http://"
 
+        rs.close
         rs = Execute("select * from person where uname='" & Replace(PersonId, "'", "''") & "'", CursorTypeEnum.adOpenStatic, LockTypeEnum.adLockOptimistic)
         rs("cname").Value = cname
         rs("jobtype").Value = jobtype
