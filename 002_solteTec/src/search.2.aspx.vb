@@ -7,7 +7,7 @@ Public Class search
 
     Public Sub Page_Load(ByVal sender As Object, ByVal e As EventArgs) Handles MyBase.Load
         Dim I_type = Request("I_type")
-        Dim keyword = Request("keyword")
+        Dim keyword = Server.UrlEncode(Request("keyword"))
         ' Codes: 1 news, 2 products, 3 companies, 4 exhibitions, 5 jobs, 6 classified ads. A
         ' missing code or any other number goes to index.html.
         Select Case I_type
