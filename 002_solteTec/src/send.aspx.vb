@@ -99,6 +99,7 @@ Public Class shopping_send
             i += 1
         Loop
         rslist.Update()
+        rslist.Close()
         rslist = Nothing
         rsProduct.Close()
         rsProduct = Nothing
