@@ -22,6 +22,8 @@ Public Class Admin_Member_sendmail_ok
             Dim webRs = DBMS.Execute("select T_email,T_emailtitle from Asean_sysindexmb", 1, 1)
             If webRs.eof OrElse AppFun.IsNull(webRs("T_emailtitle")) OrElse AppFun.IsNull(webRs("T_email")) Then
                 Response.Write("读取邮件的模板出错")
+                webRs.close()
+                tRs.close()
                 Response.End()
             Else
                 M_name = webRs("T_emailtitle").value
