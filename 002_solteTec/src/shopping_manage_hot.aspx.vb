@@ -28,6 +28,8 @@ Dim id,action
 	rshot = DBMS.Execute("select * from Asean_Productscn where id=" & CLng(id), ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockPessimistic)
      rsjifengset = DBMS.Execute("select * from Asean_jifengset", ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockPessimistic)
 	  jifengnum=rsjifengset("products_hot").value
+      rsjifengset.close
+      rsjifengset = nothing
       time1=rshot("p_dqtime").value
      ' The cost is the "products_hot" setting multiplied by the listing duration in p_dqtime.
      ' Durations of 1, 2, 3, 6 and 12 use that count, and any other value is charged as 1. For
