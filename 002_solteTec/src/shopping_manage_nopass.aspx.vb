@@ -43,7 +43,7 @@ Sub del()
     DBMS.ExecNonQuery("delete from Asean_Productscn where id=" & cstr(CLng(id(ii))), ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockReadOnly)
     MakeHtml.DeleteHtmlPage("Shopping","detail",CLng(id(ii)),Nothing)
    next 
-    response.redirect("Shopping_manage_passed.aspx")
+    response.redirect(Request.Path)
 End Sub
 Protected Sub Page_Loaded()
     rs.close
