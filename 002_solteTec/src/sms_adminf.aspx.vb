@@ -17,7 +17,7 @@ Sub Page_Load(sender As Object, e As EventArgs) Handles MyBase.Load
     		rs.Update()
     		rs.Close()
     	elseif cmd = "add" Then
-    		rs("F_FriendClass") = ftype
+    		rs("F_FriendClass").Value = ftype
     		rs.Update()
     		rs.Close()
     	End If
@@ -29,6 +29,7 @@ Sub Page_Load(sender As Object, e As EventArgs) Handles MyBase.Load
     End If
     
     If Session("msg") = "" Then msg = "提示：以上操作均不能恢复" Else msg = Session("msg")
+    Session.Remove("msg")
     
     rs = DBMS.Execute("select M_userid,M_name,M_face,M_Province,M_city,M_old,M_sex,F_Userid ,C_name from Asean_MemberFriend,Asean_Member,Asean_Company where M_userid=C_userid and M_userid=F_Userid and F_Myuserid='" & Replace(CookieUserID, "'", "''") & "' and F_FriendClass=" & Val(ftype) & " and F_check=1", 2)
     If Not rs.EOF Then
