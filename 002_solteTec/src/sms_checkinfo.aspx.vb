@@ -21,6 +21,7 @@ End Sub
 
 Sub addfriend()
     Dim rs
+    If CStr(Request("sendnmb")) <> CStr(CookieUserID) Then Exit Sub
    
     rs = DBMS.Execute("select * from msg", 1, 2)
     rs.addnew
@@ -46,13 +47,12 @@ Sub addfriend()
     rs("F_check").Value=1
     rs.Update()
     Session("lcount")=4
+    Response.Write("<script language=javascript>alert('添加成功!');window.close();</script>")
     else
      Response.Write("<script language='Javascript'>alert('你已经添加了这个号码');history.back(1)</script>")
     end if
     rs.close
     rs=nothing
-    
-    Response.Write("<script language=javascript>alert('添加成功!');window.close();</script>")
 End Sub
 
 Sub exitfriend()
@@ -87,7 +87,7 @@ End Sub
 
 
 Sub ook()
-   
+    If CStr(Request("sendnmb")) <> CStr(CookieUserID) Then Exit Sub
     Dim frs, sql
     sql = "SELECT * FROM Asean_MemberFriend WHERE F_Myuserid='" & Replace(Request("sendnmb"), "'", "''") & "' and F_Userid='" & Replace(Request("recvnmb"), "'", "''") & "'"
     frs = DBMS.Execute(sql, 1, 3)
@@ -100,6 +100,7 @@ Sub ook()
     frs("F_check").Value=1
     frs.Update()
     Session("lcount")=4
+    Response.Write("<script language=javascript>alert('添加成功!');window.close();</script>")
 
     else
      Response.Write("<script language='Javascript'>alert('你已经添加了这个号码');window.close();</script>")
@@ -108,7 +109,6 @@ Sub ook()
     frs.close
     frs=nothing
     DeleteSystemMessage()
-    Response.Write("<script language=javascript>alert('添加成功!');window.close();</script>")
 End Sub
 
 
