@@ -41,7 +41,7 @@ Public Class SMS_list
             Hextname = ExecScalar("select C_name from Asean_Company where C_userid='" & Huserid & "'")
             Hextname = FixedLenText(Hextname, 18, "…")
             HMemberMood = IIf(IsTrue(rs.Item("M_online").value), "m", "m1")
-            Hqm = vbCr & "　登录名：" & rs.Item("M_userid").value & "　" & vbCr & "　真实昵称：" & rs.Item("m_name").value & "　" & vbCr
+            Hqm = System.Web.HttpUtility.HtmlEncode(CStr(vbCr & "　登录名：" & rs.Item("M_userid").value & "　" & vbCr & "　真实昵称：" & rs.Item("m_name").value & "　" & vbCr))
             html = html & "<tr><td align='right' width='25' height='22' >" & _
              "<img id='f1" & rs.Item("M_userid").value & "' title='" & Hqm & "' src='image/face/" & HMemberMood & ".gif' width='18' height='19' onMouseOver=this.className='face-1' onMouseOut=this.className='' " & _
              "onDblClick=show('" & rs.Item("M_userid").value & "');this.src='image/face/" & HMemberMood & ".gif'>" & _
