@@ -44,13 +44,35 @@ Public Class SMS_login
             '-----------usre------------------
             If Rs.eof Then '表示失败
                 login = LoginMessage("用户名不正确！")
+                Rs.close()
+                Rs = Nothing
                 Exit Function
             Else
                 '--------------密码正确二----------------
                 If Rs("M_Password").Value <> UserPWD Then
                     login = LoginMessage("密码不正确！")
+                    Rs.close()
+                    Rs = Nothing
                     Exit Function
                 Else
+                    Dim Habitus
+                    Habitus = Rs("M_Habitus").Value
+
+                    If Habitus = what_Userhabitus.Confirm_Ed Then
+                    ElseIf Habitus = what_Userhabitus.Stop_User Then '----------帐号被系统管理员停用----------
+                        login = LoginMessage("您的帐号已被系统管理员停用！")
+                        Rs.close()
+                        Rs = Nothing
+                        Exit Function
+                    ElseIf Habitus = what_Userhabitus.Finance_Ed OrElse Habitus = what_Userhabitus.Common OrElse Habitus = 6 Then
+
+                    Else
+                        login = LoginMessage("用户名或密码有误。如果任何疑问，请拨打客服热线：" & SiteTel & "！")
+                        Rs.close()
+                        Rs = Nothing
+                        Exit Function
+                    End If
+
                     '----------写登陆的信息-------
                     Rs("M_ip").Value = Request.ServerVariables("REMOTE_ADDR")  '登录成功记录登陆者的IP
                     Rs("M_online").Value = 1                      '设置在线
@@ -66,18 +88,11 @@ Public Class SMS_login
                         Response.Cookies("myUserid").Value = CType(UserID, String)
                         Response.Cookies("myUserid").Expires = DateTime.Now.AddDays(30) '30天记忆
                     End If
-                    Dim Habitus
-                    Habitus = Rs("M_Habitus").Value
-
                     If Habitus = what_Userhabitus.Confirm_Ed Then             '------------判断判断有没有通过EMAIL通过验证------
                         login = LoginMessage("您的帐号还没有通过EMAIL验证，请登录您注册时填写的有效电子信箱进行确认！或是您直接联系我们！")
+                        Rs.close()
+                        Rs = Nothing
                         Response.Redirect("confirm.aspx")
-                        Exit Function
-                    ElseIf Habitus = what_Userhabitus.Stop_User Then '----------帐号被系统管理员停用----------
-                    ElseIf Habitus = what_Userhabitus.Finance_Ed OrElse Habitus = what_Userhabitus.Common Then
-
-                    Else
-                        login = LoginMessage("用户名或密码有误。如果任何疑问，请拨打客服热线：" & SiteTel & "！")
                         Exit Function
                     End If
 
