@@ -21,6 +21,7 @@ Public Class SMS_senddate
                 addrs = "<center>无法取得对方IP，消息将通过服务器<br>中转请注意保护个人隐私</center>"
             End If
             Response.Write("Layer5.innerHTML=""" & addrs & """;")
+            rs.Close()
             rs = Nothing
         End If
         If sta = "post" Then
@@ -28,6 +29,7 @@ Public Class SMS_senddate
             If mesg = "" Then fexit("alert('不能发送空信息！');")
             If qq_id = "" Then fexit("alert('请选择一个发送对象！');")
             sql = DBMS.Execute("Select * From Asean_MemberFriend Where F_Myuserid='" & Replace(username, "'", "''") & "' and F_Userid='" & Replace(qq_id, "'", "''") & "'", ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockReadOnly)
+            sql.Close()
             time = Date.Now
             DBMS.ExecNonQuery("Insert into msg (sendnmb,recvnmb,message,wdate,ifread) Values ('" & Replace(username, "'", "''") & "','" & Replace(qq_id, "'", "''") & "','" & Replace(mesg, "'", "''") & "','" & time & "','1')", ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockReadOnly)
             message = "<font color='quartz'>" & username & "  " & time & "</font><br><font color='black'>" & SMSFunction.FCreplace(mesg) & "</font><br>"
@@ -44,6 +46,7 @@ Public Class SMS_senddate
                 Response.Write("document.cookie=""md=0"";")
                 Response.Write("Layer9.innerHTML=Layer9.innerHTML+""" & Replace(message, "*bai?", "%") & """;Layer9.scrollTop=100000;")
             End If
+            rs.Close()
             rs = Nothing
             Response.End()
         End If
