@@ -164,6 +164,7 @@ Public Class shopping_sort
             Html = Html & vbCrLf & "</tr>"
             rs2.Movenext
         Loop
+        rs2.Close()
         Html = Html & vbCrLf & "</table>"
         Return Html
     End Function
@@ -182,7 +183,7 @@ Public Class shopping_sort
     Function FunCheckProducts(ByVal LngProductID)
         Dim StrCookies
         If Request.Cookies("strID") IsNot Nothing Then StrCookies = Request.Cookies("strID").Value
-        If AppFun.IsNull(StrCookies) = True OrElse InStr(StrCookies, LngProductID & ",") = 0 Then
+        If AppFun.IsNull(StrCookies) = True OrElse InStr("," & StrCookies, "," & LngProductID & ",") = 0 Then
             FunCheckProducts = False
         Else
             FunCheckProducts = True
