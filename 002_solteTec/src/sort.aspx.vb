@@ -7,8 +7,8 @@ Public Class Products_sort
     Protected rslist As Recordset
     Public Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
         Dim strSQL_Select = "select P_name,P_from,P_userid,P_hits,P_BigClassID,P_Explain,P_pic,P_smallpic,Asean_Productscn.id,Asean_Productscn.Isprice,Asean_Productscn.P_price,Asean_Company.C_name,Asean_Company.id As C_id,Asean_Company.C_url,Asean_Company.C_mb,Asean_Member.M_Habitus,Asean_Member.M_province,Asean_Member.M_city from Asean_Productscn inner join Asean_Company on Asean_Company.C_userid=Asean_Productscn.P_userid inner join Asean_Member on Asean_Productscn.p_userid=Asean_Member.M_userid  where Isprice=0 and p_bigclassid=" & Me.BigClassId
-        strSQL_Select += "and P_smallclassid=" & Me.SmallClassId
-        strSQL_Select += "and (p_unit=1 or p_unitb=1) and P_safe=0"
+        strSQL_Select += " and P_smallclassid=" & Me.SmallClassId
+        strSQL_Select += " and (p_unit=1 or p_unitb=1) and P_safe=0"
         strSQL_Select += " order by"
 
         Dim orderby = Request("view")
@@ -31,7 +31,10 @@ Public Class Products_sort
         rslist = DBMS.Execute(strSQL_Select, CursorTypeEnum.adOpenKeyset, LockTypeEnum.adLockReadOnly)
         rslist.PageSize = 12
         If Not rslist.EOF Then
-            rslist.AbsolutePage = AppFun.IsNull(Request("page"), 1)
+            Dim intPage As Integer
+            If Not Integer.TryParse(Request("page"), intPage) OrElse intPage < 1 Then intPage = 1
+            If intPage > rslist.PageCount Then intPage = rslist.PageCount
+            rslist.AbsolutePage = intPage
         End If
 
         Me.Recordsets.Add(rslist)
@@ -98,16 +101,16 @@ Public Class Products_sort
             strHTML += vbCrLf & "</tr>"
             strHTML += vbCrLf & "</table>"
             strHTML += vbCrLf & "</div></td>"
-            strHTML += vbCrLf & "<td ><a href=""" & AppFun.GetDetailUrl(rslist.Fields("id").Value, Nothing, Nothing, True) & """ style=""font:14px;text-decoration: underline;font-weight: bold;"">" & rslist.Fields("P_name").Value & "</a>"
-            strHTML += vbCrLf & "<br><div style=""padding-top:1px;""><a href=""" & AppFun.GetCompanyUrl(rslist.Fields("M_Habitus").Value, rslist.Fields("C_id").Value, rslist.Fields("P_userid").Value) & """>" & rslist.Fields("C_name").Value & "</a>&nbsp;" & GetMemberTypeLogo(rslist.Fields("M_Habitus").Value) & "</div>"
+            strHTML += vbCrLf & "<td ><a href=""" & AppFun.GetDetailUrl(rslist.Fields("id").Value, Nothing, Nothing, True) & """ style=""font:14px;text-decoration: underline;font-weight: bold;"">" & Server.HtmlEncode("" & rslist.Fields("P_name").Value) & "</a>"
+            strHTML += vbCrLf & "<br><div style=""padding-top:1px;""><a href=""" & AppFun.GetCompanyUrl(rslist.Fields("M_Habitus").Value, rslist.Fields("C_id").Value, rslist.Fields("P_userid").Value) & """>" & Server.HtmlEncode("" & rslist.Fields("C_name").Value) & "</a>&nbsp;" & GetMemberTypeLogo(rslist.Fields("M_Habitus").Value) & "</div>"
             strHTML += vbCrLf & "<div style=""padding-top:10px;""><br>"
             strHTML += vbCrLf & "<font color=""#666666"">"
-            strHTML += vbCrLf & "<a href=""../info/search." & IIf(AppConst.JtHtml, "html", "aspx") & "?keyword=" & rslist.Fields("C_name").Value & """ target=""_blank"" style=""font:12px;Color:#666666"">该会员所有供应信息</a>"
-            strHTML += vbCrLf & "<a href=""" & AppFun.IsNull(rslist.Fields("C_url").Value, "http://") & """ target=""_blank"" style=""font:12px;Color:#666666"">查看该会员企业网站</a></font>"
+            strHTML += vbCrLf & "<a href=""../info/search." & IIf(AppConst.JtHtml, "html", "aspx") & "?keyword=" & Server.UrlEncode("" & rslist.Fields("C_name").Value) & """ target=""_blank"" style=""font:12px;Color:#666666"">该会员所有供应信息</a>"
+            strHTML += vbCrLf & "<a href=""" & Server.HtmlEncode("" & AppFun.IsNull(rslist.Fields("C_url").Value, "http://")) & """ target=""_blank"" style=""font:12px;Color:#666666"">查看该会员企业网站</a></font>"
             strHTML += vbCrLf & "</div>"
             strHTML += vbCrLf & "</td>"
             strHTML += vbCrLf & "<td><div align=""center"">" & rslist.Fields("M_Province").Value & "·" & rslist.Fields("M_city").Value & "</div></td>"
-            strHTML += vbCrLf & "<td style=""width:25%"">" & Left(rslist.Fields("P_Explain").Value, 40) & "<a href=""member.aspx?id=" & rslist.Fields("id").Value & """ target=""_blank"" class=""Font14b""></a></td>"
+            strHTML += vbCrLf & "<td style=""width:25%"">" & Server.HtmlEncode("" & Left(rslist.Fields("P_Explain").Value, 40)) & "<a href=""member.aspx?id=" & rslist.Fields("id").Value & """ target=""_blank"" class=""Font14b""></a></td>"
             strHTML += vbCrLf & "<td><script type=""Text/JavaScript"" src=""../Include/online.aspx?Dallerio_userid=" & rslist.Fields("P_userid").Value & """></script></td>"
             strHTML += vbCrLf & "</tr>"
             rslist.MoveNext() : Next
@@ -144,7 +147,7 @@ Public Class Products_sort
             z += "<tr>" & vbCrLf
             z += "<td style='width:9%'><div align='center'><img src='../images/C_YD.gif' /></div></td>" & vbCrLf
             z += "<td style='height:24; width:91%'>" & _
-                        "<a href='" & AppFun.GetDetailUrl(rs("id").Value, Nothing, Nothing, True) & "' style='font:12px;' title='" & rs("P_name").Value & "'>" & AppFun.FixedLenText(rs("P_name").Value, 28, "…") & "</a></td>" & vbCrLf
+                        "<a href='" & AppFun.GetDetailUrl(rs("id").Value, Nothing, Nothing, True) & "' style='font:12px;' title='" & Server.HtmlEncode("" & rs("P_name").Value) & "'>" & AppFun.FixedLenText(rs("P_name").Value, 28, "…") & "</a></td>" & vbCrLf
             z += "</tr>" & vbCrLf
             z += "<tr>" & vbCrLf
             z += "<td style='height:21'>&nbsp;</td>" & vbCrLf
@@ -185,7 +188,7 @@ Public Class Products_sort
         Dim BlnCheckFlag As Boolean = True
         If Request.Cookies("strID") IsNot Nothing Then strSourceId = Request.Cookies("strID").Value
         If AppFun.IsNull(strSourceId) Then BlnCheckFlag = False
-        If InStr(strSourceId, "" & LngProductID & ",") = 0 Then BlnCheckFlag = False
+        If InStr("," & strSourceId, "," & LngProductID & ",") = 0 Then BlnCheckFlag = False
         Return BlnCheckFlag
     End Function
 
