@@ -34,6 +34,8 @@ Public Class Admin_products_manage_tuijian
             Rs4 = DBMS.Execute("select * from Asean_Productscn where id=" & CLng(id), ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockPessimistic)
             Rs2 = DBMS.Execute("select * from Asean_jifengset", ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockPessimistic)
             number = Rs2("products_tj").value
+            Rs2.close()
+            Rs2 = Nothing
 
             ' The charge is products_tj times the listing period in p_dqtime. For example, a rate
             ' of 10 with a period of 6 charges 60 points. Any period other than 1, 2, 3, 6 or 12
