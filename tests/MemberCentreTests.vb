@@ -157,7 +157,7 @@ Public Class MemberCentreTests
         Dim upload = site.PostBack("/upload/imageShowload.aspx?imgvalue=I_Pic&imgsmall=I_smallPic", "btnUpload", {}, "file1", "pic.png", Png())
         Dim file = Regex.Match(upload, "FileName=([^&""]+\.png)").Groups(1).Value
         Assert.NotEqual("", file)
-        Assert.Contains("parent.I_Pic.value='" & file & "'", site.GetPage("/upload/imageShowload.aspx?imgvalue=I_Pic&imgsmall=I_smallPic&FileName=" & file & "&FileName_small=small/" & file))
+        Assert.Contains("parent['I_Pic'].value='" & file & "'", site.GetPage("/upload/imageShowload.aspx?imgvalue=I_Pic&imgsmall=I_smallPic&FileName=" & file & "&FileName_small=small/" & file))
         Dim title = Unique("L")
         Assert.Contains("成功发布", PublishInfo(site, title, file))
         Assert.Contains(title & "(图)", site.GetPage("/user/User_info_list.aspx"))

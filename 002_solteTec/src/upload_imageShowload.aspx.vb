@@ -10,10 +10,11 @@ Public Partial Class upload_imageShowload
 
     Public Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Load
 
+        '检查会员是否有权限查看本页,且本页不需要 CheckLogInfo() 检查
+        CheckMemberLogin(0, True, True)
+
         ''''''''''''''''''''页面只加载一遍''''''''''''''''
         If Not Me.Page.IsPostBack Then
-            '检查会员是否有权限查看本页,且本页不需要 CheckLogInfo() 检查
-            CheckMemberLogin(0, True, True)
 
             '----------------------------------------------------------------------
             '只在第一次加载页面的时候执行某些工作。如：DBMS.Open()等
@@ -32,17 +33,17 @@ Public Partial Class upload_imageShowload
             str = "<script language=javascript>"
             If Not IsNull(imgview) Then
                 If Not IsNull(FileName_small) Then
-                    str = str & "parent." & imgview & ".src='../upload/info/" & FileName_small & "';"
+                    str = str & "parent['" & JsEncode(imgview) & "'].src='../upload/info/" & JsEncode(FileName_small) & "';"
                 ElseIf Not IsNull(FileName) Then
-                    str = str & "parent." & imgview & ".src='../upload/info/" & FileName & "';"
+                    str = str & "parent['" & JsEncode(imgview) & "'].src='../upload/info/" & JsEncode(FileName) & "';"
                 End If
             End If
 
             If Not IsNull(imgvalue) AndAlso Not IsNull(FileName) Then
-                str = str & "parent." & imgvalue & ".value='" & FileName & "';"
+                str = str & "parent['" & JsEncode(imgvalue) & "'].value='" & JsEncode(FileName) & "';"
             End If
             If Not IsNull(imgsmall) AndAlso Not IsNull(FileName_small) Then
-                str = str & "parent." & imgsmall & ".value='" & FileName_small & "';"
+                str = str & "parent['" & JsEncode(imgsmall) & "'].value='" & JsEncode(FileName_small) & "';"
             End If
 
             str = str & "</script>"
@@ -115,6 +116,18 @@ Public Partial Class upload_imageShowload
             ShowAlertMessage("文件上传成功！", "?imgview=" & imgview & "&imgvalue=" & imgvalue & "&imgsmall=" & imgsmall & "&subfolder=" & subfolder & "&FileName=" & FileName & "&FileName_small=" & savefile_small, True)
         End If
     End Sub
+
+    Private Shared Function JsEncode(ByVal value As Object) As String
+        Dim sb As New System.Text.StringBuilder()
+        For Each c As Char In CStr(value)
+            If Char.IsLetterOrDigit(c) OrElse c = "_"c OrElse c = "."c OrElse c = "/"c OrElse c = "-"c Then
+                sb.Append(c)
+            Else
+                sb.Append("\u" & AscW(c).ToString("x4"))
+            End If
+        Next
+        Return sb.ToString()
+    End Function
 
     Private Shared Function IsUnderFolder(ByVal baseFolder As String, ByVal target As String) As Boolean
         Dim root As String = Path.GetFullPath(baseFolder)
