@@ -44,12 +44,13 @@ Public Class user_user_Friend_add
         Rs=Execute(sql, CursorTypeEnum.adOpenKeyset, LockTypeEnum.adLockPessimistic)
         Rs.addnew
             Rs("sendnmb").Value=CookieUserID
-            Rs("recvnmb").Value=Request("F_Userid")
+            Rs("recvnmb").Value=Request.Form("F_Userid")
             Rs("message").Value=Request("saytext")
             Rs("ifread").Value=0
             Rs("ifknow").Value=0
             Rs("msgtype").Value=1
         Rs.update
+        Rs.Close
         Rs=nothing
 
 		Call ShowAlertMessage("验证信息发送成功，请等待对方的验证！", "user_Friend_List.aspx", True)
