@@ -66,6 +66,7 @@ Public Class user_Info_P_Add
         UpdatabaseRS("I_Userid").Value = CookieUserID '登录用户
 
         UpdatabaseRS.Update()
+        UpdatabaseRS.Close() : UpdatabaseRS = Nothing
 
         Call ShowAlertMessage("您的供求商机已成功发布，经过我们的审核后您的信息将正式对外公布，请稍等!", "User_info_list.aspx", True)
 
