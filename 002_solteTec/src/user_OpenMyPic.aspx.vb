@@ -24,7 +24,7 @@ Public Class user_OpenMyPic
     End Sub
 
     Sub del()
-        Execute("delete from Asean_memberpic where id=" & Val(Request.QueryString("id")), ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockReadOnly)
+        Execute("delete from Asean_memberpic where id=" & Val(Request.QueryString("id")) & " and P_Userid='" & Replace(CookieUserID, "'", "''") & "'", ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockReadOnly)
     End Sub
 
     Protected Sub Page_Loaded()
