@@ -10,6 +10,7 @@ Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Lo
 			Dim I_unit = Request("I_unit")
 			Dim uJrs = DBMS.Execute("select * from Asean_jifeng where D_userid='" & Replace(AppConst.CookieUserID, "'", "''") & "'", ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockPessimistic)
 			Dim IJrs = DBMS.Execute("select * from Asean_info where id=" & Val(Request("infoid")) & " and I_userid='" & Replace(AppConst.CookieUserID, "'", "''") & "'", ADODB.CursorTypeEnum.adOpenDynamic, ADODB.LockTypeEnum.adLockPessimistic)
+			Try
 			If IJrs.eof = True Then
 				Response.Write("<script language=""javascript"">alert('对不起，该条商机找不到或可能被删除！');history.go(-1)</script>")
 				Response.End()
@@ -50,6 +51,10 @@ Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Lo
 			IJrs("I_dqtime").Value = Request("I_dqtime")
 			IJrs.update()
 			Response.Write("<script language=""javascript"">alert('提交成功，我们的工作人员会在一个工作日为您审核！');location.href='user_adv_sendinfo.aspx'</script>")
+			Finally
+				uJrs.close
+				IJrs.close
+			End Try
 	End Select
 End Sub
 Protected Sub WriteInfoOptions()
