@@ -7,8 +7,8 @@ Public Class user_user_adv_sendproduct : Inherits MemberLoginPage
         If Request("action") = "add" Then
             Dim Rs, produts,unitb,sort,intnum
             unitb = IsNull(Request("p_unitb"), 0)
-            Rs = Execute("select * from Asean_jifeng where D_userid='" & CookieUserID & "'", ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockPessimistic)
-            produts = Execute("select * from Asean_Productscn where id=" & Val(IsNull(Request("productsid"), 0)) & " and p_userid='" & CookieUserID & "'", ADODB.CursorTypeEnum.adOpenDynamic, ADODB.LockTypeEnum.adLockPessimistic)
+            Rs = Execute("select * from Asean_jifeng where D_userid='" & Replace(CookieUserID, "'", "''") & "'", ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockPessimistic)
+            produts = Execute("select * from Asean_Productscn where id=" & Val(IsNull(Request("productsid"), 0)) & " and p_userid='" & Replace(CookieUserID, "'", "''") & "'", ADODB.CursorTypeEnum.adOpenDynamic, ADODB.LockTypeEnum.adLockPessimistic)
             If produts.eof = True Then
                Response.Write("<script language=""javascript"">alert('对不起，该产品找不到或可能被删除！');history.go(-1)</script>")
                Response.End()
@@ -60,7 +60,7 @@ Public Class user_user_adv_sendproduct : Inherits MemberLoginPage
 
     Protected Sub WriteProductOptions()
         Dim Rs
-        Rs = Execute("select id,P_name from Asean_Productscn where p_userid='" & CookieUserID & "' and p_unitb=0 and p_unit=1 and p_safe=0", ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockReadOnly)
+        Rs = Execute("select id,P_name from Asean_Productscn where p_userid='" & Replace(CookieUserID, "'", "''") & "' and p_unitb=0 and p_unit=1 and p_safe=0", ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockReadOnly)
         Do While Rs.eof = False
             Response.Write("<option value="""& Rs("Id").Value &""">" & Rs("P_name").Value & "</option>")
             Rs.movenext
