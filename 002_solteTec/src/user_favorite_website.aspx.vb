@@ -17,7 +17,7 @@ Public Class user_user_favorite_website
 
             '执行添加模式
             RsSave.addnew
-                RsSave("w_userid") = Request.Form("w_userid")
+                RsSave("w_userid") = CookieUserID
                 RsSave("w_name") = Request.Form("w_name")
                 RsSave("w_url") = Request.Form("w_url")
                 RsSave("w_sm") = Request.Form("w_sm")
