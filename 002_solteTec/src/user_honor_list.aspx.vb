@@ -30,6 +30,8 @@ Public Class user_User_honor_list
             pointsRs("D_endtime").Value = Date.Now.AddDays(1)
             pointsRs("D_ip").Value = Request.ServerVariables("LOCAL_ADDR")
             pointsRs.update()
+            pointsRs.close()
+            pointsRs = Nothing
         Else
             pointsRs("D_num").Value = pointsRs("D_num").Value - 1
             pointsRs.update()
