@@ -11,11 +11,11 @@ Public Class user_user_info_Edit
         If ID = 0 Then
             ShowAlertMessage("找不到相应记录！", "Info_View.aspx")
         End If
-        rs = Execute("Select * From Asean_info Where I_Userid='" & CookieUserID & "' And Id=" & Val(ID))
+        rs = Execute("Select * From Asean_info Where I_Userid='" & Replace(CookieUserID, "'", "''") & "' And Id=" & Val(ID))
         If rs.EOF Then
             ShowErrorMessage("没有找到相就记录！|原因可能是您选择的记录已删除！|")
         End If
-        rsm = Execute("SELECT * FROM Asean_Member WHERE M_userid='" & CookieUserID & "'", CursorTypeEnum.adOpenKeyset, LockTypeEnum.adLockReadOnly)
+        rsm = Execute("SELECT * FROM Asean_Member WHERE M_userid='" & Replace(CookieUserID, "'", "''") & "'", CursorTypeEnum.adOpenKeyset, LockTypeEnum.adLockReadOnly)
     End Sub
 
     Sub Exhale()
@@ -49,7 +49,7 @@ Public Class user_user_info_Edit
         If ID = 0 Then
             ShowErrorMessage("没有找到相就记录！|原因可能是您选择的记录已删除！|")
         End If
-        Dim rs = Execute("Select * From Asean_info Where I_Userid='" & CookieUserID & "' And Id=" & Val(ID), CursorTypeEnum.adOpenKeyset, LockTypeEnum.adLockOptimistic)
+        Dim rs = Execute("Select * From Asean_info Where I_Userid='" & Replace(CookieUserID, "'", "''") & "' And Id=" & Val(ID), CursorTypeEnum.adOpenKeyset, LockTypeEnum.adLockOptimistic)
         If rs.Eof Then
             ShowErrorMessage("没有找到相就记录！|原因可能是您选择的记录已删除！|")
         End If
@@ -71,6 +71,7 @@ Public Class user_user_info_Edit
         rs("I_pic_2").Value = I_pic_2
         rs("I_pic_3").Value = I_pic_3
         rs.Update()
+        rs.Close()
         ShowAlertMessage("您的供求商机修改成功!", "User_info_list.aspx?page=" & Request.Form("page") & "")
     End Sub
     Sub ModAsean_memberpic(ByVal FileName As Object)
