@@ -97,7 +97,7 @@ Public Class user_user_info_add
 		RsJifeng("D_userid").Value = CookieUserID
 		RsJifeng("D_starttime").Value = Now
 		RsJifeng("D_endtime").Value = Date.Now.AddDays(1)
-		RsJifeng("D_ip").Value = Request.ServerVariables("LOCAL_ADDR")
+		RsJifeng("D_ip").Value = Request.ServerVariables("REMOTE_ADDR")
 		RsJifeng.update()
 		ElseIf I_Type = 2 Then
 		RsJifeng("D_num").Value = RsJifeng("D_num").Value + C_Publish_Info * 2
@@ -105,9 +105,9 @@ Public Class user_user_info_add
 		Else
 		RsJifeng("D_num").Value = RsJifeng("D_num").Value + C_Publish_Info
 		RsJifeng.update()
+		End If
 		RsJifeng.close()
 		RsJifeng = Nothing
-		End If
 
 		' The forwarded-for header is preferred, and REMOTE_ADDR is used when it is empty.
 		IP = Request.ServerVariables("HTTP_X_FORWARDED_FOR")
