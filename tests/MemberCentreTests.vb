@@ -62,6 +62,10 @@ Public Class MemberCentreTests
         Dim id = RegisterMember(site)
         Assert.Contains("密码不正确", site.Login(id, "wrong"))
         Assert.Contains("用户名不正确", site.Login("nobody" & id, Password))
+        SetLevel(id, 1) ' stopped by the administrator: refused before the sign-in cookies are written
+        Dim stopped = New Site()
+        Assert.Contains("用户名或密码有误", stopped.Login(id, Password))
+        Assert.Contains("login.aspx", stopped.Location("/user/User_system_main.aspx"))
     End Sub
 
     <Fact>

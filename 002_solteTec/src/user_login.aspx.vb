@@ -42,6 +42,16 @@ Public Class user_login
                 errmsg = LoginMessage("密码不正确！")
                 Exit Sub
             Else
+                Dim M_Habitus
+                M_Habitus = rs("M_Habitus").Value
+                If M_Habitus = 0 Then
+                ElseIf M_Habitus = 3 Then
+                ElseIf M_Habitus = 11 Then
+                ElseIf M_Habitus = 6 Then
+                Else
+                    errmsg = LoginMessage("用户名或密码有误。如果任何疑问，请拨打客服热线：" & SiteTel & "！")
+                    Exit Sub
+                End If
                 rs("M_ip").Value = Request.ServerVariables("REMOTE_ADDR") '用户的ip
                 rs("M_online").Value = 1 '上线---
                 rs("M_SessionID").Value = Me.Session.SessionID
@@ -57,17 +67,9 @@ Public Class user_login
                     Response.Cookies("myUserid").Expires = System.DateTime.Now.AddDays(30)
                 End If
 
-                Dim M_Habitus
-                M_Habitus = rs("M_Habitus").Value
                 If M_Habitus = 0 Then
                     errmsg = LoginMessage("您的帐号还没有通过EMAIL验证，请登录您注册时填写的有效电子信箱进行确认！或是您直接联系我们！")
                     Response.Redirect("confirm.aspx")
-                ElseIf M_Habitus = 3 Then
-                ElseIf M_Habitus = 11 Then
-                ElseIf M_Habitus = 6 Then
-                Else
-                    errmsg = LoginMessage("用户名或密码有误。如果任何疑问，请拨打客服热线：" & SiteTel & "！")
-                    Exit Sub
                 End If
                 If Url = "" Then '如果登录成功
                     If Not Parent Is Nothing Then
