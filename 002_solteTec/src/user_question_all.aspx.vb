@@ -9,7 +9,10 @@ Public Class user_user_question_all
         Rs = DBMS.Execute("select * from Asean_feedback where pass='1' order by id desc", ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockReadOnly)
         Rs.PageSize = 10
         If Not Rs.EOF Then
-            Rs.AbsolutePage = AppFun.IsNull(Request.Item("page"), 1)
+            Dim page As Integer
+            If Not Integer.TryParse(AppFun.IsNull(Request.Item("page"), "1"), page) OrElse page < 1 Then page = 1
+            If Rs.PageCount > 0 AndAlso page > Rs.PageCount Then page = Rs.PageCount
+            Rs.AbsolutePage = page
         End If
     End Sub
 
