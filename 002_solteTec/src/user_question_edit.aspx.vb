@@ -27,7 +27,7 @@ Public Class user_user_question_edit
             rsx.close()
             rsx = Nothing
         End If
-        mRs = DBMS.Execute("select * from Asean_feedback where id=" & Val(AppFun.IsNull(Request("id"), 0)), ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockReadOnly)
+        mRs = DBMS.Execute("select * from Asean_feedback where uid='" + Replace(AppConst.CookieUserID, "'", "''") + "' And id=" & Val(AppFun.IsNull(Request("id"), 0)), ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockReadOnly)
     End Sub
     Protected Sub Page_Loaded()
         mRs.Close()
