@@ -137,13 +137,13 @@ Partial Public Class user_user_company_modi
         C_CreateTimeY = Request.Form("C_CreateTimeY")
         C_CreateTimeM = Request.Form("C_CreateTimeM")
         C_CreateTimeD = Request.Form("C_CreateTimeD")
-        ' Built as "Y-M-D" text, e.g. "2001-5-9", and assigned to C_CreateTime as is.
-        C_CreateTime = C_CreateTimeY & "-" & C_CreateTimeM & "-" & C_CreateTimeD
+        ' Built as "Y-M-D" text, e.g. "2001-5-9", with the day capped at the length of the month.
+        C_CreateTime = C_CreateTimeY & "-" & C_CreateTimeM & "-" & Math.Min(CInt(C_CreateTimeD), DateTime.DaysInMonth(CInt(C_CreateTimeY), CInt(C_CreateTimeM)))
         C_Certificate = Request.Form("C_Certificate")
         C_RegFund = Request.Form("C_RegFund")
         C_logo = Request.Form("C_logo")
         C_Url = Request.Form("C_Url")
-        If InStr(C_Url, "http://") = 0 Then
+        If C_Url <> "" AndAlso InStr(C_Url, "http://") = 0 AndAlso InStr(C_Url, "https://") = 0 Then
             C_Url = "http://" & C_Url
         Else
             C_Url = C_Url
@@ -168,17 +168,19 @@ Partial Public Class user_user_company_modi
         bb = ""
         C_ProductssClas2 = Request.Form("C_ProductssClas2")
         sArray = Split(C_ProductssClas2, ",")
-        ' Each entry must have the form "big|small" or Strclass(1) does not exist. For example,
+        ' Entries without the form "big|small" are skipped. For example,
         ' "2|5,2|8" builds aa = "2,2," and bb = "5,8,".
         For i As Integer = LBound(sArray) To UBound(sArray)
             Strclass = Split(sArray(i), "|")
-            aa = aa & Strclass(0) & ","
-            bb = bb & Strclass(1) & ","
+            If UBound(Strclass) >= 1 Then
+                aa = aa & Strclass(0) & ","
+                bb = bb & Strclass(1) & ","
+            End If
 
         Next
 
-        C_BigClass = Left(aa, Len(aa) - 1)
-        C_SmallClass = Left(bb, Len(bb) - 1)
+        C_BigClass = Left(aa, Math.Max(Len(aa) - 1, 0))
+        C_SmallClass = Left(bb, Math.Max(Len(bb) - 1, 0))
 
         '////////////////////////////////////////////////////////////////////
         C_output1 = Request.Form("C_output1")
