@@ -1,17 +1,18 @@
 Option Strict Off
 Imports System
 Imports ADODB
+Imports Microsoft.VisualBasic
 
 
 Public Class user_user_website_config
     Inherits MemberLoginPage
     Protected rsc As Object
     Public Sub Page_Load(ByVal sender As Object, ByVal e As EventArgs) Handles MyBase.Load
-        If Request.Form("send") = "isok" Then Add()
-        rsc = DBMS.Execute("select C_mb,C.id,M_Habitus,C_userid,C_webtitle,C_webkeyword,C_webdescription,C_fm,SMT_midi,SMT_color from Asean_Company C left join Asean_Member M on(C.c_userid=M.m_userid) where C.C_userid='" & AppConst.CookieUserID & "'", CursorTypeEnum.adOpenKeyset, LockTypeEnum.adLockReadOnly)
+        rsc = DBMS.Execute("select C_mb,C.id,M_Habitus,C_userid,C_webtitle,C_webkeyword,C_webdescription,C_fm,SMT_midi,SMT_color from Asean_Company C left join Asean_Member M on(C.c_userid=M.m_userid) where C.C_userid='" & Replace(CStr(AppConst.CookieUserID), "'", "''") & "'", CursorTypeEnum.adOpenKeyset, LockTypeEnum.adLockReadOnly)
         If rsc("M_Habitus").Value < 6 Then
             Response.Redirect("User_system_error.aspx?action=system")
         End If
+        If Request.Form("send") = "isok" Then Add()
     End Sub
 
     Public Sub Add()
@@ -22,7 +23,7 @@ Public Class user_user_website_config
         C_fm = Request.Form("C_fm")
         SMT_midi = Request.Form("SMT_midi")
         SMT_color = Request.Form("SMT_color")
-        Dim rs : rs = DBMS.Execute("select * from Asean_Company where C_userid='" & AppConst.CookieUserID & "'", CursorTypeEnum.adOpenDynamic, LockTypeEnum.adLockOptimistic)
+        Dim rs : rs = DBMS.Execute("select * from Asean_Company where C_userid='" & Replace(CStr(AppConst.CookieUserID), "'", "''") & "'", CursorTypeEnum.adOpenDynamic, LockTypeEnum.adLockOptimistic)
         rs("C_webtitle").Value = C_webtitle
         rs("C_webkeyword").Value = C_webkeyword
         rs("C_webdescription").Value = C_webdescription
