@@ -8,13 +8,13 @@ Public Class user_user_website_editlink
     Protected rse As Recordset
     Public Sub Page_Load(ByVal sender As Object, ByVal e As EventArgs) Handles MyBase.Load
         If Request.Form("send") = "isok" Then Add()
-        rse = DBMS.Execute("select * from Asean_Userfriendlink where id=" & Val(Request.QueryString("id")) & " and L_userID='" & AppConst.CookieUserID & "'", CursorTypeEnum.adOpenKeyset, LockTypeEnum.adLockReadOnly)
+        rse = DBMS.Execute("select * from Asean_Userfriendlink where id=" & Val(Request.QueryString("id")) & " and L_userID='" & Replace(AppConst.CookieUserID, "'", "''") & "'", CursorTypeEnum.adOpenKeyset, LockTypeEnum.adLockReadOnly)
 
     End Sub
     Public Sub Add()
         Dim id, rs
         id = CLng(Request.Form("id"))
-        rs = DBMS.Execute("select * from Asean_Userfriendlink where id=" & id & " and L_userID='" & AppConst.CookieUserID & "'", CursorTypeEnum.adOpenDynamic, LockTypeEnum.adLockPessimistic)
+        rs = DBMS.Execute("select * from Asean_Userfriendlink where id=" & id & " and L_userID='" & Replace(AppConst.CookieUserID, "'", "''") & "'", CursorTypeEnum.adOpenDynamic, LockTypeEnum.adLockPessimistic)
         rs("L_title").Value = Request.Form("L_title")
         rs("L_type").Value = Request.Form("L_type")
         rs("L_logo").Value = Request.Form("L_logo")
