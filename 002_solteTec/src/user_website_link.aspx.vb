@@ -24,8 +24,10 @@ Public Class user_user_website_link
             rs("D_userid").Value = AppConst.CookieUserID
             rs("D_starttime").Value = Now()
             rs("D_endtime").Value = Date.Now.AddDays(1)
-            rs("D_ip").Value = Request.ServerVariables("LOCAL_ADDR")
+            rs("D_ip").Value = Request.ServerVariables("REMOTE_ADDR")
             rs.update()
+            rs.close()
+            rs = nothing
         Else
             rs("D_num").Value = rs("D_num").Value - 1
             rs.update()
