@@ -7,7 +7,7 @@ Public Class user_user_website_style
     Public Sub Page_Load(ByVal sender As Object, ByVal e As EventArgs) Handles MyBase.Load
         If Request.Form("send") = "isok" Then Add()
         rsc = DBMS.Execute("select C_mb,C.id,M_Habitus,C_userid from Asean_Company C left join Asean_Member M on(C.c_userid=M.m_userid) where C.C_userid='" & AppConst.CookieUserID & "'", CursorTypeEnum.adOpenDynamic, LockTypeEnum.adLockOptimistic)
-        If rsc("M_Habitus").Value < 6 Then
+        If rsc.EOF OrElse rsc("M_Habitus").Value < 6 Then
             Response.Redirect("user_system_error.aspx?action=system")
         End If
         rs = DBMS.Execute("select id, T_templet, T_files, T_other, T_unit, T_pic from Asean_webtemplet order by id desc", CursorTypeEnum.adOpenKeyset, LockTypeEnum.adLockReadOnly)
