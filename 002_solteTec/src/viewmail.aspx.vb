@@ -17,7 +17,7 @@ Public Class jobs_person_viewmail : Inherits JobLoginPage
             Response.End()
         End If
         If IsNull(rs.Fields("newmail").Value, 0) = 0 Then
-            ExecNonQuery("update pmailbox set newmail=newmail+1 where id=" & Val(Request("id")), ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockReadOnly)
+            ExecNonQuery("update pmailbox set newmail=1 where id=" & Val(Request("id")), ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockReadOnly)
         End If
     End Sub
 
