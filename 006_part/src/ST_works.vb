@@ -12,7 +12,7 @@ Public Class ST_works
 
         While Not List.EOF
             ' Encoding keeps quotes or markup in the data inside the attribute and text.
-            S &= vbCrLf & "<tr><td><a href=""" & WebUtility.HtmlEncode(Convert.ToString(Field("id"))) & """ title=""" & WebUtility.HtmlEncode(Convert.ToString(Field("job"))) & """>" & WebUtility.HtmlEncode(Convert.ToString(Field("job"))) & "</td></tr>"
+            S &= vbCrLf & "<tr><td><a href=""" & WebUtility.HtmlEncode(Convert.ToString(Field("id"))) & """ title=""" & WebUtility.HtmlEncode(Convert.ToString(Field("job"))) & """>" & WebUtility.HtmlEncode(Convert.ToString(Field("job"))) & "</a></td></tr>"
             List.MoveNext()
         End While
         S &= vbCrLf & "</table>"
