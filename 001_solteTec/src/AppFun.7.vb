@@ -70,12 +70,12 @@ Partial Public Class AppFun
                 If textRight = False Then
                     content = content & "<td  class=" & TdCss & "><a href=""" & GetDetailUrl(CInt(info("id").Value), "shopping", Nothing, True) & """ target=_blank>" & CovtTitle(FixedLenText(info("P_name").Value, textLength, "…")) & "</a></td>"
                 Else
-                    content = content & "<td  class=" & TdCss & "><a href=""" & GetDetailUrl(CInt(info("id").Value), "shopping", Nothing, True) & """ target=_blank><span class=font14b>" & CovtTitle(FixedLenText(info("P_name").Value, textLength, "…")) & "<span></a></td>"
+                    content = content & "<td  class=" & TdCss & "><a href=""" & GetDetailUrl(CInt(info("id").Value), "shopping", Nothing, True) & """ target=_blank><span class=font14b>" & CovtTitle(FixedLenText(info("P_name").Value, textLength, "…")) & "</span></a></td>"
                 End If
                 content &= "</tr>"
 
                 content &= "<tr>"
-                content = content & "<td  class=" & TdCss & "><span class=font14b>价格:" & HttpUtility.HtmlEncode(Convert.ToString(info("P_price").Value)) & "元<span></td>"
+                content = content & "<td  class=" & TdCss & "><span class=font14b>价格:" & HttpUtility.HtmlEncode(Convert.ToString(info("P_price").Value)) & "元</span></td>"
                 content &= "</tr>"
                 If textRight = True Then
                     content = content & "<tr><td  class=" & TdCss & ">"

@@ -97,7 +97,7 @@ Partial Public Class AppFun
                 If Not textRight Then
                     strContent &= "<td  class=" & TdCss & "><a href=" & strUrl & " target=_blank>" & CovtTitle(FixedLenText(rs("C_name").Value, textLength, "…")) & "</a></td>"
                 Else
-                    strContent &= "<td  class=" & TdCss & "><a href=" & strUrl & " target=_blank><span class=font14b>" & CovtTitle(FixedLenText(rs("C_name").Value, textLength, "…")) & "<span></a></td>"
+                    strContent &= "<td  class=" & TdCss & "><a href=" & strUrl & " target=_blank><span class=font14b>" & CovtTitle(FixedLenText(rs("C_name").Value, textLength, "…")) & "</span></a></td>"
                 End If
                 strContent &= "</tr>"
                 If textRight Then
