@@ -98,7 +98,7 @@ Public Shared Function CreateClassadList(Optional ByVal classNum As Integer = 50
         While Not rs.EOF
             ii += 1
             ReStr += "<td  class=""" & TdCss & """>"
-            if (rs("url").Value <> "") Then
+            if (IsNull(rs("url").Value) = False AndAlso rs("url").Value <> "") Then
                 ReStr += "[" & rs("type").Value & "]<a href=""" & AppConst.SiteUrl & "/classad/url.aspx?id=" & rs("adid").Value & _
                          """ target=_blank title=""" & HttpUtility.HtmlEncode(rs("title").Value & "") & """>" & _
                             FixedLenText(rs("title").Value, textLength, "…") & "</a>" & vbcrlf

@@ -124,7 +124,7 @@ Public Class SMS_send : Inherits MemberSmsPage
 			strTemp = strTemp & "<td height=""85"" align=""center""><TABLE border=0 align=""center"" cellPadding=0 cellSpacing=1 bgColor=#999999>"
 			strTemp = strTemp & "<TR>"
 			strTemp = strTemp & "<TD noWrap align=middle width=80 bgColor=#ffffff height=80>"
-			If rs("I_pic").Value <> "" Then
+			If Convert.ToString(rs("I_pic").Value) <> "" Then
 				strTemp = strTemp & "<a href=""" & cpurl & """ target=""_blank""><img src=""" & AppConst.SiteUrl & "/upload/info/" & HtmlText(rs("I_pic").Value) & """ width=""70"" height=""70"" border=""0""></a>"
 			Else
 				strTemp = strTemp & "<FONT color=#666666>无图</FONT>"
@@ -137,7 +137,7 @@ Public Class SMS_send : Inherits MemberSmsPage
 			' "(图)" is removed before the 10-character cut and added back only when a picture
 			' exists, so the marker never repeats and never counts toward the limit.
 			strTemp = strTemp & "<td height=""49"" align=""center"" style=""line-height:170%""><a href=""" & cpurl & """ target=""_blank"" style=""font:14px;font-weight: bold;"" title=""" & HtmlText(rs("I_title").Value) & """>" & "" & HtmlText(Left(Replace(Replace(rs("I_title").Value, "(图)", ""), "&nbsp;", ""), 10)) & ""
-			If rs("I_pic").Value <> "" Then
+			If Convert.ToString(rs("I_pic").Value) <> "" Then
 				strTemp = strTemp & "(图)"
 			End If
 			strTemp = strTemp & "</a><br>"
