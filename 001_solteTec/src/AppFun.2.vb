@@ -126,12 +126,12 @@ Partial Public Class AppFun
         If Not IsNull(AppConst.CookieUserID) = True AndAlso IsTrue(Dallerio_login) Then
             Dim rs As Recordset = DBMS.Execute("select M_Habitus from Asean_Member where M_userid='" & Replace(AppConst.CookieUserID, "'", "''") & "'", CursorTypeEnum.adOpenKeyset, LockTypeEnum.adLockReadOnly)
             If rs.EOF Then
+                rs.Close()
+                rs = Nothing
                 If Redirect Then
                     System.Web.HttpContext.Current.Response.Redirect("~/" & channel & "/login.aspx?url=" & System.Web.HttpContext.Current.Request.FilePath)
                     System.Web.HttpContext.Current.Response.End()
                 End If
-                rs.Close()
-                rs = Nothing
                 Return False
             Else
                 If (rs.Fields("M_Habitus").Value < habitus) Then
