@@ -12,7 +12,7 @@ Public Class Include_Company_hit
         ' The id is parsed to a Long first, so only a number reaches the SQL text; a missing or
         ' non-numeric id becomes 0.
         rs = DBMS.Execute("Select id, C_hits from Asean_Company where id=" & IdNum, ADODB.CursorTypeEnum.adOpenDynamic, ADODB.LockTypeEnum.adLockPessimistic)
-        If rs.eof Then Response.End()
+        If rs.eof Then rs.close() : Response.End()
         rs("C_hits").Value = rs("C_hits").Value + 1
         rs.Update()
         ' The response is a JavaScript statement, written by the including page's script tag.

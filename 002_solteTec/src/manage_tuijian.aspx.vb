@@ -28,6 +28,8 @@ Public Class Admin_shopping_manage_tuijian
                 Dim RsProductscOBj As Object = DBMS.Execute("select * from Asean_Productscn where id=" & CLng(P_id), ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockPessimistic)
                 Dim RsJifengsetObj As Object = DBMS.Execute("select * from Asean_jifengset", ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockPessimistic)
                 varjifen = RsJifengsetObj("products_tj").Value
+                RsJifengsetObj.close()
+                RsJifengsetObj = Nothing
                 Dim P_dqtime As Object = RsProductscOBj("p_dqtime").Value
                 Select Case P_dqtime
                     Case 1

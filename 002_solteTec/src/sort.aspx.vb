@@ -157,6 +157,7 @@ Public Class Products_sort
             z += "</tr>" & vbCrLf
             rs.Movenext()
         Loop
+        rs.Close()
         z += "</table>" & vbCrLf
         Return z
     End Function
