@@ -21,9 +21,9 @@ Public Class Sitemb_Shopping
     else 
     while not rs.eof
     if AppConst.JtHtml then	'静态
-    ShopHtml = ShopHtml & "·<a href='Shopping." & i & "." & rs("id").Value & ".html'>" & rs("MC_Name").Value & "</a>"
+    ShopHtml = ShopHtml & "·<a href='Shopping." & i & "." & rs("id").Value & ".html'>" & Server.HtmlEncode(CStr(rs("MC_Name").Value & "")) & "</a>"
     else	'动态
-    ShopHtml = ShopHtml & "·<a href='Shopping.aspx?userid=" & i & "&P_MyClassID=" & rs("id").Value & "'>" & rs("MC_Name").Value & "</a>"
+    ShopHtml = ShopHtml & "·<a href='Shopping.aspx?userid=" & i & "&P_MyClassID=" & rs("id").Value & "'>" & Server.HtmlEncode(CStr(rs("MC_Name").Value & "")) & "</a>"
     end if
     rs.movenext
     end while
@@ -48,7 +48,9 @@ Public Class Sitemb_Shopping
       ShopHtml = ShopHtml & vbCrLf & "<li>暂无相关信息!</li>"
       Else
         rsp.PageSize = 18
-    rsp.AbsolutePage = AppFun.IsNull(Request("page"), 1)
+    Dim pageNo = AppFun.IsNull(Request("page"), 1)
+    If Val(pageNo) > rsp.PageCount Then pageNo = rsp.PageCount
+    rsp.AbsolutePage = pageNo
     For k = 1 To rsp.PageSize
       If rsp.eof Then exit For
       ShopHtml = ShopHtml & vbCrLf & vbTab & vbTab & "<table style='background-color:#D9D9D9; height:100; width:100' border='0' align='center' cellpadding='2' cellspacing='1'>"
@@ -69,9 +71,9 @@ Public Class Sitemb_Shopping
         ShopHtml = ShopHtml & vbCrLf & vbTab & vbTab & "<table style='width:166' border='0' align='center' cellpadding='0' cellspacing='0'>"
         ShopHtml = ShopHtml & vbCrLf & "            <tr>"
       If AppConst.JtHtml = true Then	'静态
-          ShopHtml = ShopHtml & vbCrLf & "              <td style='height:22'><div align='center'><a href='Shopping_detail." & rsp.Fields("id").Value & ".html'><font color='#666666'>" & rsp.Fields("P_name").Value & "</font></a></div></td>"
+          ShopHtml = ShopHtml & vbCrLf & "              <td style='height:22'><div align='center'><a href='Shopping_detail." & rsp.Fields("id").Value & ".html'><font color='#666666'>" & Server.HtmlEncode(CStr(rsp.Fields("P_name").Value & "")) & "</font></a></div></td>"
       else	'动态
-          ShopHtml = ShopHtml & vbCrLf & "              <td style='height:22'><div align='center'><a href='Shopping_detail.aspx?id=" & rsp.Fields("id").Value & "'><font color='#666666'>" & rsp.Fields("P_name").Value & "</font></a></div></td>"
+          ShopHtml = ShopHtml & vbCrLf & "              <td style='height:22'><div align='center'><a href='Shopping_detail.aspx?id=" & rsp.Fields("id").Value & "'><font color='#666666'>" & Server.HtmlEncode(CStr(rsp.Fields("P_name").Value & "")) & "</font></a></div></td>"
       end if
         ShopHtml = ShopHtml & vbCrLf & "            </tr>"
         ShopHtml = ShopHtml & vbCrLf & "            <tr>"

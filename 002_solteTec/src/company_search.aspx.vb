@@ -96,7 +96,7 @@ Inherits TempletPage
             t &= vbCrLf & "</div>"
             t &= vbCrLf & "<div style=""padding-left:3px;padding-right:5px;"">" & GetMemberTypeLogo(rslist.Fields("M_Habitus").Value) & "</div>"
             t &= vbCrLf & "</div>"
-            t &= vbCrLf & "<span class=""style2"">(" & rslist.Fields("M_Province").Value & "" & rslist.Fields("M_city").Value & ")(" & rslist.Fields("C_Mode").Value & ")<img src=""../images/icon_tianjiasy.gif"" width=""13"" height=""12"" />&nbsp;<a href=""../" & AppConst.UserPath & "/User_system_index.aspx?jumpurl=user_Friend_add.aspx?F_Userid=" & rslist.Fields("C_userid").Value & """ class=""my""><font color=""#FF6633"">添加为商业伙伴</font></a><br>"
+            t &= vbCrLf & "<span class=""style2"">(" & System.Web.HttpUtility.HtmlEncode(Convert.ToString(rslist.Fields("M_Province").Value)) & "" & System.Web.HttpUtility.HtmlEncode(Convert.ToString(rslist.Fields("M_city").Value)) & ")(" & System.Web.HttpUtility.HtmlEncode(Convert.ToString(rslist.Fields("C_Mode").Value)) & ")<img src=""../images/icon_tianjiasy.gif"" width=""13"" height=""12"" />&nbsp;<a href=""../" & AppConst.UserPath & "/User_system_index.aspx?jumpurl=user_Friend_add.aspx?F_Userid=" & rslist.Fields("C_userid").Value & """ class=""my""><font color=""#FF6633"">添加为商业伙伴</font></a><br>"
             t &= vbCrLf & "主营：" & GetCompanyLink(rslist.Fields("M_Habitus").Value, rslist.Fields("id").Value, rslist.Fields("C_userid").Value, "" & rslist.Fields("C_PurveyProducts").Value, 35, Keyword) & ""
             t &= vbCrLf & "<br>"
             Dim appraise

@@ -25,7 +25,12 @@ Public Class shopping_sort
         strSql = strSql & " " & strKey & ""
         rslist = DBMS.Execute(strSql, ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockReadOnly)
         rslist.PageSize = 12
-        If Not rslist.EOF Then rslist.AbsolutePage = AppFun.IsNull(Request("page"), 1)
+        If Not rslist.EOF Then
+            Dim intPage As Integer
+            If Not Integer.TryParse(Request("page"), intPage) OrElse intPage < 1 Then intPage = 1
+            If intPage > rslist.PageCount Then intPage = rslist.PageCount
+            rslist.AbsolutePage = intPage
+        End If
         Recordsets.Add(rslist)
     End Sub
 
@@ -108,7 +113,7 @@ Public Class shopping_sort
             Html = Html & vbCrLf & "</table>"
             Html = Html & vbCrLf & "</div></td>"
             Html = Html & vbCrLf & "<td >"
-            Html = Html & vbCrLf & "<a href=""" & AppFun.GetDetailUrl(rslist("id").Value, Nothing, Nothing, True) & """ style=""font:14px;text-decoration: underline;font-weight: bold;"">" & rslist("P_name").Value & "</a>"
+            Html = Html & vbCrLf & "<a href=""" & AppFun.GetDetailUrl(rslist("id").Value, Nothing, Nothing, True) & """ style=""font:14px;text-decoration: underline;font-weight: bold;"">" & Server.HtmlEncode("" & rslist("P_name").Value) & "</a>"
             Html = Html & vbCrLf & "<br><div style=""padding-top:10px;"">"
             Html = Html & vbCrLf & "<span class=""ClassTitle14""><font face=""Verdana, Arial, Helvetica, sans-serif"">产品价格：" & rslist("P_price").Value & "元</font></span></div><div style=""padding-top:10px;"">"
             Html = Html & vbCrLf & "<a href=""ShoppingForm.aspx?id=" & rslist("id").Value & """><img src=""images/buy.gif"" border=""0"" /></a>&nbsp;"
@@ -119,7 +124,7 @@ Public Class shopping_sort
             Html = Html & vbCrLf & "</div>"
             Html = Html & vbCrLf & "</td>"
             Html = Html & vbCrLf & "<td><div align=""center"">" & rslist("M_Province").Value & "·" & rslist("M_city").Value & "</div></td>"
-            Html = Html & vbCrLf & "<td style=""width:25%"">" & Left(rslist("P_Explain").Value, 40) & "<a href=""member.aspx?id=" & rslist("id").Value & """ target=""_blank"" class=""Font14b""></a></td>"
+            Html = Html & vbCrLf & "<td style=""width:25%"">" & Server.HtmlEncode("" & Left(rslist("P_Explain").Value, 40)) & "<a href=""member.aspx?id=" & rslist("id").Value & """ target=""_blank"" class=""Font14b""></a></td>"
             Html = Html & vbCrLf & "<td><script type=""Text/JavaScript"" src=""../Include/online.aspx?Aseanec_userid=" & rslist("P_userid").Value & """></script></td>"
             Html = Html & vbCrLf & "</tr>"
             Rows = Rows + 1
@@ -154,7 +159,7 @@ Public Class shopping_sort
             Html = Html & vbCrLf & "<tr>"
             Html = Html & vbCrLf & "<td style='width:9%'><div align='center'><img src='../images/C_YD.gif' /></div></td>"
             Html = Html & vbCrLf & "<td style='height:24; width:91%'>"
-            Html = Html & vbCrLf & "<a href='" & AppFun.GetDetailUrl(rs2("id").Value, Nothing, Nothing, True) & "' style='font:12px;' title='" & rs2("P_name").Value & "'>" & AppFun.FixedLenText(rs2("P_name").Value, 14, "…") & "</a></td>"
+            Html = Html & vbCrLf & "<a href='" & AppFun.GetDetailUrl(rs2("id").Value, Nothing, Nothing, True) & "' style='font:12px;' title='" & Server.HtmlEncode("" & rs2("P_name").Value) & "'>" & AppFun.FixedLenText(rs2("P_name").Value, 14, "…") & "</a></td>"
             Html = Html & vbCrLf & "</tr>"
             Html = Html & vbCrLf & "<tr>"
             Html = Html & vbCrLf & "<td style='height:21'>&nbsp;</td>"
