@@ -42,7 +42,12 @@ Public Class Products_detail
         sql = sql & " order by Aldano_Productscn.id desc"
         Strs = DBMS.Execute(sql, CursorTypeEnum.adOpenKeyset, LockTypeEnum.adLockReadOnly)
         Strs.PageSize = 10
-        If Not Strs.EOF Then Strs.AbsolutePage = AppFun.IsNull(Request("page"), 1)
+        If Not Strs.EOF Then
+            Dim page As Integer
+            If Not Integer.TryParse(Convert.ToString(Request("page")), page) OrElse page < 1 Then page = 1
+            If page > Strs.PageCount Then page = Strs.PageCount
+            Strs.AbsolutePage = page
+        End If
 
         Recordsets.Add(Strs)
         Recordsets.Add(rslist)

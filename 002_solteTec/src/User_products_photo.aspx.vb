@@ -17,7 +17,12 @@ Public Class user_User_products_photo
         End Select
         Rs = DBMS.Execute("select * from Asean_memberpic Where P_Userid='" & Replace(CookieUserID, "'", "''") & "' Order By Id desc", CursorTypeEnum.adOpenKeyset, LockTypeEnum.adLockReadOnly)
         Rs.PageSize = SiteListnum
-        If Rs.EOF = False Then Rs.AbsolutePage = IsNull(Request("page"), 1)
+        If Rs.EOF = False Then
+            Dim page = Int(Val(IsNull(Request("page"), "1")))
+            If page < 1 Then page = 1
+            If page > Rs.PageCount Then page = Rs.PageCount
+            Rs.AbsolutePage = page
+        End If
     End Sub
 
 

@@ -35,10 +35,12 @@ Public Class user_User_products_price
         If C<>0 Then sql=sql &"And P_MyClassID="& C &" "
         sql=sql &"Order By P.Id desc"
         Rs = DBMS.Execute(sql, CursorTypeEnum.adOpenKeyset, LockTypeEnum.adLockReadOnly)
-        Dim page As Object = IsNull(Request.QueryString("page"), 1)
+        Dim page = Int(Val(IsNull(Request.QueryString("page"), "1")))
         Rs.PageSize = 10
         If Rs.EOF = False Then
-            Rs.AbsolutePage = CInt(page)
+            If page < 1 Then page = 1
+            If page > Rs.PageCount Then page = Rs.PageCount
+            Rs.AbsolutePage = page
         End If
     End Sub
     Protected Sub WriteProductsNum()

@@ -7,7 +7,10 @@ Public Class jobs_jobs
         rsw = DBMS.Execute(Sql, 1, 1)
         rsw.PageSize = AppConst.SiteListnum
         If Not rsw.EOF Then
-            rsw.AbsolutePage = AppFun.IsNull(Request("page"), 1)
+            Dim pageNum As Integer
+            If Not Integer.TryParse(Request("page"), pageNum) OrElse pageNum < 1 Then pageNum = 1
+            If pageNum > rsw.PageCount Then pageNum = rsw.PageCount
+            rsw.AbsolutePage = pageNum
         End If
     End Sub
 

@@ -13,7 +13,10 @@ Public Class user_user_question_list
         Rs = DBMS.Execute("select * from Asean_feedback where uid='" + Replace(AppConst.CookieUserID, "'", "''") + "' order by id desc", ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockReadOnly)
         Rs.PageSize = 10
         If Not Rs.EOF Then
-            Rs.AbsolutePage = AppFun.IsNull(Request.Item("page"), 1)
+            Dim page As Integer
+            If Not Integer.TryParse(AppFun.IsNull(Request.Item("page"), "1"), page) OrElse page < 1 Then page = 1
+            If Rs.PageCount > 0 AndAlso page > Rs.PageCount Then page = Rs.PageCount
+            Rs.AbsolutePage = page
         End If
     End Sub
 
