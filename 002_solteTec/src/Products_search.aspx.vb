@@ -95,7 +95,7 @@ Public Class Products_search
             Php &= vbCrLf & "<div style=""padding-left:1px;"">"
             Php &= vbCrLf & GetCompanyLink(rslist.Fields("M_Habitus").value,rslist.Fields("c_id").value, rslist.Fields("P_userid").value, rslist.Fields("C_name").value, 32,Keyword) & "" & GetMemberTypeLogo(rslist.Fields("M_Habitus").value) & ""
             Php &= vbCrLf & "</div>"
-            Php &= vbCrLf & "<a href=""?keyword=" & rslist.Fields("c_name").value & """ style=""font:12px;Color:#666666"">该会员所有产品信息</a> <a href=""" & GetCompanyUrl(rslist.Fields("M_Habitus").value,rslist.Fields("c_id").value,rslist.Fields("P_userid").value) & """ target=""_blank"" style=""font:12px;Color:#666666"">查看该会员企业网站</a></td>"
+            Php &= vbCrLf & "<a href=""?keyword=" & Server.UrlEncode(rslist.Fields("c_name").value & "") & """ style=""font:12px;Color:#666666"">该会员所有产品信息</a> <a href=""" & GetCompanyUrl(rslist.Fields("M_Habitus").value,rslist.Fields("c_id").value,rslist.Fields("P_userid").value) & """ target=""_blank"" style=""font:12px;Color:#666666"">查看该会员企业网站</a></td>"
             Php &= vbCrLf & "<td><div align=""center"">" & rslist.Fields("M_Province").value & "·" & rslist.Fields("M_city").value & "</div></td>"
             Php &= vbCrLf & "<td>"& FixedLenText(rslist.Fields("P_Explain").value,40,"…")&"</td>"
             Php &= vbCrLf & "<td><script type=""Text/JavaScript"" src=""../Include/online.aspx?Dallerio_userid=" & rslist.Fields("P_userid").value & """></script></td>"

@@ -23,7 +23,7 @@ Public Class user_User_Info_matching
 
         keywords = Split(temp, ",")
         For i = 0 To UBound(keywords)
-            Response.Redirect("../Info/search.aspx?keyword=" & keywords(i) & "&I_type=" & ys & "")
+            Response.Redirect("../Info/search.aspx?keyword=" & Server.UrlEncode(keywords(i)) & "&I_type=" & ys & "")
         Next
     End Sub
 
