@@ -48,6 +48,7 @@ Public Class Admin_Company_list
             Dim id = dela(i)
             username = Replace(username & "", "'", "''")
             DBMS.Execute("delete from Aldano_company where id=" & CLng(id), ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockReadOnly)
+            If username = "" Then MakeHtml.DeleteHtmlPage("Company", "detail", id, Nothing) : Continue For
             DBMS.Execute("delete from Aldano_Member where M_userid='" & username & "'", ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockReadOnly)
             DBMS.Execute("delete from Aldano_jifeng where D_userid='" & username & "'", ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockReadOnly)
             DBMS.Execute("delete from Aldano_info where I_userid='" & username & "'", ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockReadOnly)

@@ -77,6 +77,7 @@ Public Class Admin_Member_manage
             Dim userid As Object
             userid = DBMS.ExecScalar("select M_userid,ID from Asean_Member where id=" & Val(elementVar))
             userid = Replace(userid & "", "'", "''")
+            If userid = "" Then Continue For
             Call DBMS.ExecNonQuery("delete from Asean_jifeng where D_userid='" & userid & "'", CursorTypeEnum.adOpenKeyset, LockTypeEnum.adLockReadOnly)
             Call DBMS.ExecNonQuery("delete from Asean_info where I_userid='" & userid & "'", CursorTypeEnum.adOpenKeyset, LockTypeEnum.adLockReadOnly)
             Call DBMS.ExecNonQuery("delete from Asean_Company where C_userid='" & userid & "'", CursorTypeEnum.adOpenKeyset, LockTypeEnum.adLockReadOnly)
