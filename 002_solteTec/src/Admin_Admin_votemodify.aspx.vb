@@ -18,7 +18,7 @@ Public Class Admin_Admin_votemodify
             Call Modify()
         End If
 
-        Dim id = AppFun.IsNull(Me.Request("id"), 0)
+        Dim id = Val(AppFun.IsNull(Me.Request("id"), "0"))
         Rs = DBMS.Execute("select * from Asean_voteclass where id=" & id, CursorTypeEnum.adOpenKeyset, LockTypeEnum.adLockReadOnly)
 
         If Rs.EOF Then
