@@ -77,8 +77,9 @@ Public Class Admin_Info_MakeHtml
         idch = Split(id, ",")
         For n = 0 To UBound(idch)
             DBMS.Execute("delete from Asean_info where id=" & CLng(idch(n)), ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockReadOnly)
+            MakeHtml.DeleteHtmlPage("Info", "detail", CLng(idch(n)), Nothing)
         Next
-        Response.Redirect("info_manage.aspx?keyword=" & keyword & "&page=" & page & "&M_user=" & M_user & "&I_type=" & I_type & "")        '把上次留下的表单信息带到下页，继续显示列表，使用户操作更加快捷
+        Response.Redirect("info_manage.aspx?keyword=" & Server.UrlEncode(keyword) & "&page=" & Server.UrlEncode(page) & "&M_user=" & Server.UrlEncode(M_user) & "&I_type=" & Server.UrlEncode(I_type) & "")        '把上次留下的表单信息带到下页，继续显示列表，使用户操作更加快捷
     End Sub
 
     Sub shenheall()
@@ -94,7 +95,7 @@ Public Class Admin_Info_MakeHtml
         For n = 0 To UBound(idch)
             DBMS.Execute("update Asean_info set I_unit=1 where id=" & CLng(idch(n)), ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockReadOnly)
         Next
-        Response.Redirect("info_manage.aspx?keyword=" & keyword & "&page=" & page & "&M_user=" & M_user & "&I_type=" & I_type & "")        '把上次留下的表单信息带到下页，继续显示列表，使用户操作更加快捷
+        Response.Redirect("info_manage.aspx?keyword=" & Server.UrlEncode(keyword) & "&page=" & Server.UrlEncode(page) & "&M_user=" & Server.UrlEncode(M_user) & "&I_type=" & Server.UrlEncode(I_type) & "")        '把上次留下的表单信息带到下页，继续显示列表，使用户操作更加快捷
     End Sub
     Sub cshenheall()
         Dim id, idch, n
@@ -109,7 +110,7 @@ Public Class Admin_Info_MakeHtml
         For n = 0 To UBound(idch)
             DBMS.Execute("update Asean_info set I_unit=0 where id=" & CLng(idch(n)), ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockReadOnly)
         Next
-        Response.Redirect("info_manage.aspx?keyword=" & keyword & "&page=" & page & "&M_user=" & M_user & "&I_type=" & I_type & "")        '把上次留下的表单信息带到下页，继续显示列表，使用户操作更加快捷
+        Response.Redirect("info_manage.aspx?keyword=" & Server.UrlEncode(keyword) & "&page=" & Server.UrlEncode(page) & "&M_user=" & Server.UrlEncode(M_user) & "&I_type=" & Server.UrlEncode(I_type) & "")        '把上次留下的表单信息带到下页，继续显示列表，使用户操作更加快捷
     End Sub
     Sub tuijianall()
         Dim id, idch, n
@@ -124,7 +125,7 @@ Public Class Admin_Info_MakeHtml
         For n = 0 To UBound(idch)
             DBMS.Execute("update Asean_info set I_unit=2 where id=" & CLng(idch(n)), ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockReadOnly)
         Next
-        Response.Redirect("info_manage.aspx?keyword=" & keyword & "&page=" & page & "&M_user=" & M_user & "&I_type=" & I_type & "")        '把上次留下的表单信息带到下页，继续显示列表，使用户操作更加快捷
+        Response.Redirect("info_manage.aspx?keyword=" & Server.UrlEncode(keyword) & "&page=" & Server.UrlEncode(page) & "&M_user=" & Server.UrlEncode(M_user) & "&I_type=" & Server.UrlEncode(I_type) & "")        '把上次留下的表单信息带到下页，继续显示列表，使用户操作更加快捷
     End Sub
     Sub hotall()
         Dim id, idch, n
@@ -139,7 +140,7 @@ Public Class Admin_Info_MakeHtml
         For n = 0 To UBound(idch)
             DBMS.Execute("update Asean_info set I_unit=3 where id=" & CLng(idch(n)), ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockReadOnly)
         Next
-        Response.Redirect("info_manage.aspx?keyword=" & keyword & "&page=" & page & "&M_user=" & M_user & "&I_type=" & I_type & "")        '把上次留下的表单信息带到下页，继续显示列表，使用户操作更加快捷
+        Response.Redirect("info_manage.aspx?keyword=" & Server.UrlEncode(keyword) & "&page=" & Server.UrlEncode(page) & "&M_user=" & Server.UrlEncode(M_user) & "&I_type=" & Server.UrlEncode(I_type) & "")        '把上次留下的表单信息带到下页，继续显示列表，使用户操作更加快捷
     End Sub
 
 

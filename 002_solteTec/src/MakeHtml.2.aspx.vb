@@ -60,6 +60,7 @@ Public Class Admin_shopping_MakeHtml
         idarry = Split(id, ",")
         For i = 0 To UBound(idarry)
             DBMS.ExecNonQuery("delete from Asean_Productscn where id=" & CLng(idarry(i)), ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockReadOnly)
+            MakeHtml.DeleteHtmlPage("Shopping", "detail", CLng(idarry(i)), Nothing)
         Next
         Response.Redirect("Shopping_manage_passed.aspx")
     End Sub
