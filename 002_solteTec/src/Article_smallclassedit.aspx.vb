@@ -23,6 +23,10 @@ Public Class Admin_Article_Smallclassedit : Inherits AdminPurviewPage
         Dim rs, ID, Smallname, Content, Bigclassid, nav
 
         rs = DBMS.Execute("select C_dir,C_sortname,Channeltype from Asean_channel where id=" & channelid & "", CursorTypeEnum.adOpenKeyset, LockTypeEnum.adLockReadOnly)
+        If rs.EOF Then
+            rs.Close() : rs = Nothing
+            ShowErrorMessage("无效的频道参数！")
+        End If
         channel_dir = rs("c_dir").Value
         Channeltype = LCase(rs("Channeltype").Value)
         C_sortname = rs("C_sortname").Value

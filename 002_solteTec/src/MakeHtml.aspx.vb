@@ -21,6 +21,10 @@ Public Class Admin_Article_MakeHtml : Inherits AdminPurviewPage
         ' The channel row decides the table, for example "Asean_news" for type "News", and the
         ' permission directory.
         Dim Rs_c = DBMS.Execute("select C_dir,C_sortname,Channeltype from Asean_channel where id=" & Val(channelid) & "", CursorTypeEnum.adOpenKeyset, LockTypeEnum.adLockReadOnly)
+        If Rs_c.EOF Then
+            Rs_c.Close() : Rs_c = Nothing
+            AppFun.ShowErrorMessage("无效的频道参数！")
+        End If
         channel_dir = Rs_c("c_dir").Value
         Channeltype = LCase(Rs_c("Channeltype").Value)
         C_sortname = Rs_c("C_sortname").Value
@@ -41,7 +45,7 @@ Public Class Admin_Article_MakeHtml : Inherits AdminPurviewPage
 
         ' Only reviewed articles are listed, so unreviewed ones never get static pages here.
         sql = sql & "and passed=1"
-        If c <> 0 Then sql = sql & "and {0}.BigClassID=" & Val(c) & " "
+        If Val("" & c) <> 0 Then sql = sql & "and {0}.BigClassID=" & Val(c) & " "
         If k <> "" Then sql = sql & "and ({0}.Title like '%" & Replace(k, "'", "''") & "%' or EditAuthor like '" & Replace(k, "'", "''") & "' or Author like '" & Replace(k, "'", "''") & "') "
         ' Only article channels narrow rows by channel id.
         If Channeltype = "article" Then sql = sql & " and {0}.Channelid=" & Val(channelid) & " "

@@ -21,6 +21,10 @@ Public Class Admin_Article_Manage : Inherits AdminPurviewPage
         ' The channel row supplies the permission directory, the display label and the table name;
         ' for example, type "Article" gives table "Asean_article".
         Dim Rs_c = DBMS.Execute("select C_dir,C_sortname,Channeltype from Asean_channel where id=" & Val(channelid) & "", CursorTypeEnum.adOpenKeyset, LockTypeEnum.adLockReadOnly)
+        If Rs_c.EOF Then
+            Rs_c.Close() : Rs_c = Nothing
+            AppFun.ShowErrorMessage("无效的频道参数！")
+        End If
         channel_dir = Rs_c("c_dir").Value
         Channeltype = LCase(Rs_c("Channeltype").Value)
         C_sortname = Rs_c("C_sortname").Value
@@ -52,7 +56,7 @@ Public Class Admin_Article_Manage : Inherits AdminPurviewPage
         ' Val turns a non-numeric passed value into 0, so such a value lists unreviewed articles.
         If passed <> "" Then sql = sql & "and passed=" & Val(passed) & " "
 
-        If c <> 0 Then sql = sql & "and {0}.BigClassID=" & Val(c) & " "
+        If Val("" & c) <> 0 Then sql = sql & "and {0}.BigClassID=" & Val(c) & " "
 
         ' Doubling single quotes keeps the keyword inside the SQL literal. Title matches any
         ' substring, while EditAuthor and Author must match the whole keyword.

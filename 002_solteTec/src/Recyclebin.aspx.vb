@@ -12,6 +12,10 @@ Public Class Admin_Article_Recyclebin
         channelid = Val(AppFun.IsNull(Request("channelid"), 0))
         Dim rs2, Passed, Page, sql, sqlc, sqlOrder, sqlk, C
         rs2 = DBMS.Execute("select C_dir,C_sortname,Channeltype from Asean_channel where id=" & channelid & "", ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockReadOnly)
+        If rs2.EOF Then
+            rs2.Close() : rs2 = Nothing
+            AppFun.ShowErrorMessage("无效的频道参数！")
+        End If
         channel_dir = rs2("c_dir").Value
         Channeltype = LCase(rs2("Channeltype").Value) '取栏目名
         C_sortname = rs2("C_sortname").Value

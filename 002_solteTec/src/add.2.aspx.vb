@@ -15,6 +15,10 @@ Public Class Admin_Article_add
         channelid = AppFun.IsNull(Request("channelid"), 0)
         ' CLng rejects a non-numeric channelid before it is put into the SQL text.
         Dim rsA = DBMS.Execute("select C_dir,C_sortname,Channeltype from Asean_channel where id=" & CLng(channelid) & "", ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockReadOnly)
+        If rsA.EOF Then
+            rsA.Close() : rsA = Nothing
+            AppFun.ShowErrorMessage("无效的频道参数！")
+        End If
         channel_dir = rsA("c_dir").Value
         Channeltype = LCase(rsA("Channeltype").Value)
         C_sortname = rsA("C_sortname").Value

@@ -15,6 +15,10 @@ Public Class Admin_Article_BigClassEdit
 	Sub Page_Load(ByVal sender As Object, ByVal e As EventArgs) Handles Me.Load
 		channelid = Val(AppFun.IsNull(Request("channelid"), 0))
 		Dim eC As Object = DBMS.Execute("select C_dir,C_sortname,Channeltype from Asean_channel where id=" & channelid, ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockReadOnly)
+		If eC.EOF Then
+			eC.Close() : eC = Nothing
+			AppFun.ShowErrorMessage("无效的频道参数！")
+		End If
 		channel_dir = eC("c_dir").Value
 		Channeltype = LCase(eC("Channeltype").Value)
 		C_sortname = eC("C_sortname").Value
