@@ -14,7 +14,7 @@ Public Class jobs_index
     End Property
     <PageTag()> Protected ReadOnly Property WordCount()
         Get
-            Return DBMS.ExecScalar("select count(id) as wid from Asean_works where job<>'""' ")
+            Return DBMS.ExecScalar("select count(id) as wid from Asean_works where IsNull(job,'')<>'' ")
         End Get
     End Property
 

@@ -5,7 +5,7 @@ Public Class jobs_person_viewmail : Inherits JobLoginPage
     Public Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Response.Buffer = True
         If NotNull(Request("del")) Then
-            ExecNonQuery("delete from pmailbox where id=" & Val(Request("del")), ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockReadOnly)
+            DBMS.ExecCommand("delete from pmailbox where id=" & Val(Request("del")) & " and reid=?", PersonId)
             Response.Write("<SCRIPT language=JavaScript>alert('信件删除成功！请刷新登陆页');")
             Response.Write("javascript:window.close();</SCRIPT>")
             Response.End()
