@@ -9,7 +9,7 @@ Public Class user_user_website_link
         Select Case Request.QueryString("action")     '获取操作类型
             Case "del" : del()
         End Select
-        Rs = DBMS.Execute("Select * from Asean_Userfriendlink Where L_userID='" & AppConst.CookieUserID & "' Order by Id desc", CursorTypeEnum.adOpenKeyset, LockTypeEnum.adLockReadOnly)
+        Rs = DBMS.Execute("Select * from Asean_Userfriendlink Where L_userID='" & Replace(AppConst.CookieUserID, "'", "''") & "' Order by Id desc", CursorTypeEnum.adOpenKeyset, LockTypeEnum.adLockReadOnly)
         Dim pages = AppFun.IsNull(Request("page"), 1)
         Rs.PageSize = 10
 
@@ -17,8 +17,8 @@ Public Class user_user_website_link
 
     Public Sub del()
         Dim adc, rs, id : id = CLng(Request.QueryString("id"))
-        DBMS.ExecNonQuery("delete Asean_Userfriendlink where id=" & id & " and L_userID='" & AppConst.CookieUserID & "'", CursorTypeEnum.adOpenKeyset, LockTypeEnum.adLockReadOnly)
-        rs = DBMS.Execute("select * from Asean_jifeng where D_userid='" & AppConst.CookieUserID & "'", CursorTypeEnum.adOpenKeyset, LockTypeEnum.adLockPessimistic)
+        DBMS.ExecNonQuery("delete Asean_Userfriendlink where id=" & id & " and L_userID='" & Replace(AppConst.CookieUserID, "'", "''") & "'", CursorTypeEnum.adOpenKeyset, LockTypeEnum.adLockReadOnly)
+        rs = DBMS.Execute("select * from Asean_jifeng where D_userid='" & Replace(AppConst.CookieUserID, "'", "''") & "'", CursorTypeEnum.adOpenKeyset, LockTypeEnum.adLockPessimistic)
         If rs.eof Then
             rs.Addnew()
             rs("D_userid").Value = AppConst.CookieUserID

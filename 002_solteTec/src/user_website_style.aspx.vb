@@ -5,11 +5,11 @@ Public Class user_user_website_style
     Inherits MemberLoginPage
     Protected rsc, rs As Recordset
     Public Sub Page_Load(ByVal sender As Object, ByVal e As EventArgs) Handles MyBase.Load
-        If Request.Form("send") = "isok" Then Add()
-        rsc = DBMS.Execute("select C_mb,C.id,M_Habitus,C_userid from Asean_Company C left join Asean_Member M on(C.c_userid=M.m_userid) where C.C_userid='" & AppConst.CookieUserID & "'", CursorTypeEnum.adOpenDynamic, LockTypeEnum.adLockOptimistic)
+        rsc = DBMS.Execute("select C_mb,C.id,M_Habitus,C_userid from Asean_Company C left join Asean_Member M on(C.c_userid=M.m_userid) where C.C_userid='" & Replace(AppConst.CookieUserID, "'", "''") & "'", CursorTypeEnum.adOpenDynamic, LockTypeEnum.adLockOptimistic)
         If rsc.EOF OrElse rsc("M_Habitus").Value < 6 Then
             Response.Redirect("user_system_error.aspx?action=system")
         End If
+        If Request.Form("send") = "isok" Then Add()
         rs = DBMS.Execute("select id, T_templet, T_files, T_other, T_unit, T_pic from Asean_webtemplet order by id desc", CursorTypeEnum.adOpenKeyset, LockTypeEnum.adLockReadOnly)
         rs.PageSize = 8
     End Sub
@@ -19,7 +19,7 @@ Public Class user_user_website_style
         mb = Request.Form("mb")
         If mb = "" Then mb = "page1"
         Strpower = Request.Form("Strpower")
-        rsc = DBMS.Execute("select * from Asean_Company where C_userid='" & AppConst.CookieUserID & "'", CursorTypeEnum.adOpenDynamic, LockTypeEnum.adLockOptimistic)
+        rsc = DBMS.Execute("select * from Asean_Company where C_userid='" & Replace(AppConst.CookieUserID, "'", "''") & "'", CursorTypeEnum.adOpenDynamic, LockTypeEnum.adLockOptimistic)
         rsc("C_mb").Value = mb
         rsc.UPDATE()
         rsc.close()
