@@ -35,7 +35,7 @@ Public Class user_User_Info_action
                 JFRS("D_num").Value = JFRS("D_num").Value + 1
                 JFRS("D_starttime").Value = Now()
                 JFRS("D_endtime").Value = DateTime.Now.AddDays(1)
-                JFRS("D_ip").Value = Request.ServerVariables("LOCAL_ADDR")
+                JFRS("D_ip").Value = Request.ServerVariables("REMOTE_ADDR")
                 JFRS.update()
                 JFRS.close
                 JFRS = Nothing
@@ -96,7 +96,7 @@ Public Class user_User_Info_action
                 JFRS("D_num").Value = JFRS("D_num").Value + 1
                 JFRS("D_starttime").Value = Now()
                 JFRS("D_endtime").Value = DateTime.Now.AddDays(1)
-                JFRS("D_ip").Value = Request.ServerVariables("LOCAL_ADDR")
+                JFRS("D_ip").Value = Request.ServerVariables("REMOTE_ADDR")
                 JFRS.update()
                 JFRS.close
                 JFRS = Nothing

@@ -82,7 +82,7 @@ Public Class user_User_products_action
             rs2("D_userid").value = CookieUserID
             rs2("D_starttime").value = Now()
             rs2("D_endtime").value = Now().AddDays(1)
-            rs2("D_ip").value = Request.ServerVariables("LOCAL_ADDR")
+            rs2("D_ip").value = Request.ServerVariables("REMOTE_ADDR")
             rs2.update()
         Else
             rs2("D_num").value = rs2("D_num").value - 1

@@ -29,7 +29,7 @@ Public Class user_User_honor_add
             rs("D_num").Value = AppFun.IsNull(rs("D_num").Value, 0) + 1
             rs("D_starttime").Value = Date.Now()
             rs("D_endtime").Value = Date.Now.AddDays(1)
-            rs("D_ip").Value = Request.ServerVariables("LOCAL_ADDR")
+            rs("D_ip").Value = Request.ServerVariables("REMOTE_ADDR")
             rs.update()
         Else
             rs("D_num").Value = rs("D_num").Value + 1

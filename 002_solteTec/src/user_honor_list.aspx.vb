@@ -28,7 +28,7 @@ Public Class user_User_honor_list
             pointsRs("D_userid").Value = AppConst.CookieUserID
             pointsRs("D_starttime").Value = Date.Now()
             pointsRs("D_endtime").Value = Date.Now.AddDays(1)
-            pointsRs("D_ip").Value = Request.ServerVariables("LOCAL_ADDR")
+            pointsRs("D_ip").Value = Request.ServerVariables("REMOTE_ADDR")
             pointsRs.update()
             pointsRs.close()
             pointsRs = Nothing
