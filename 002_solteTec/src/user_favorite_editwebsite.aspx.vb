@@ -7,7 +7,7 @@ Public Class user_user_favorite_editwebsite
         mRs = DBMS.Execute("select * from Asean_website where id=" & Val(AppFun.IsNull(Me.Request("strid"), 0)), ADODB.CursorTypeEnum.adOpenDynamic, ADODB.LockTypeEnum.adLockPessimistic)
         If Me.Request("addnotepad") = "ok" Then
             mRs = DBMS.Execute("select * from Asean_website where id=" & Val(AppFun.IsNull(Me.Request("strid"), 0)), ADODB.CursorTypeEnum.adOpenDynamic, ADODB.LockTypeEnum.adLockPessimistic)
-            mRs("w_userid").Value = Me.Request.Form("w_userid")
+            mRs("w_userid").Value = AppConst.CookieUserID
             mRs("w_name").Value = Me.Request.Form("w_name")
             mRs("w_url").Value = Me.Request.Form("w_url")
             mRs("w_sm").Value = Me.Request.Form("w_sm")
