@@ -5,12 +5,12 @@ Public Class user_user_company_star
 	Protected Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
 		Dim [send] = Request.Form("send")
 		If [send] = "mod" Then ModF()
-		Rs = DBMS.Execute("Select * from Asean_Company where C_Userid='" & AppConst.CookieUserID & "'")
+		Rs = DBMS.Execute("Select * from Asean_Company where C_Userid='" & Replace(AppConst.CookieUserID, "'", "''") & "'")
 		If Rs.eof Then
 			AppFun.ShowErrorMessage("读取公司信息时出错！|请与管理员联系。|")
 			Err.Clear()
 		End If
-		rsstar = DBMS.Execute("SELECT * FROM asean_star WHERE star_userid = '" & AppConst.CookieUserID & "'")
+		rsstar = DBMS.Execute("SELECT * FROM asean_star WHERE star_userid = '" & Replace(AppConst.CookieUserID, "'", "''") & "'")
 	End Sub
 
 	Protected Sub WriteStarImage()
@@ -35,7 +35,7 @@ Public Class user_user_company_star
 
 	Sub ModF()
 		Dim rsEdit
-		rsEdit = DBMS.Execute("SELECT * FROM asean_star WHERE star_userid = '" & AppConst.CookieUserID & "'", ADODB.CursorTypeEnum.adOpenStatic, ADODB.LockTypeEnum.adLockOptimistic)
+		rsEdit = DBMS.Execute("SELECT * FROM asean_star WHERE star_userid = '" & Replace(AppConst.CookieUserID, "'", "''") & "'", ADODB.CursorTypeEnum.adOpenStatic, ADODB.LockTypeEnum.adLockOptimistic)
 		If rsEdit.eof Then rsEdit.addnew()
 		rsEdit("star_name").Value = Trim(Request.Form("name"))
 		If Not Trim(Request.Form("post")) = "" Then rsEdit("star_post").Value = Trim(Request.Form("post"))

@@ -21,8 +21,8 @@ Public Class user_User_products_EditClass
         If Rs.EOF Then
             ShowAlertMessage("找不到相应记录！", "User_products_Class.aspx", True)
         End If
-        Dim M_Habitus = DBMS.ExecScalar("select M_Habitus from Asean_Member where M_userid='" & CookieUserID & "'")
-        Dim productsnum = DBMS.ExecScalar("select count(1) from Asean_Productscn where P_userid='" & CookieUserID & "'")
+        Dim M_Habitus = DBMS.ExecScalar("select M_Habitus from Asean_Member where M_userid='" & Replace(CookieUserID, "'", "''") & "'")
+        Dim productsnum = DBMS.ExecScalar("select count(1) from Asean_Productscn where P_userid='" & Replace(CookieUserID, "'", "''") & "'")
         Select Case M_Habitus
             Case 11
                 If productsnum >= productsnum03 Then
@@ -45,7 +45,7 @@ Public Class user_User_products_EditClass
         Dim Mc_Name = Request.Form("MC_Name")
         Dim Mc_Explain = Request.Form("MC_Explain")
         Dim theId = IsNull(Request.Form("theId"), 0)
-        Dim Rs As Object = DBMS.Execute("Select * From Asean_MemberClass Where MC_Userid='" & CookieUserID & "' And Id=" & Val(theId), CursorTypeEnum.adOpenDynamic, LockTypeEnum.adLockPessimistic)
+        Dim Rs As Object = DBMS.Execute("Select * From Asean_MemberClass Where MC_Userid='" & Replace(CookieUserID, "'", "''") & "' And Id=" & Val(theId), CursorTypeEnum.adOpenDynamic, LockTypeEnum.adLockPessimistic)
         If Rs.EOF Then
             Rs.Close()
             Rs = Nothing

@@ -31,7 +31,7 @@ Public Class user_User_products_list
                 End If
         End Select
         Dim C= Val(IsNull(Request("C"), 0))
-        Dim sql="Select P.id,P.P_Name,P.P_smallPic,P.P_price,P.P_danwei,P.P_type,P.P_Explain,P.P_Unit,p.p_safe,p.P_mb_tj,Mc.MC_Name From Asean_Productscn P Left Join Asean_MemberClass Mc On(P.P_MyClassID=Mc.id) Where P_Userid='" & CookieUserID & "' "
+        Dim sql="Select P.id,P.P_Name,P.P_smallPic,P.P_price,P.P_danwei,P.P_type,P.P_Explain,P.P_Unit,p.p_safe,p.P_mb_tj,Mc.MC_Name From Asean_Productscn P Left Join Asean_MemberClass Mc On(P.P_MyClassID=Mc.id) Where P_Userid='" & Replace(CookieUserID, "'", "''") & "' "
         If C<>0 Then sql=sql &"And P_MyClassID="& C &" "
         sql=sql &"Order By P.Id desc"
         Rs = DBMS.Execute(sql, CursorTypeEnum.adOpenKeyset, LockTypeEnum.adLockReadOnly)
@@ -45,7 +45,7 @@ Public Class user_User_products_list
     End Sub
 
     Protected Function CanReleaseProduct()
-       Dim M_Habitus = DBMS.ExecScalar("select M_Habitus from Asean_Member where M_userid='" & CookieUserID & "'")
+       Dim M_Habitus = DBMS.ExecScalar("select M_Habitus from Asean_Member where M_userid='" & Replace(CookieUserID, "'", "''") & "'")
         Select Case M_Habitus
             Case 3
                 Return Infonum01

@@ -11,13 +11,17 @@ Public Class user_User_work_list
                 AppFun.ShowAlertMessage("找不到相应记录！", "User_work_list.aspx", True)
                 Response.End()
             End If
-            DBMS.ExecNonQuery("delete Asean_works Where uname='" & AppConst.CookieUserID & "' And Id=" & Me.ID, CursorTypeEnum.adOpenKeyset, LockTypeEnum.adLockReadOnly)
+            DBMS.ExecNonQuery("delete Asean_works Where uname='" & Replace(AppConst.CookieUserID, "'", "''") & "' And Id=" & Me.ID, CursorTypeEnum.adOpenKeyset, LockTypeEnum.adLockReadOnly)
             Response.Write("<script language=javascript>" & vbCrLf & "alert(""记录已成功删除！"");" & vbCrLf & "location='User_work_list.aspx'" & vbCrLf & "</script>")
         End If
-        Rs = DBMS.Execute("select * from Asean_works where uname='" & AppConst.CookieUserID & "' order by id desc", CursorTypeEnum.adOpenKeyset, LockTypeEnum.adLockReadOnly)
-        Dim page = AppFun.IsNull(Request("page"), 1)
+        Rs = DBMS.Execute("select * from Asean_works where uname='" & Replace(AppConst.CookieUserID, "'", "''") & "' order by id desc", CursorTypeEnum.adOpenKeyset, LockTypeEnum.adLockReadOnly)
+        Dim page = Int(Val(AppFun.IsNull(Request("page"), "1")))
         Rs.PageSize = 20
-        If Not (Rs.EOF) Then Rs.AbsolutePage = CInt(page)
+        If Not (Rs.EOF) Then
+            If page < 1 Then page = 1
+            If page > Rs.PageCount Then page = Rs.PageCount
+            Rs.AbsolutePage = page
+        End If
     End Sub
 
     Protected Sub Page_Loaded()
