@@ -1,7 +1,7 @@
 Imports System.Text.RegularExpressions
 Partial Public Class AppFun
     ''' <summary>
-    ''' 页面静态化核心类（另一半在 AppFun.19.vb）：处理结果，以及 [Products_n]、[Company_n]、
+    ''' 页面静态化核心类（另一半在 AppFun.MakeProcess.vb）：处理结果，以及 [Products_n]、[Company_n]、
     ''' [Info_n]、[Classad_n] 列表标签。
     ''' </summary>
     ''' <remarks>
