@@ -77,7 +77,7 @@ Partial Public Class AppFun
         Dim objRs = DBMS.Execute("Select M_name,M_Userid from Asean_MemberFriend Left Join Asean_Member On(F_Userid=M_Userid) Where F_Myuserid='" & Replace(userid, "'", "''") & "' Order By F_Userid desc", CursorTypeEnum.adOpenKeyset, LockTypeEnum.adLockReadOnly)
         result = ""
         While Not objRs.Eof
-            result &= "<option value=""" & objRs("M_Userid").Value & """>" & HttpUtility.HtmlEncode(CStr(IsNull(objRs("M_Name").Value, ""))) & "(" & objRs("M_Userid").Value & ")</option>" & vbNewLine
+            result &= "<option value=""" & objRs("M_Userid").Value & """>" & HttpUtility.HtmlEncode(IsNull(objRs("M_Name").Value, "")) & "(" & objRs("M_Userid").Value & ")</option>" & vbNewLine
             objRs.MoveNext()
         End While
         objRs.Close()

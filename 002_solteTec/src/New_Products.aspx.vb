@@ -40,9 +40,9 @@ Public Class Sitemb_New_Products
 		Else
 			While Not rs.EOF
 				If AppConst.JtHtml Then
-					html = html & "·<a href='New_Products." & UrlPart(userid) & "." & rs("id").Value & ".html'>" & Server.HtmlEncode(CStr(rs("MC_Name").Value & "")) & "</a>"
+					html = html & "·<a href='New_Products." & UrlPart(userid) & "." & rs("id").Value & ".html'>" & Server.HtmlEncode(rs("MC_Name").Value & "") & "</a>"
 				Else
-					html = html & "·<a href='New_Products.aspx?userid=" & UrlPart(userid) & "&P_MyClassID=" & rs("id").Value & "'>" & Server.HtmlEncode(CStr(rs("MC_Name").Value & "")) & "</a>"
+					html = html & "·<a href='New_Products.aspx?userid=" & UrlPart(userid) & "&P_MyClassID=" & rs("id").Value & "'>" & Server.HtmlEncode(rs("MC_Name").Value & "") & "</a>"
 				End If
 				rs.MoveNext()
 			End While
@@ -92,9 +92,9 @@ Public Class Sitemb_New_Products
 				html = html & vbCrLf & "		<table style='width:166' border='0' align='center' cellpadding='0' cellspacing='0'>"
 				html = html & vbCrLf & "            <tr>"
 				If AppConst.JtHtml Then
-					html = html & vbCrLf & "              <td style='height:22'><div align='center'><a href='Products_detail." & rsp.Fields("id").Value & ".html'><font color='#666666'>" & Server.HtmlEncode(CStr(rsp.Fields("P_name").Value & "")) & "</font></a></div></td>"
+					html = html & vbCrLf & "              <td style='height:22'><div align='center'><a href='Products_detail." & rsp.Fields("id").Value & ".html'><font color='#666666'>" & Server.HtmlEncode(rsp.Fields("P_name").Value & "") & "</font></a></div></td>"
 				Else
-					html = html & vbCrLf & "              <td style='height:22'><div align='center'><a href='Products_detail.aspx?id=" & rsp.Fields("id").Value & "'><font color='#666666'>" & Server.HtmlEncode(CStr(rsp.Fields("P_name").Value & "")) & "</font></a></div></td>"
+					html = html & vbCrLf & "              <td style='height:22'><div align='center'><a href='Products_detail.aspx?id=" & rsp.Fields("id").Value & "'><font color='#666666'>" & Server.HtmlEncode(rsp.Fields("P_name").Value & "") & "</font></a></div></td>"
 				End If
 				html = html & vbCrLf & "            </tr>"
 				html = html & vbCrLf & "          </table>"

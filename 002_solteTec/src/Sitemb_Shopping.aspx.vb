@@ -21,9 +21,9 @@ Public Class Sitemb_Shopping
     else 
     while not rs.eof
     if AppConst.JtHtml then	'静态
-    ShopHtml = ShopHtml & "·<a href='Shopping." & i & "." & rs("id").Value & ".html'>" & Server.HtmlEncode(CStr(rs("MC_Name").Value & "")) & "</a>"
+    ShopHtml = ShopHtml & "·<a href='Shopping." & i & "." & rs("id").Value & ".html'>" & Server.HtmlEncode(rs("MC_Name").Value & "") & "</a>"
     else	'动态
-    ShopHtml = ShopHtml & "·<a href='Shopping.aspx?userid=" & i & "&P_MyClassID=" & rs("id").Value & "'>" & Server.HtmlEncode(CStr(rs("MC_Name").Value & "")) & "</a>"
+    ShopHtml = ShopHtml & "·<a href='Shopping.aspx?userid=" & i & "&P_MyClassID=" & rs("id").Value & "'>" & Server.HtmlEncode(rs("MC_Name").Value & "") & "</a>"
     end if
     rs.movenext
     end while
@@ -71,9 +71,9 @@ Public Class Sitemb_Shopping
         ShopHtml = ShopHtml & vbCrLf & vbTab & vbTab & "<table style='width:166' border='0' align='center' cellpadding='0' cellspacing='0'>"
         ShopHtml = ShopHtml & vbCrLf & "            <tr>"
       If AppConst.JtHtml = true Then	'静态
-          ShopHtml = ShopHtml & vbCrLf & "              <td style='height:22'><div align='center'><a href='Shopping_detail." & rsp.Fields("id").Value & ".html'><font color='#666666'>" & Server.HtmlEncode(CStr(rsp.Fields("P_name").Value & "")) & "</font></a></div></td>"
+          ShopHtml = ShopHtml & vbCrLf & "              <td style='height:22'><div align='center'><a href='Shopping_detail." & rsp.Fields("id").Value & ".html'><font color='#666666'>" & Server.HtmlEncode(rsp.Fields("P_name").Value & "") & "</font></a></div></td>"
       else	'动态
-          ShopHtml = ShopHtml & vbCrLf & "              <td style='height:22'><div align='center'><a href='Shopping_detail.aspx?id=" & rsp.Fields("id").Value & "'><font color='#666666'>" & Server.HtmlEncode(CStr(rsp.Fields("P_name").Value & "")) & "</font></a></div></td>"
+          ShopHtml = ShopHtml & vbCrLf & "              <td style='height:22'><div align='center'><a href='Shopping_detail.aspx?id=" & rsp.Fields("id").Value & "'><font color='#666666'>" & Server.HtmlEncode(rsp.Fields("P_name").Value & "") & "</font></a></div></td>"
       end if
         ShopHtml = ShopHtml & vbCrLf & "            </tr>"
         ShopHtml = ShopHtml & vbCrLf & "            <tr>"

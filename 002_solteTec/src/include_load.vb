@@ -1,5 +1,4 @@
 Imports ADODB
-Imports System.Web
 Public Class Include_load
     Inherits BasePage
 
@@ -81,9 +80,9 @@ Public Class Include_load
             file1.SaveAs((System.IO.Path.Combine(CStr(folder), CStr(fileName))))
 
             If filelx = "swf" Then
-                Response.Write("<script>window.opener.document['" & HttpUtility.JavaScriptStringEncode(Request.Form("FormName")) & "'].size.value='" & Int(file1.FileContent.Length / 1024) & " K'</script>")
+                Response.Write("<script>window.opener.document['" & System.Web.HttpUtility.JavaScriptStringEncode(Request.Form("FormName")) & "'].size.value='" & Int(file1.FileContent.Length / 1024) & " K'</script>")
             End If
-            Response.Write("<script>window.opener.document['" & HttpUtility.JavaScriptStringEncode(Request.Form("FormName")) & "']['" & HttpUtility.JavaScriptStringEncode(Request.Form("EditName")) & "'].value='" & HttpUtility.JavaScriptStringEncode(CStr(fileName)) & "'</script>")
+            Response.Write("<script>window.opener.document['" & System.Web.HttpUtility.JavaScriptStringEncode(Request.Form("FormName")) & "']['" & System.Web.HttpUtility.JavaScriptStringEncode(Request.Form("EditName")) & "'].value='" & System.Web.HttpUtility.JavaScriptStringEncode(CStr(fileName)) & "'</script>")
 
             rs = DBMS.Execute("select * from Asean_otherpicture", CursorTypeEnum.adOpenKeyset, LockTypeEnum.adLockOptimistic)
             rs.AddNew()
@@ -97,7 +96,7 @@ Public Class Include_load
             rs.Close()
             rs = Nothing
             If Request.Form("imgname") <> "" Then
-                Response.Write("<script>window.opener.document['" & HttpUtility.JavaScriptStringEncode(Request.Form("imgname")) & "'].src='" & HttpUtility.JavaScriptStringEncode(CStr(filePath) & "/" & CStr(fileName)) & "'</script>")
+                Response.Write("<script>window.opener.document['" & System.Web.HttpUtility.JavaScriptStringEncode(Request.Form("imgname")) & "'].src='" & System.Web.HttpUtility.JavaScriptStringEncode(CStr(filePath) & "/" & CStr(fileName)) & "'</script>")
             End If
             Response.Write("<script language=""javascript"">window.alert(""上传成功，请不要修改文本框中的地址!"");window.close();</script>")
 

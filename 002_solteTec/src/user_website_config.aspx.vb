@@ -1,7 +1,6 @@
 Option Strict Off
 Imports System
 Imports ADODB
-Imports Microsoft.VisualBasic
 
 
 Public Class user_user_website_config
