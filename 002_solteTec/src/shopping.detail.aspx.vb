@@ -24,7 +24,9 @@ Public Class shopping_detail
         rslist = New ADODB.Recordset()
         rslist = DBMS.Execute("select P_name,P_pattern,P_smallPic,p_hits,P_BigClassID,p_smallclassID,P_from,P_Explain,P_pic,Asean_Productscn.id,Asean_Productscn.Isprice,Asean_Productscn.P_Price,P_Userid,Asean_Company.C_name,Asean_Company.c_ceo,Asean_Company.C_logo,Asean_Company.C_cy,Asean_Company.C_CreateTime from Asean_Productscn left join Asean_Company on(Asean_Company.C_userid=Asean_Productscn.P_userid) where Asean_Productscn.id=" & DetailId, CursorTypeEnum.adOpenKeyset, LockTypeEnum.adLockPessimistic)
         If rslist.EOF Then
-            Throw New HttpException(404, "Not Found")
+            rslist.Close()
+            Response.StatusCode = 404
+            Response.End()
         End If
         SetVariable("BigClassId", rslist.Fields("P_BigClassID").Value)
         SetVariable("SmallClassId", rslist.Fields("p_smallclassID").Value)
