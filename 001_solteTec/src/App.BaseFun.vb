@@ -40,7 +40,7 @@ Partial Public Class AppFun
 		' When the passed page is not within 1..intPageCount, including the default -1, the page
 		' is taken from the request's page value.
 		If Not (intCurrentPage > 0 AndAlso intCurrentPage <= intPageCount) Then
-			intCurrentPage = IsNull(Request("page"), 1)
+			intCurrentPage = Val(IsNull(Request("page"), "1"))
 		End If
 
 		Dim strTempUrl2 As String = ""

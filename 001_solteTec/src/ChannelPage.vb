@@ -248,7 +248,7 @@ Public MustInherit Class ChannelPage
     <PageTagAttribute()> _
     Protected ReadOnly Property PageNum() As Integer
         Get
-            Return AppFun.IsNull(Request("page"), 1)
+            Return Val(AppFun.IsNull(Request("page"), "1"))
         End Get
     End Property
 End Class

@@ -179,7 +179,7 @@ Public Class classad_search
     Protected Function Pagination() As String
         ' In the format text, {1}/{0} reads as current page over page count, {3} as page size and
         ' {2} as total records.
-        Return AppFun.ClientPagination(rs.PageCount, rs.RecordCount, rs.PageSize, "页次：<b>{1}/{0}</b>&nbsp;&nbsp;每页<b>{3}</b>条&nbsp;&nbsp;共刊登<b>{2}</b>条信息", AppFun.IsNull(Request("page"), 1), True)
+        Return AppFun.ClientPagination(rs.PageCount, rs.RecordCount, rs.PageSize, "页次：<b>{1}/{0}</b>&nbsp;&nbsp;每页<b>{3}</b>条&nbsp;&nbsp;共刊登<b>{2}</b>条信息", Val(AppFun.IsNull(Request("page"), "1")), True)
     End Function
 
     ''' <summary>

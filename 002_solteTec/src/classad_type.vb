@@ -132,7 +132,7 @@ Public Class classad_type : Inherits TempletPage
 
     <PageTagAttribute("分页")> _
     Protected Function Pagination() As String
-        Return ClientPagination(rs.PageCount, rs.RecordCount, rs.PageSize, "页次：<b>{1}/{0}</b>&nbsp;&nbsp;每页<b>{3}</b>条&nbsp;&nbsp;共刊登<b>{2}</b>条信息", IsNull(Request("page"), 1), True)
+        Return ClientPagination(rs.PageCount, rs.RecordCount, rs.PageSize, "页次：<b>{1}/{0}</b>&nbsp;&nbsp;每页<b>{3}</b>条&nbsp;&nbsp;共刊登<b>{2}</b>条信息", Val(IsNull(Request("page"), "1")), True)
     End Function
 
     Protected Sub Page_Loaded()
