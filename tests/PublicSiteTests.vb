@@ -254,6 +254,7 @@ Public Class PublicSiteTests
         Dim id = Regex.Match(found, "detail\.aspx\?id=(\d+)").Groups(1).Value
         Dim inType = "/classad/search.aspx?keyword=" & Uri.EscapeDataString(title) & "&item="
         Assert.Contains("detail.aspx?id=" & id, New Site().GetPage(inType & type))
+        Assert.Contains("detail.aspx?id=" & id, New Site().GetPage(inType & type & "&page=x")) ' a garbled page number shows the first page
         Assert.DoesNotContain("detail.aspx?id=" & id, New Site().GetPage(inType & Uri.EscapeDataString("其他" & tag))) ' searched within another category
         Dim detail = New Site().GetPage("/classad/detail.aspx?id=" & id)
         Assert.Contains("九成新" & tag, detail)
