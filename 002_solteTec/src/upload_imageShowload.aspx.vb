@@ -33,17 +33,17 @@ Public Partial Class upload_imageShowload
             str = "<script language=javascript>"
             If Not IsNull(imgview) Then
                 If Not IsNull(FileName_small) Then
-                    str = str & "parent['" & JsEncode(imgview) & "'].src='../upload/info/" & JsEncode(FileName_small) & "';"
+                    str = str & "parent['" & System.Web.HttpUtility.JavaScriptStringEncode(imgview) & "'].src='../upload/info/" & System.Web.HttpUtility.JavaScriptStringEncode(FileName_small) & "';"
                 ElseIf Not IsNull(FileName) Then
-                    str = str & "parent['" & JsEncode(imgview) & "'].src='../upload/info/" & JsEncode(FileName) & "';"
+                    str = str & "parent['" & System.Web.HttpUtility.JavaScriptStringEncode(imgview) & "'].src='../upload/info/" & System.Web.HttpUtility.JavaScriptStringEncode(FileName) & "';"
                 End If
             End If
 
             If Not IsNull(imgvalue) AndAlso Not IsNull(FileName) Then
-                str = str & "parent['" & JsEncode(imgvalue) & "'].value='" & JsEncode(FileName) & "';"
+                str = str & "parent['" & System.Web.HttpUtility.JavaScriptStringEncode(imgvalue) & "'].value='" & System.Web.HttpUtility.JavaScriptStringEncode(FileName) & "';"
             End If
             If Not IsNull(imgsmall) AndAlso Not IsNull(FileName_small) Then
-                str = str & "parent['" & JsEncode(imgsmall) & "'].value='" & JsEncode(FileName_small) & "';"
+                str = str & "parent['" & System.Web.HttpUtility.JavaScriptStringEncode(imgsmall) & "'].value='" & System.Web.HttpUtility.JavaScriptStringEncode(FileName_small) & "';"
             End If
 
             str = str & "</script>"
@@ -116,18 +116,6 @@ Public Partial Class upload_imageShowload
             ShowAlertMessage("文件上传成功！", "?imgview=" & imgview & "&imgvalue=" & imgvalue & "&imgsmall=" & imgsmall & "&subfolder=" & subfolder & "&FileName=" & FileName & "&FileName_small=" & savefile_small, True)
         End If
     End Sub
-
-    Private Shared Function JsEncode(ByVal value As Object) As String
-        Dim sb As New System.Text.StringBuilder()
-        For Each c As Char In CStr(value)
-            If Char.IsLetterOrDigit(c) OrElse c = "_"c OrElse c = "."c OrElse c = "/"c OrElse c = "-"c Then
-                sb.Append(c)
-            Else
-                sb.Append("\u" & AscW(c).ToString("x4"))
-            End If
-        Next
-        Return sb.ToString()
-    End Function
 
     Private Shared Function IsUnderFolder(ByVal baseFolder As String, ByVal target As String) As Boolean
         Dim root As String = Path.GetFullPath(baseFolder)
