@@ -1,4 +1,3 @@
-Imports System.Drawing
 Imports System.Net.Http
 Imports System.Text.RegularExpressions
 Imports System.Web
@@ -11,38 +10,6 @@ Public Class AdminShellTests
     Private Shared Function SignIn(ByVal site As Site, ByVal userid As String, ByVal password As String, Optional ByVal code As String = Nothing) As String
         Dim shown = ReadCode(site)
         Return site.Post("/Admin/Admin_check.aspx?send=login", "A_userid", userid, "A_pass", password, "lngsafetynumber", If(code, shown))
-    End Function
-
-    ''' <summary>
-    ''' Loads the security code image in the site's session and reads it as a person would: GetCode draws each digit
-    ''' at x = 2 + 12 * position, so each 12-pixel column is compared with the ten digits drawn the same way.
-    ''' </summary>
-    Private Shared Function ReadCode(ByVal site As Site) As String
-        Dim bytes As Byte()
-        Using client As New HttpClient(New HttpClientHandler With {.CookieContainer = site.Cookies})
-            bytes = client.GetByteArrayAsync(Site.BaseUrl & "/Include/GetCode.aspx").Result
-        End Using
-        Dim code = ""
-        Using img As New Bitmap(New IO.MemoryStream(bytes)), f As New Font(FontFamily.GenericSansSerif, 14, FontStyle.Bold, GraphicsUnit.Pixel)
-            For i = 0 To img.Width \ 12 - 1
-                Dim best = 0, bestDiff = Integer.MaxValue
-                For d = 0 To 9
-                    Using t As New Bitmap(img.Width, img.Height), g = Graphics.FromImage(t)
-                        g.Clear(Color.White)
-                        g.DrawString(d.ToString(), f, Brushes.Black, 2 + i * 12, 1)
-                        Dim diff = 0
-                        For x = i * 12 To Math.Min(i * 12 + 13, img.Width - 1)
-                            For y = 0 To img.Height - 1
-                                diff += Math.Abs(CInt(img.GetPixel(x, y).R) - CInt(t.GetPixel(x, y).R))
-                            Next
-                        Next
-                        If diff < bestDiff Then best = d : bestDiff = diff
-                    End Using
-                Next
-                code &= best.ToString()
-            Next
-        End Using
-        Return code
     End Function
 
     ''' <summary>Adds an admin through Admin_manager_add (as the seeded super admin) and returns its id from the list.</summary>
@@ -227,7 +194,8 @@ Public Class AdminShellTests
 
     <Fact>
     Public Sub UpgradeRunsTheSchema()
-        Dim site As New Site()
+        Assert.DoesNotContain("升级完成", New Site().Post("/Upgrade.aspx", "Action", "Upgrade"))
+        Dim site = New Site().AsAdmin()
         Assert.Contains("name=""Action"" value=""Upgrade""", site.GetPage("/Upgrade.aspx"))
         Assert.Contains("升级完成", site.Post("/Upgrade.aspx", "Action", "Upgrade"))
         Assert.Contains("<td>admin</td>", site.AsAdmin().GetPage("/Admin/Admin_main.aspx"))

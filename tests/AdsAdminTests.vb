@@ -331,8 +331,10 @@ Public Class AdsAdminTests
         Dim admin = New Site().AsAdmin()
         ' The inquiry form mails the seller first; the site's mail account (seed values) must be set.
         admin.Post("/Admin/Member_send_email.aspx", "strsend", "isok", "C_emailserver", "127.0.0.1", "C_emailuser", "webmaster@localhost", "C_emailpass", "webmaster")
+        Dim seller = New Site(), sellerId = MemberCentreTests.RegisterMember(seller), lead = Unique("钢材")
+        MemberCentreTests.PublishInfo(seller.AsMember(sellerId), lead, "")
         Call New Site().Post("/Info/send_msg.aspx", "to", "seller@example.com", "toname", "王五", "fromname", "李四", "from", buyer,
-                        "M_tel", "010-1", "M_adder", "北京", "title", "钢材", "id", "1", "puid", "seller", "M_userid", "", "object", "请报价")
+                        "M_tel", "010-1", "M_adder", "北京", "title", lead, "id", MemberCentreTests.InfoId(seller, lead), "puid", sellerId, "M_userid", "", "object", "请报价")
         Dim html = admin.GetPage("/Admin/Admin_xunjialist.aspx?keyword=" & buyer)
         Dim id = Find(RowOf(html, buyer), "Admin_xunjiaedit.aspx\?id=(\d+)")
         Assert.Contains("请报价", admin.GetPage("/Admin/Admin_xunjiaedit.aspx?id=" & id))

@@ -256,6 +256,7 @@ Public Class ContentAdminTests
         Dim id = Find(html, "<td>(\d+)</td>\s*<td>" & name & "</td>")
         Assert.Contains("<b>", WaitFor(site, "/tagjs.aspx?p=1&t=" & Uri.EscapeDataString("SQLTAG(" & name & ")"), "<b>"))
         Assert.Contains("PBC_name", site.Post("/Admin/Admin_SQLTag_GetFields.aspx", "sql", "SELECT PBC_name FROM Asean_BigClass", "args", ""))
+        Assert.DoesNotContain("PBC_name", New Site().Post("/Admin/Admin_SQLTag_GetFields.aspx", "sql", "SELECT PBC_name FROM Asean_BigClass", "args", ""))
         Assert.Contains("标签已经存在", site.Post("/Admin/Admin_SQLTag_Add.aspx", "T_NAME", name, "T_SQL", "SELECT 1", "T_HTML", "x",
                                                "IsUsable", "1", "T_Language", "VbAspx"))
 

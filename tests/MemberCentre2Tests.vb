@@ -120,7 +120,7 @@ Public Class MemberCentre2Tests
             site.GetPage("/user/user_person_AddFav.aspx?id=" & ids.Last())
         Next
         Assert.Contains("?id=" & ids(0) & """", site.GetPage("/user/User_work_favorite.aspx"))
-        Assert.Contains("用户注销成功", seeker.GetPage("/Jobs/person/modify.aspx?del=true"))
+        Assert.Contains("用户注销成功", seeker.PostFrom("/Jobs/person/modify.aspx?del=true"))
         Call New Site().AsAdmin().GetPage("/Admin/Job_person_list.aspx?del=" & otherUname)
         Dim favourites = site.GetPage("/user/User_work_favorite.aspx")
         Assert.DoesNotContain("?id=" & ids(0) & """", favourites)
@@ -172,6 +172,8 @@ Public Class MemberCentre2Tests
         Next
         Assert.Contains("荣誉证书", site.GetPage("/user/user_honor_list.aspx"))
         Assert.DoesNotContain("name=""h_name""", site.GetPage("/user/user_honor_add.aspx"))
+        Assert.DoesNotContain("证书已成功发布", site.PostFrom("/user/user_honor_add.aspx", "send", "isok", "h_name", Unique("ISO"), "h_setup", "BV",
+            "h_starttime", "2024-01-01", "h_endtime", "2027-01-01", "h_Pic", ""))
     End Sub
 
     <Fact>
@@ -216,7 +218,7 @@ Public Class MemberCentre2Tests
         Dim form = site.GetPage("/user/user_adv_sendphoto.aspx?sortid=" & sortid)
         Dim typeid = Regex.Match(form, "name=""typeid"" value=""(\d*)""").Groups(1).Value
         Assert.Contains("广告投放成功", site.PostFrom("/user/user_adv_sendphoto.aspx?action=add", "sortid", sortid, "typeid", typeid,
-            "A_jifen", "30", "A_rebate", "1", "A_starttime", "2030-01-01", "A_endtime", "2030-02-01", "A_webname", "Us",
+            "A_jifen", "0", "A_rebate", "0", "A_starttime", "2030-01-01", "A_endtime", "2030-02-01", "A_webname", "Us",
             "A_website", "http://us.example", "A_pic", "ad.png", "A_explain", ""))
         Assert.Contains("积分：20", site.GetPage("/user/User_system_Left.aspx"))
         Dim list = site.GetPage("/user/user_adv_list.aspx")
@@ -249,7 +251,10 @@ Public Class MemberCentre2Tests
         site.AsMember(id)
         AddPoints(id, 5)
         Assert.Contains("积分不够", BuyKeyword(site, Unique("kw"), "6"))
-        Assert.Contains("积分不够", site.PostFrom("/user/user_adv_sendphoto.aspx?action=add", "sortid", "0", "typeid", "0", "A_jifen", "3", "A_rebate", "2"))
+        Dim slot = Unique("Slot")
+        AddAdSlot(slot, 30)
+        Dim sortid = Regex.Match(site.GetPage("/user/user_adv_site.aspx"), slot & "</td><td>30</td>\s*<td><a href=""user_adv_sendphoto.aspx\?sortid=(\d+)").Groups(1).Value
+        Assert.Contains("积分不够", site.PostFrom("/user/user_adv_sendphoto.aspx?action=add", "sortid", sortid, "typeid", "0", "A_jifen", "3", "A_rebate", "1"))
         Assert.DoesNotContain("<td><a href=""user_adv_list.aspx?action=del", site.GetPage("/user/user_adv_list.aspx"))
     End Sub
 
@@ -272,6 +277,7 @@ Public Class MemberCentre2Tests
         Assert.DoesNotContain(">" & name & "<", site.GetPage("/user/user_adv_sendproduct.aspx"))
         Dim company = Regex.Match(site.GetPage("/user/user_adv_sendcompany.aspx"), "name=""companyid"" value=""(\d+)""").Groups(1).Value
         Assert.Contains("提交成功", site.PostFrom("/user/user_adv_sendcompany.aspx?action=add", "companyid", company, "c_unit", "1", "C_dqtime", "2030-01-01"))
+        Assert.Contains("该企业找不到", PaidMember().PostFrom("/user/user_adv_sendcompany.aspx?action=add", "companyid", company, "c_unit", "1"))
         Assert.Contains("该企业找不到", site.PostFrom("/user/user_adv_sendcompany.aspx?action=add", "companyid", "0", "c_unit", "1"))
     End Sub
 
@@ -337,6 +343,10 @@ Public Class MemberCentre2Tests
         Assert.Contains("http://w.example", form)
         Assert.Contains("记录已修改成功", site.PostFrom("/user/user_favorite_editwebsite.aspx", "addnotepad", "ok", "strid", id,
             "w_userid", Regex.Match(form, "name=""w_userid"" value=""([^""]+)""").Groups(1).Value, "w_name", name & "x", "w_url", "http://w.example", "w_sm", ""))
+        ' another member cannot open or overwrite it
+        Dim other = NewMember()
+        Assert.DoesNotContain("http://w.example", other.GetPage("/user/user_favorite_editwebsite.aspx?id=" & id))
+        Call other.PostFrom("/user/user_favorite_editwebsite.aspx", "addnotepad", "ok", "strid", id, "w_name", "taken", "w_url", "http://x.example", "w_sm", "")
         Assert.Contains(name & "x", site.GetPage("/user/User_favorite_website.aspx"))
         Assert.DoesNotContain(name, site.GetPage("/user/User_favorite_website.aspx?send=Del&Id=" & id))
     End Sub

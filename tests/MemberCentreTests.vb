@@ -12,7 +12,7 @@ Public Class MemberCentreTests
     ''' Sign in with <c>site.AsMember(id)</c> or, through the login page, with <see cref="Password" />.</summary>
     Public Shared Function RegisterMember(ByVal site As Site) As String
         Dim userid = "m" & Guid.NewGuid().ToString("N").Substring(0, 12)
-        Dim html = site.Post("/user/rega.aspx?action=send", "send", "reg", "M_Habitus", "3",
+        Dim html = site.PostFrom("/user/rega.aspx?action=send", "send", "reg", "M_Habitus", "3",
             "J_z_Z_LoginId", userid, "J_z_Z_Md5Password", Password, "J_z_Z_Company", "Company " & userid,
             "J_z_Z_Email", userid & "@example.com", "J_z_Z_FirstName", "Tester", "J_z_Z_Title", "先生",
             "J_z_Z_PhoneCountry", "86", "J_z_Z_PhoneArea", "10", "J_z_Z_PhoneNumber", "12345678",
@@ -31,6 +31,10 @@ Public Class MemberCentreTests
         Dim site = New Site()
         Assert.Contains("name=""J_z_Z_LoginId""", site.GetPage("/user/rega.aspx"))
         Dim id = RegisterMember(site)
+        ' a sign-in cookie that names the member but holds no password proves nothing
+        Dim forged = New Site()
+        forged.SetCookie("MemberLogin", "Dallerio_login=True&Dallerio_userid=" & id & "&sms_Userid=" & id)
+        Assert.Contains("login.aspx", forged.Location("/user/User_system_main.aspx"))
         Dim home = site.AsMember(id).GetPage("/user/User_system_main.aspx")
         Assert.Contains(id, home)
         Assert.Contains("免费会员", home)
@@ -40,9 +44,13 @@ Public Class MemberCentreTests
     Public Sub DuplicateUserNameIsRefused()
         Dim site = New Site()
         Dim id = RegisterMember(site)
-        Dim html = site.Post("/user/rega.aspx?action=send", "send", "reg", "M_Habitus", "3", "J_z_Z_LoginId", id,
+        Dim html = site.PostFrom("/user/rega.aspx?action=send", "send", "reg", "M_Habitus", "3", "J_z_Z_LoginId", id,
                              "J_z_Z_Md5Password", "x", "J_z_Z_Company", "Other " & id, "J_z_Z_Email", "o@example.com")
         Assert.Contains("该会员名已被使用", html)
+        ' a registration posted from another site is refused before anything is saved
+        Dim other = "m" & Guid.NewGuid().ToString("N").Substring(0, 12)
+        Assert.Contains("禁止从外部提交数据", site.Post("/user/rega.aspx?action=send", "J_z_Z_LoginId", other, "J_z_Z_Md5Password", "x", "J_z_Z_Company", "Other"))
+        Assert.Contains("用户名不正确", site.Login(other, "x"))
     End Sub
 
     <Fact>
@@ -61,6 +69,11 @@ Public Class MemberCentreTests
         Dim site = New Site()
         Dim id = RegisterMember(site)
         Assert.Contains("密码不正确", site.Login(id, "wrong"))
+        ' the security code is asked whatever the form says, and a code is good for one try only
+        Assert.Contains("验证码不正确", site.PostFrom("/user/login.aspx", "send", "login", "B_code", "false", "Userid", id, "UserPWD", Password))
+        Dim code = ReadCode(site)
+        Assert.Contains("密码不正确", site.PostFrom("/user/login.aspx", "send", "login", "Checkcode", code, "Userid", id, "UserPWD", "wrong"))
+        Assert.Contains("验证码不正确", site.PostFrom("/user/login.aspx", "send", "login", "Checkcode", code, "Userid", id, "UserPWD", Password))
         Assert.Contains("用户名不正确", site.Login("nobody" & id, Password))
         SetLevel(id, 1) ' stopped by the administrator: refused before the sign-in cookies are written
         Dim stopped = New Site()
@@ -357,13 +370,13 @@ Public Class MemberCentreTests
 
     ' ---------- helpers ----------
 
-    Private Shared Function PublishInfo(ByVal site As Site, ByVal title As String, ByVal pic As String) As String
+    Friend Shared Function PublishInfo(ByVal site As Site, ByVal title As String, ByVal pic As String) As String
         Return site.PostFrom("/user/user_info_add.aspx", "send", "isok", "company", "Co", "I_Type", "1", "I_title", title, "s1", "1", "s2", "1",
             "I_Keyword", "steel", "I_KeywordB", "pipe", "I_KeywordC", "", "I_JzTime", "30", "I_specification", "", "I_CountNumber", "",
             "I_packageexplain", "", "I_Pic", pic, "I_smallPic", If(pic = "", "", "small/" & pic), "I_explain", "details")
     End Function
 
-    Private Shared Function InfoId(ByVal site As Site, ByVal title As String) As String
+    Friend Shared Function InfoId(ByVal site As Site, ByVal title As String) As String
         Return Regex.Match(site.GetPage("/user/User_info_list.aspx"), "user_info_Edit.aspx\?Id=(\d+)&amp;page=[^""]*"">" & title).Groups(1).Value
     End Function
 

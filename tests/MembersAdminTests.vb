@@ -114,7 +114,7 @@ Public Class MembersAdminTests
         Assert.Contains("此用户名已被占用", admin.GetPage("/Admin/Member_add_check.aspx?u=" & uid))
         Assert.Contains("公司" & uid, admin.Post("/Admin/Member_manage.aspx?usertype=3", "keyword", uid))
         Assert.Contains("User_system_main.aspx", New Site().Login(uid, "pw" & uid))
-        Assert.Contains("value=""2000-1-1""", admin.GetPage("/Admin/Company_edit.aspx?id=" & CompanyId(New Site(), uid))) ' the founding date is kept
+        Assert.Contains("value=""2000-1-1""", admin.GetPage("/Admin/Company_edit.aspx?id=" & CompanyId(New Site(), uid, "pw" & uid))) ' the founding date is kept
     End Sub
 
     <Fact>
@@ -548,8 +548,8 @@ Public Class MembersAdminTests
     End Function
 
     ''' <summary>The company id of a member (from its own profile page).</summary>
-    Private Shared Function CompanyId(ByVal member As Site, ByVal uid As String) As String
-        member.AsMember(uid)
+    Private Shared Function CompanyId(ByVal member As Site, ByVal uid As String, Optional ByVal password As String = MemberCentreTests.Password) As String
+        member.AsMember(uid, password)
         Return Regex.Match(member.GetPage("/user/user_company_modi.aspx"), "detail\.aspx\?Id=(\d+)").Groups(1).Value
     End Function
 End Class

@@ -256,7 +256,8 @@ Public Class MiniSiteJobsTests
         Assert.Contains("高级电工", site.GetPage("/jobs/person/modify.aspx"))
         Assert.Contains("密码修改成功", site.Post("/jobs/person/changepwd.aspx", "pwd", "old123", "newpwd", "new456"))
         Assert.Contains("欢迎您，" & uname, New Site().Post("/jobs/person/checklogin.aspx", "uname", uname, "pwd", "new456"))
-        Assert.Contains("用户注销成功", site.GetPage("/jobs/person/modify.aspx?del=true"))
+        Assert.DoesNotContain("用户注销成功", site.GetPage("/jobs/person/modify.aspx?del=true")) ' a link from another site
+        Assert.Contains("用户注销成功", site.PostFrom("/jobs/person/modify.aspx?del=true"))
         Assert.Contains("错误的用户名", New Site().Post("/jobs/person/checklogin.aspx", "uname", uname, "pwd", "new456"))
     End Sub
 
@@ -267,6 +268,9 @@ Public Class MiniSiteJobsTests
         Dim box = site.GetPage("/jobs/person/mailbox.aspx")
         Dim id = Regex.Match(box, "viewmail\.aspx\?id=(\d+)").Groups(1).Value
         Assert.Contains("未读", box)
+        Dim other = New Site()
+        SignUpSeeker(other)
+        Assert.Contains("信件不存在", other.GetPage("/jobs/person/viewmail.aspx?id=" & id))
         Assert.Contains("请尽快发布您的求职简历", site.GetPage("/jobs/person/viewmail.aspx?id=" & id))
         Assert.Contains("已读", site.GetPage("/jobs/person/mailbox.aspx"))
         Assert.Contains("信件删除成功", site.GetPage("/jobs/person/viewmail.aspx?del=" & id))
@@ -336,7 +340,7 @@ Public Class MiniSiteJobsTests
 
     ''' <summary>Signs in through SMS/login.aspx as a browser does (the form posted from the login page).</summary>
     Private Shared Function SmsLogin(ByVal site As Site, ByVal userid As String, ByVal password As String) As String
-        Return site.PostFrom("/SMS/login.aspx", "send", "login", "B_code", "false", "Userid", userid, "UserPWD", password, "url", "")
+        Return site.PostFrom("/SMS/login.aspx", "send", "login", "Checkcode", ReadCode(site), "Userid", userid, "UserPWD", password, "url", "")
     End Function
 
     ''' <summary>Two members who have become friends through a request and its acceptance.</summary>

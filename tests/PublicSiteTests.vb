@@ -29,7 +29,7 @@ Public Class PublicSiteTests
         s.Email = s.UserId & "@example.com"
         s.Company = "泵业公司" & s.Tag
         Dim site = New Site()
-        Dim html = site.Post("/user/rega.aspx?action=send", "send", "reg", "M_Habitus", "3", "J_z_Z_LoginId", s.UserId,
+        Dim html = site.PostFrom("/user/rega.aspx?action=send", "send", "reg", "M_Habitus", "3", "J_z_Z_LoginId", s.UserId,
             "J_z_Z_Md5Password", Password, "J_z_Z_Company", s.Company, "J_z_Z_Email", s.Email, "J_z_Z_FirstName", "王五",
             "J_z_Z_Title", "先生", "provinceCN", "广东", "capitalCN", "深圳", "J_z_Z_Address", "科技路1号")
         If Not html.Contains(s.Email) Then Throw New InvalidOperationException("registration failed: " & html)
@@ -41,7 +41,7 @@ Public Class PublicSiteTests
         html = site.Post("/user/user_company_modi.aspx", "send", "mod", "Strpower", "3", "M_Name", "王五", "M_Email", s.Email,
             "province", "广东", "city", "深圳", "C_Name", s.Company, "C_Mode", "生产型", "C_PurveyProducts", "水泵" & s.Tag,
             "C_ProductssClas2", s.BigClass & "|" & s.SmallClass, "C_Info", "专业生产水泵" & s.Tag,
-            "C_CreateTimeY", "2000", "C_CreateTimeM", "1", "C_CreateTimeD", "1")
+            "C_CreateTimeY", "2000", "C_CreateTimeM", "1", "C_CreateTimeD", "1", "C_logo", "pump.png"" title=""x")
         If Not html.Contains("信息修改成功") Then Throw New InvalidOperationException("company profile failed: " & html)
         SetLevel(s.UserId, 6) ' a paying member's products show without approval
         Return s
@@ -145,7 +145,8 @@ Public Class PublicSiteTests
         Dim s = SellerData.Value, lead = LeadData.Value
         Dim form = New Site().GetPage("/Info/send.aspx?id=" & lead.Item1 & "&strId=" & s.UserId)
         Assert.Contains("value=""" & s.Email & """", form)
-        Dim html = New Site().Post("/Info/send_msg.aspx", "to", s.Email, "toname", "王五", "fromname", "李四", "from", "buyer@example.com",
+        ' the mail goes to the lead's owner, whatever address the form carries
+        Dim html = New Site().Post("/Info/send_msg.aspx", "to", "someone@example.com", "toname", "王五", "fromname", "李四", "from", "buyer@example.com",
             "M_tel", "010-1", "M_adder", "北京", "title", lead.Item2, "id", CStr(lead.Item1), "puid", s.UserId, "M_userid", "", "object", "请报价")
         Assert.Contains("询价已发送", html)
         Dim mail = MailTo(s.Email)
@@ -160,7 +161,9 @@ Public Class PublicSiteTests
         Dim s = SellerData.Value
         Assert.Contains(s.Company, New Site().GetPage("/Company/list.aspx?id=" & s.BigClass))
         Assert.Contains(s.Company, New Site().GetPage("/Company/sort.aspx?id=" & s.SmallClass))
-        Assert.Contains(s.Company, New Site().GetPage("/Company/search.aspx?keyword=" & Uri.EscapeDataString("水泵" & s.Tag)))
+        Dim found = New Site().GetPage("/Company/search.aspx?keyword=" & Uri.EscapeDataString("水泵" & s.Tag))
+        Assert.Contains(s.Company, found)
+        Assert.Contains("src=""Logo/pump.png&quot; title=&quot;x""", found) ' the logo's name stays inside its attribute
         Assert.Contains("找到 0 家", New Site().GetPage("/Company/search.aspx?keyword=nothing" & s.Tag))
     End Sub
 
@@ -195,7 +198,8 @@ Public Class PublicSiteTests
         Dim s = SellerData.Value, p = ShowroomData.Value
         Dim form = New Site().GetPage("/Products/sendjx.aspx?id=" & p.Item1 & "&strid=" & s.UserId)
         Assert.Contains("action=""sendjx_msg.aspx""", form)
-        Dim html = New Site().Post("/Products/sendjx_msg.aspx", "to", s.Email, "toname", "王五", "fromname", "张三", "from", "pbuyer@example.com",
+        ' the mail goes to the product's owner, whatever address the form carries
+        Dim html = New Site().Post("/Products/sendjx_msg.aspx", "to", "someone@example.com", "toname", "王五", "fromname", "张三", "from", "pbuyer@example.com",
             "M_tel", "1", "M_adder", "上海", "title", p.Item2, "id", CStr(p.Item1), "puid", s.UserId, "M_userid", "", "object", "多少钱")
         Assert.Contains("询价已发送", html)
         Assert.Contains("pbuyer@example.com", MailTo(s.Email))
@@ -233,7 +237,10 @@ Public Class PublicSiteTests
     Public Sub VisitorTellsAFriend()
         Dim friendMail = Unique("friend") & "@example.com"
         Assert.Contains("name=""mailto1""", New Site().GetPage("/Shopping/sendform.aspx?url=http://x/"))
-        Assert.Contains("邮件已发送", New Site().Post("/Shopping/sendform_msg.aspx", "fromname", "赵六", "Frommail", "buyer2@example.com",
+        Dim site = New Site()
+        Assert.DoesNotContain("邮件已发送", site.Post("/Shopping/sendform_msg.aspx", "fromname", "赵六", "Frommail", "buyer2@example.com",
+            "mailto1", Unique("stranger") & "@example.com", "mailto2", "", "title", "推荐商品", "mailContent", "看看", "strurl", "http://x/"))
+        Assert.Contains("邮件已发送", site.Post("/Shopping/sendform_msg.aspx", "Checkcode", ReadCode(site), "fromname", "赵六", "Frommail", "buyer2@example.com",
             "mailto1", friendMail, "mailto2", "", "title", "推荐商品", "mailContent", "看看", "strurl", "http://x/"))
         Assert.NotNull(MailTo(friendMail))
     End Sub
@@ -416,11 +423,14 @@ Public Class PublicSiteTests
         Dim strid = Regex.Match(step2, "name=""strid"" value=""(\d+)""").Groups(1).Value
         Dim sent = New Site().Post("/forgetpwd1.aspx?action=getpwd", "M_userid", s.UserId, "strid", strid, "M_email", s.Email.ToUpper())
         Assert.Contains("相关信息已发送至" & s.Email, sent)
-        Dim link = Regex.Match(MailTo(s.Email), "/getpwd\.aspx\?id=\d+&session=[0-9a-f-]+").Value
+        Dim link = Regex.Match(MailTo(s.Email), "/getpwd\.aspx\?id=\d+&session=[0-9A-F]+").Value
         Assert.NotEqual("", link)
+        ' without the mailed link's code, knowing the member's details is not enough
+        Assert.Contains("输入的信息与注册的信息不符", New Site().Post("/getpwd.aspx?id=" & strid, "sendok", "OK", "username", s.UserId, "email", s.Email, "realname", "王五", "newPassword", "stolen1"))
         Assert.Contains("name=""newPassword""", New Site().GetPage(link))
         Dim done = New Site().Post(link, "sendok", "OK", "username", s.UserId, "email", s.Email, "realname", "王五", "newPassword", "newpass99")
         Assert.Contains("密码修改成功", done)
+        Assert.Contains("输入的信息与注册的信息不符", New Site().Post(link, "sendok", "OK", "username", s.UserId, "email", s.Email, "realname", "王五", "newPassword", "again1"))
         ' the ad order form checks a member's password against the stored one
         Assert.Contains("adserver.htm", New Site().Post("/AD/ad_order.aspx?id=1", "Strsend", "isok", "lngid", "1", "userid", s.UserId, "pwd", "newpass99"))
         Assert.Contains("密码不正确", New Site().Post("/AD/ad_order.aspx?id=1", "Strsend", "isok", "lngid", "1", "userid", s.UserId, "pwd", Password))

@@ -1,3 +1,4 @@
+Imports System.Drawing
 Imports System.IO
 Imports System.Net
 Imports System.Net.Http
@@ -6,7 +7,7 @@ Imports System.Text.RegularExpressions
 Imports Xunit
 
 ''' <summary>A browser session on the started site: keeps its cookies, posts forms, reads pages as UTF-8.
-''' Its Shared helpers (Unique, Find, RowOf, Hidden, Png, Root, MailTo, SetLevel) read unqualified where a file has <c>Imports b2b.Tests.Site</c>.</summary>
+''' Its Shared helpers (Unique, Find, RowOf, Hidden, Png, Root, MailTo, SetLevel, ReadCode) read unqualified where a file has <c>Imports b2b.Tests.Site</c>.</summary>
 Public Class Site
     Public Shared ReadOnly BaseUrl As String = "http://127.0.0.1:" & If(Environment.GetEnvironmentVariable("B2B_PORT"), "8080")
     Public ReadOnly Cookies As New CookieContainer()
@@ -24,16 +25,47 @@ Public Class Site
         Return Me
     End Function
 
-    ''' <summary>Signs in as a member with the cookie user_login.aspx sets (the member must exist).</summary>
-    Public Function AsMember(ByVal userid As String) As Site
-        SetCookie("MemberLogin", "Dallerio_login=True&Dallerio_userid=" & userid & "&sms_Userid=" & userid)
+    ''' <summary>Signs in as a member with the cookie user_login.aspx sets (the member must exist, by default with MemberCentreTests.Password).</summary>
+    Public Function AsMember(ByVal userid As String, Optional ByVal password As String = MemberCentreTests.Password) As Site
+        SetCookie("MemberLogin", "Dallerio_login=True&Dallerio_userid=" & userid & "&sms_Userid=" & userid & "&Dallerio_pass=" & Md5(userid, password))
         Return Me
     End Function
 
-    ''' <summary>Signs in through user/login.aspx as a browser does: the captcha image fills the session first.</summary>
+    ''' <summary>Signs in through user/login.aspx as a browser does, with the security code read off the captcha image.</summary>
     Public Function Login(ByVal userid As String, ByVal password As String) As String
-        GetPage("/Include/GetCode.aspx")
-        Return PostFrom("/user/login.aspx", "send", "login", "B_code", "false", "Userid", userid, "UserPWD", password, "url", "")
+        Return PostFrom("/user/login.aspx", "send", "login", "Checkcode", ReadCode(Me), "Userid", userid, "UserPWD", password, "url", "")
+    End Function
+
+    ''' <summary>
+    ''' Loads the security code image in the site's session and reads it as a person would: GetCode draws each digit
+    ''' at x = 2 + 12 * position, so each 12-pixel column is compared with the ten digits drawn the same way.
+    ''' </summary>
+    Public Shared Function ReadCode(ByVal site As Site) As String
+        Dim bytes As Byte()
+        Using client As New HttpClient(New HttpClientHandler With {.CookieContainer = site.Cookies})
+            bytes = client.GetByteArrayAsync(Site.BaseUrl & "/Include/GetCode.aspx").Result
+        End Using
+        Dim code = ""
+        Using img As New Bitmap(New IO.MemoryStream(bytes)), f As New Font(FontFamily.GenericSansSerif, 14, FontStyle.Bold, GraphicsUnit.Pixel)
+            For i = 0 To img.Width \ 12 - 1
+                Dim best = 0, bestDiff = Integer.MaxValue
+                For d = 0 To 9
+                    Using t As New Bitmap(img.Width, img.Height), g = Graphics.FromImage(t)
+                        g.Clear(Color.White)
+                        g.DrawString(d.ToString(), f, Brushes.Black, 2 + i * 12, 1)
+                        Dim diff = 0
+                        For x = i * 12 To Math.Min(i * 12 + 13, img.Width - 1)
+                            For y = 0 To img.Height - 1
+                                diff += Math.Abs(CInt(img.GetPixel(x, y).R) - CInt(t.GetPixel(x, y).R))
+                            Next
+                        Next
+                        If diff < bestDiff Then best = d : bestDiff = diff
+                    End Using
+                Next
+                code &= best.ToString()
+            Next
+        End Using
+        Return code
     End Function
 
     Public Sub SetCookie(ByVal name As String, ByVal value As String)

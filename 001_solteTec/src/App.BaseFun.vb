@@ -313,7 +313,7 @@ Partial Public Class AppFun
 		If IsNull(pic) Then
 			Return "<img src=""" & AppConst.SiteUrl & "/" + AppConst.SkinPath & "/NoLogo.gif"">"
 		End If
-		Return "<img src=" + AppConst.SiteUrl & "/company/Logo/" & pic & " border=0 width=180 height=60>"
+		Return "<img src=""" + AppConst.SiteUrl & "/company/Logo/" & System.Web.HttpUtility.HtmlEncode(CStr(pic)) & """ border=0 width=180 height=60>"
 	End Function
 
 	Private Shared Function profile_pic(pic) As String

@@ -124,7 +124,7 @@ Partial Public Class AppFun
         Dim channel As String = GetChannel(Nothing)
         If channel <> "sms" Then channel = AppConst.UserPath
         If Not IsNull(AppConst.CookieUserID) = True AndAlso IsTrue(Dallerio_login) Then
-            Dim rs As Recordset = DBMS.Execute("select M_Habitus from Asean_Member where M_userid='" & Replace(AppConst.CookieUserID, "'", "''") & "'", CursorTypeEnum.adOpenKeyset, LockTypeEnum.adLockReadOnly)
+            Dim rs As Recordset = DBMS.ExecCommand("select M_Habitus from Asean_Member where M_userid=? and M_Password=?", AppConst.CookieUserID, GetCookie("MemberLogin", "Dallerio_pass"))
             If rs.EOF Then
                 rs.Close()
                 rs = Nothing
@@ -203,7 +203,7 @@ Partial Public Class AppFun
         End If
 
         Dim Dallerio_userid = GetCookie("MemberLogin", "Dallerio_userid")
-        If Dallerio_userid = "" Then
+        If Dallerio_userid = "" OrElse Not CheckMemberLogin(0, False, False) Then
             System.Web.HttpContext.Current.Response.Redirect("~/" & AppConst.UserPath & "/login.aspx")
         Else
             Dim rank = GetMemberHabitus(Dallerio_userid)

@@ -3,7 +3,7 @@
 <head><title>重设密码</title></head>
 <body>
 <h3>重设密码</h3>
-<form method="post" action="getpwd.aspx?id=<%= Server.UrlEncode("" & Request.QueryString("id")) %>">
+<form method="post" action="getpwd.aspx?id=<%= Server.UrlEncode("" & Request.QueryString("id")) %>&amp;session=<%= Server.UrlEncode("" & Request.QueryString("session")) %>">
 <input type="hidden" name="sendok" value="OK" />
 <table>
 <tr><td>会员登录名</td><td><input type="text" name="username" /></td></tr>

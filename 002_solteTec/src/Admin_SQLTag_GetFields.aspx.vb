@@ -5,6 +5,7 @@ Public Class Admin_SQLTag_GetFields
     Inherits Page
 
     Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
+        AppFun.CheckAdminLogin("Ghtml", True)
         Dim sql As String = Me.Request("sql")
         Dim args As String = AppFun.IsNull(Me.Request("args"), "")
         Dim argList As String() = args.Split(",")

@@ -119,7 +119,7 @@ Public Class Products_detail
         If AppFun.IsNull(rslist.Fields("C_logo").Value) = True Then
             the_html = the_html & vbNewLine & "<img src=""../images/Nopic.gif"" width=""180"" height=""60"" border=""1"" style=""border-color:#999999 """ & " />"
         Else
-            the_html = the_html & vbNewLine & "<a href=""" & GetCompUrl(False) & """><img src=""" & AppConst.SiteUrl & "/company/Logo/" & rslist.Fields("C_logo").Value & """ alt="""" width=""180"" height=""60"" border=""1"" style=""border-color:#999999 """ & " /></a></td>"
+            the_html = the_html & vbNewLine & "<a href=""" & GetCompUrl(False) & """><img src=""" & AppConst.SiteUrl & "/company/Logo/" & System.Web.HttpUtility.HtmlEncode(Convert.ToString(rslist.Fields("C_logo").Value)) & """ alt="""" width=""180"" height=""60"" border=""1"" style=""border-color:#999999 """ & " /></a></td>"
         End If
         
         the_html = the_html & vbNewLine & "<td style=""height:81; width:5"" valign=""top""><div align=""center""><img width=""5"" height=""1"" /></div></td>"
@@ -339,7 +339,7 @@ Public Class Products_detail
             If AppFun.IsNull(rslist.Fields("C_logo").Value) = True Then
                 the_html = the_html & vbNewLine & "<img class='pic1' src=""../images/Nopic.gif"" border=""1"" width=""180""  alt=""" & rslist.Fields("C_name").Value & "还没有上传LOGO"" height=""60"" style=""border-color:#999999"" />"
             Else
-                the_html = the_html & vbNewLine & "<img class='pic1' src=""" & AppConst.SiteUrl & "/company/Logo/" & rslist.Fields("C_logo").Value & """ alt="""" width=""180"" height=""60"" border=""1"" style=""border-color:#999999"" />"
+                the_html = the_html & vbNewLine & "<img class='pic1' src=""" & AppConst.SiteUrl & "/company/Logo/" & System.Web.HttpUtility.HtmlEncode(Convert.ToString(rslist.Fields("C_logo").Value)) & """ alt="""" width=""180"" height=""60"" border=""1"" style=""border-color:#999999"" />"
             End If
             the_html = the_html & vbNewLine & "</td>"
             the_html = the_html & vbNewLine & "<td style=""width:50%""><span class='BigTitle'>" & rslist.Fields("C_name").Value & "</span></td>"

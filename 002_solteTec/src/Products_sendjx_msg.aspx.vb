@@ -6,7 +6,9 @@ Public Class Products_sendjx_msg
     Inherits ChannelPage
     Public Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
 
-        Dim toemail As Object = Request.Form("to")
+        Dim owner As Recordset = DBMS.ExecCommand("select M_email from Asean_Member where M_userid=(select P_userid from Asean_Productscn where id=?)", Val(Request.Form("id")))
+        Dim toemail As Object = If(owner.EOF, "", "" & owner("M_email").Value)
+        owner.Close()
         Dim toname As Object = Request.Form("toname")
         Dim fromname As Object = Request.Form("fromname")
         Dim tel As Object = Request.Form("M_tel")
@@ -191,7 +193,7 @@ Public Class Products_sendjx_msg
         Dim MM_editRedirectUrl As Object = fromemail
 
         Dim sFromName As Object = "留言询价"
-        If title = "" Or id = "" Then
+        If title = "" Or id = "" Or toemail = "" Then
             Response.Write("<script>alert('对不起，由于系统原因您发送的邮件不成功\n请返回重新发送!');history.go(-1);</script>")
             Response.End()
         End If

@@ -10,6 +10,7 @@ Public Class Upgrade
     Inherits solteTec.SafePage
 
     Sub Page_Load(ByVal sender As Object, ByVal e As EventArgs) Handles MyBase.Load
+        AppFun.CheckAdminLogin()
         Server.ScriptTimeout = 9999999
         Response.Write("<html>" & vbCrLf)
         Response.Write("<head>" & vbCrLf)

@@ -12,6 +12,8 @@ Public Class user_User_company_pass
 		Dim oldp = DBMS.ExecScalar("Select count(1) From Asean_Member Where M_userid='" & AppConst.CookieUserID & "' and M_Password='" & oldpass & "'")
 		If oldp = 0 Then AppFun.ShowErrorMessage("旧密码不正确不能进行密码更改操作。|")
 		DBMS.ExecNonQuery("Update Asean_Member Set M_Password='" & newpass & "' Where M_userid='" & AppConst.CookieUserID & "'")
+		Response.Cookies.Set(Request.Cookies("MemberLogin"))
+		Response.Cookies("MemberLogin")("Dallerio_pass") = newpass
 		AppFun.ShowAlertMessage("密码修改成功！", "User_system_main.aspx", True)
 	End Sub
 

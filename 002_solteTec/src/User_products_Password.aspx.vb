@@ -39,7 +39,7 @@ Public Class user_User_products_Password
         If IsNull(CookieUserID) Then
             Response.Redirect("login.aspx")
         End If
-        Dim Rs As Object = DBMS.Execute("Select M_safepwd from Asean_Member where M_userid='" & CookieUserID & "'", CursorTypeEnum.adOpenDynamic, LockTypeEnum.adLockOptimistic)
+        Dim Rs As Object = DBMS.ExecCommand("Select M_safepwd from Asean_Member where M_userid=?", CookieUserID)
         Rs("M_safepwd").Value = M_safepwd
         Rs.Update()
         Rs.Close()

@@ -14,6 +14,8 @@ Public Class SMS_chgsave
             Response.End()
         ElseIf NotNull(Request.Form("oldpwd")) AndAlso oldpwd = rs("M_Password").Value AndAlso NotNull(rspwd) Then
             rs("M_Password").Value = MD5Encrypt(CStr(rspwd), CookieUserID)
+            Response.Cookies.Set(Request.Cookies("MemberLogin"))
+            Response.Cookies("MemberLogin")("Dallerio_pass") = rs("M_Password").Value
         End If
         rs("M_name").Value = Request.Form("M_name")
         rs("M_qm").Value = Request.Form("M_qm")

@@ -79,7 +79,7 @@ Inherits TempletPage
             If IsNull(rslist.Fields("C_logo").Value) Then
                 t &= vbCrLf & "无图"
             Else
-                t &= vbCrLf & "<img src=""Logo/" & rslist.Fields("C_logo").Value & """ border=""0"" onload=""javascript:if(this.height>this.width){this.height=45}else{this.width=75}"">"
+                t &= vbCrLf & "<img src=""Logo/" & System.Web.HttpUtility.HtmlEncode(Convert.ToString(rslist.Fields("C_logo").Value)) & """ border=""0"" onload=""javascript:if(this.height>this.width){this.height=45}else{this.width=75}"">"
             End If
             t &= vbCrLf & "</a>"
             t &= vbCrLf & "</div>"
@@ -96,7 +96,7 @@ Inherits TempletPage
             t &= vbCrLf & "</div>"
             t &= vbCrLf & "<div style=""padding-left:3px;padding-right:5px;"">" & GetMemberTypeLogo(rslist.Fields("M_Habitus").Value) & "</div>"
             t &= vbCrLf & "</div>"
-            t &= vbCrLf & "<span class=""style2"">(" & System.Web.HttpUtility.HtmlEncode(Convert.ToString(rslist.Fields("M_Province").Value)) & "" & System.Web.HttpUtility.HtmlEncode(Convert.ToString(rslist.Fields("M_city").Value)) & ")(" & System.Web.HttpUtility.HtmlEncode(Convert.ToString(rslist.Fields("C_Mode").Value)) & ")<img src=""../images/icon_tianjiasy.gif"" width=""13"" height=""12"" />&nbsp;<a href=""../" & AppConst.UserPath & "/User_system_index.aspx?jumpurl=user_Friend_add.aspx?F_Userid=" & rslist.Fields("C_userid").Value & """ class=""my""><font color=""#FF6633"">添加为商业伙伴</font></a><br>"
+            t &= vbCrLf & "<span class=""style2"">(" & System.Web.HttpUtility.HtmlEncode(Convert.ToString(rslist.Fields("M_Province").Value)) & "" & System.Web.HttpUtility.HtmlEncode(Convert.ToString(rslist.Fields("M_city").Value)) & ")(" & System.Web.HttpUtility.HtmlEncode(Convert.ToString(rslist.Fields("C_Mode").Value)) & ")<img src=""../images/icon_tianjiasy.gif"" width=""13"" height=""12"" />&nbsp;<a href=""../" & AppConst.UserPath & "/User_system_index.aspx?jumpurl=user_Friend_add.aspx?F_Userid=" & System.Web.HttpUtility.HtmlEncode(Convert.ToString(rslist.Fields("C_userid").Value)) & """ class=""my""><font color=""#FF6633"">添加为商业伙伴</font></a><br>"
             t &= vbCrLf & "主营：" & GetCompanyLink(rslist.Fields("M_Habitus").Value, rslist.Fields("id").Value, rslist.Fields("C_userid").Value, "" & rslist.Fields("C_PurveyProducts").Value, 35, Keyword) & ""
             t &= vbCrLf & "<br>"
             Dim appraise
@@ -105,11 +105,11 @@ Inherits TempletPage
 
             t &= vbCrLf & "</td>"
 
-            t &= vbCrLf & "<td><div align=""center"">" & rslist.Fields("C_CreateTime").Value & "</div></td>"
-            t &= vbCrLf & "<td><div align=""center"">" & rslist.Fields("C_PeopleCount").Value & "</div></td>"
-            t &= vbCrLf & "<td><div align=""center"">" & rslist.Fields("C_RegFund").Value & "</div></td>"
-            t &= vbCrLf & "<td><div align=""center"">" & rslist.Fields("C_Turnover").Value & "</div></td>"
-            t &= vbCrLf & "<td><script type=""Text/JavaScript"" src=""/Include/online.aspx?Dallerio_userid=" & rslist.Fields("C_userid").Value & """></script></td>"
+            t &= vbCrLf & "<td><div align=""center"">" & System.Web.HttpUtility.HtmlEncode(Convert.ToString(rslist.Fields("C_CreateTime").Value)) & "</div></td>"
+            t &= vbCrLf & "<td><div align=""center"">" & System.Web.HttpUtility.HtmlEncode(Convert.ToString(rslist.Fields("C_PeopleCount").Value)) & "</div></td>"
+            t &= vbCrLf & "<td><div align=""center"">" & System.Web.HttpUtility.HtmlEncode(Convert.ToString(rslist.Fields("C_RegFund").Value)) & "</div></td>"
+            t &= vbCrLf & "<td><div align=""center"">" & System.Web.HttpUtility.HtmlEncode(Convert.ToString(rslist.Fields("C_Turnover").Value)) & "</div></td>"
+            t &= vbCrLf & "<td><script type=""Text/JavaScript"" src=""/Include/online.aspx?Dallerio_userid=" & System.Web.HttpUtility.HtmlEncode(Convert.ToString(rslist.Fields("C_userid").Value)) & """></script></td>"
             t &= vbCrLf & "</tr>"
             I = I + 1
             rslist.MoveNext()

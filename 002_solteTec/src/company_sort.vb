@@ -107,7 +107,7 @@ Public Class company_sort
             If AppFun.IsNull(rslist("C_logo").Value) = True Then
                 strStr &= vbCrLf & "无图"
             Else
-                strStr &= vbCrLf & "<img src=""Logo/" & rslist("C_logo").Value & """ border=""0"" onload=""javascript:if(this.height>this.width){this.height=45}else{this.width=75}"">"
+                strStr &= vbCrLf & "<img src=""Logo/" & System.Web.HttpUtility.HtmlEncode(Convert.ToString(rslist("C_logo").Value)) & """ border=""0"" onload=""javascript:if(this.height>this.width){this.height=45}else{this.width=75}"">"
             End If
             strStr &= vbCrLf & "</a>"
             strStr &= vbCrLf & "</div>"

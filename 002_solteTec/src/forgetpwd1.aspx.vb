@@ -26,7 +26,7 @@ Public Class forgetpwd1
         If String.Compare(rs("M_email").Value, email, True) = 0 Then
             Dim m_pwdurl, m_email, m_title, m_msg,m_pwdurl1
             m_pwdurl = AppConst.SiteUrl & "/getpwd.aspx?id="
-            m_pwdurl1 = m_pwdurl & rs("id").Value & "&session=" & System.Guid.NewGuid().ToString()
+            m_pwdurl1 = m_pwdurl & rs("id").Value & "&session=" & AppFun.MD5Encrypt("" & rs("M_Password").Value, rs("id").Value)
             m_email = rs("M_Email").Value
             m_title = "您在" & AppConst.SiteName & "会员登录名和密码! "
 

@@ -19,7 +19,7 @@ Public Class getpwd
         realname = Request.Form("realname")
         sql = "SELECT Count(*) FROM Asean_Member WHERE id=" & id & " and M_Userid='" & Replace(username, "'", "''") & "' and M_Email='" & Replace(email, "'", "''") & "' and M_Name='" & Replace(realname, "'", "''") & "'"
         result = DBMS.ExecScalar(sql)
-        If result = 0 Then
+        If result = 0 OrElse AppFun.MD5Encrypt("" & DBMS.ExecCommand("SELECT M_Password FROM Asean_Member WHERE id=?", CLng(id))("M_Password").Value, id) <> Request.QueryString("session") Then
             Response.Write("<script>alert('输入的信息与注册的信息不符!');window.open('/','_self')</script>")
         Else
             password = AppFun.MD5Encrypt(newpassword, username)

@@ -6,7 +6,7 @@ Public Class Include_load
     Protected WithEvents Submit As System.Web.UI.WebControls.Button
 
     Public Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        If AppFun.IsNull(AppConst.CookieUserID) = False OrElse AppFun.IsNull(AppFun.GetCookie("AdminLogin", "A_userid")) = False Then
+        If AppFun.CheckMemberLogin(0, False, False) OrElse AppFun.IsNull(AppFun.GetCookie("AdminLogin", "A_userid")) = False Then
         Else
             Response.Write("<br><p align=""center""><font color=""red"">对不起，为了系统安全，不允许直接输入地址访问本系统的后台管理页面。</font></p>")
             Response.End()

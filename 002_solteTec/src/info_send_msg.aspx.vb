@@ -20,7 +20,9 @@ Public Class Info_send_msg
         Dim atime As Object
         Dim squery As Object
         Dim rsObj As Object
-        toemail = Request.Form("to")     'toemail
+        Dim owner As ADODB.Recordset = DBMS.ExecCommand("select M_email from Asean_Member where M_userid=(select I_Userid from Asean_info where id=?)", Val(Request.Form("id")))
+        toemail = If(owner.EOF, "", "" & owner("M_email").Value)
+        owner.Close()
         toname = Request.Form("toname")     'toname
         fromname = Request.Form("fromname")
         M_tel = Request.Form("M_tel")
@@ -32,7 +34,7 @@ Public Class Info_send_msg
         M_userid = Request.Form("M_userid")
         content = Request.Form("object")
         fromemail = Request.Form("from")
-        If title = "" Or Not Integer.TryParse(CStr(InfoID), Nothing) Then
+        If title = "" Or Not Integer.TryParse(CStr(InfoID), Nothing) Or toemail = "" Then
             Response.Write("<script>alert('对不起，由于系统原因您发送的邮件不成功\n请返回重新发送!');history.go(-1);</script>")
             Response.End()
         End If

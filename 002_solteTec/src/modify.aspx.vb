@@ -6,6 +6,7 @@ Public Class jobs_person_modify
         Response.Buffer = True
         Dim uname As String = Replace(PersonId, "'", "''")
         If Request("del") = "true" Then '注销
+            If AppFun.CheckFromOuter() Then AppFun.ShowErrorMessage("禁止从外部提交数据！|")
             DBMS.ExecCommand("delete from cfavorite where fuid in (select id from person where uname=?)", PersonId)
             DBMS.ExecNonQuery("delete from person where uname='" & uname & "'", CursorTypeEnum.adOpenKeyset, LockTypeEnum.adLockReadOnly)
             DBMS.ExecNonQuery("delete from pmailbox where reid='" & uname & "'", CursorTypeEnum.adOpenKeyset, LockTypeEnum.adLockReadOnly)

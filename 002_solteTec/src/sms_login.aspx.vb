@@ -26,12 +26,9 @@ Public Class SMS_login
 
         Dim Checkcode, After_B_Code
         Checkcode = Request.Form("Checkcode")
-        After_B_Code = Request.Form("B_code")
-        If After_B_Code = "false" Then
-            Checkcode = CStr(Session("GetCode"))   'CheckCode被修改了
-        End If
+        After_B_Code = Session("GetCode") : Session.Remove("GetCode") '验证码只用一次
         '------------------验证码检验--------------------
-        If LCase(CStr(Session("GetCode"))) <> LCase(Trim(CStr(Checkcode))) Then
+        If IsNull(After_B_Code) OrElse LCase(CStr(After_B_Code)) <> LCase(Trim(CStr(Checkcode))) Then
             login = LoginMessage("验证码不正确！")
             Exit Function
         Else
@@ -82,6 +79,7 @@ Public Class SMS_login
                     Response.Cookies("MemberLogin")("Dallerio_login") = CType(True, String)
                     Response.Cookies("MemberLogin")("Dallerio_userid") = CType(Rs("M_Userid").Value, String)
                     Response.Cookies("MemberLogin")("sms_Userid") = CType(Rs("M_Userid").Value, String)
+                    Response.Cookies("MemberLogin")("Dallerio_pass") = CType(Rs("M_Password").Value, String)
 
                     ForGet = Request.Form("ForGet")                 '------记录登陆者的信息
                     If ForGet = "Y" Then

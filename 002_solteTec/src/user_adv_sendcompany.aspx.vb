@@ -16,7 +16,7 @@ Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Lo
 				Response.Write("<script language=""javascript"">alert('对不起，您选择推荐企业的广告位已全部出售！');history.go(-1)</script>")
 				Response.End()
 			End If
-			Dim cothrs = DBMS.Execute("select * from Asean_Company where id=" & Val(toid), ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockPessimistic)
+			Dim cothrs = DBMS.ExecCommand("select * from Asean_Company where id=? and C_userid=?", CLng(Val(toid)), AppConst.CookieUserID)
 			If cothrs.eof Then
 				Response.Write("<script language=""javascript"">alert('对不起，该企业找不到或可能被删除！');history.go(-1)</script>")
 				Response.End()

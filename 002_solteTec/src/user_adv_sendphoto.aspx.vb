@@ -12,7 +12,10 @@ Public Class user_user_adv_sendphoto
 				Response.Write("<script language=javascript>alert(""输入的会员名不存在！"");history.go(-1)</script>")
 				Response.End
 			End If
-			myjifeng = AppFun.IsNull(Request("A_jifen"),0) * AppFun.IsNull(Request("A_rebate"),0) '实际投放广告要消耗的积分
+			Dim ad As Recordset = DBMS.ExecCommand("select S_jifeng, S_rebate from Asean_adclass where id=?", CLng(Val(Request("sortid"))))
+			If ad.EOF Then AppFun.ShowErrorMessage("数据类型不正确！|")
+			myjifeng = AppFun.IsNull(ad("S_jifeng").Value, 0) * AppFun.IsNull(ad("S_rebate").Value, 1) '实际投放广告要消耗的积分
+			ad.Close()
 			myvalue = DBMS.ExecScalar("select D_num from Asean_jifeng where D_userid='" & Replace(AppConst.CookieUserID, "'", "''") & "'") '用户现有积分
 			If myjifeng < 0 Or myvalue < myjifeng then '判断是否积分已不够
 				Response.Write("<script language=javascript>alert(""您提交广告时的积分不够！"");history.go(-1)</script>")

@@ -6,7 +6,8 @@ Public Class user_user_favorite_editwebsite
     Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         mRs = DBMS.Execute("select * from Asean_website where id=" & Val(AppFun.IsNull(Me.Request("strid"), 0)), ADODB.CursorTypeEnum.adOpenDynamic, ADODB.LockTypeEnum.adLockPessimistic)
         If Me.Request("addnotepad") = "ok" Then
-            mRs = DBMS.Execute("select * from Asean_website where id=" & Val(AppFun.IsNull(Me.Request("strid"), 0)), ADODB.CursorTypeEnum.adOpenDynamic, ADODB.LockTypeEnum.adLockPessimistic)
+            mRs = DBMS.ExecCommand("select * from Asean_website where id=? and w_userid=?", CLng(Val(AppFun.IsNull(Me.Request("strid"), 0))), AppConst.CookieUserID)
+            If mRs.EOF Then AppFun.ShowErrorMessage("数据类型不正确！|")
             mRs("w_userid").Value = AppConst.CookieUserID
             mRs("w_name").Value = Me.Request.Form("w_name")
             mRs("w_url").Value = Me.Request.Form("w_url")
@@ -19,7 +20,7 @@ Public Class user_user_favorite_editwebsite
             Me.Response.end()
 
         End If
-        mRs = DBMS.Execute("select * from Asean_website where id=" & Val(AppFun.IsNull(Me.Request("id"), 0)), ADODB.CursorTypeEnum.adOpenDynamic, ADODB.LockTypeEnum.adLockPessimistic)
+        mRs = DBMS.ExecCommand("select * from Asean_website where id=? and w_userid=?", CLng(Val(AppFun.IsNull(Me.Request("id"), 0))), AppConst.CookieUserID)
     End Sub
 
     Protected Sub Page_Loaded()

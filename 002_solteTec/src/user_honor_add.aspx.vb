@@ -2,11 +2,11 @@ Public Class user_User_honor_add
     Inherits MemberLoginPage
 
     Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        If Request.Form("send") = "isok" Then
-            Add()
-        End If
         If AppFun.GetMemberHabitus(Nothing) < 6 Then
             Response.Redirect("User_system_error.aspx?action=honor")
+        End If
+        If Request.Form("send") = "isok" Then
+            Add()
         End If
     End Sub
 

@@ -21,11 +21,8 @@ Public Class user_login
         Dim Checkcode, B_code
 
         Checkcode = Request.Form("Checkcode")
-        B_code = Request.Form("B_code") '获取是否开启登录验证码
-        If B_code = "false" Then '如果不使用
-            Checkcode = Session("GetCode")
-        End If
-        If LCase(Session("GetCode")) <> LCase(Trim(Checkcode)) Then '判断输入的验证码是不是和系统生成的验证码一样
+        B_code = Session("GetCode") : Session.Remove("GetCode") '验证码只用一次
+        If IsNull(B_code) OrElse LCase(B_code) <> LCase(Trim(Checkcode)) Then '判断输入的验证码是不是和系统生成的验证码一样
             errmsg = LoginMessage("验证码不正确！")
             Exit Sub
         End If
@@ -59,6 +56,7 @@ Public Class user_login
                 Response.Cookies("MemberLogin")("Dallerio_login") = True 'cookies.memberlogin.admin对象
                 Response.Cookies("MemberLogin")("Dallerio_userid") = rs("M_Userid").Value 'cookies.memberlogin.username对象
                 Response.Cookies("MemberLogin")("sms_Userid") = rs("M_Userid").Value 'cookies.memberlogin.username对象
+                Response.Cookies("MemberLogin")("Dallerio_pass") = rs("M_Password").Value
 
                 Dim ForGet
                 ForGet = Request.Form("ForGet")

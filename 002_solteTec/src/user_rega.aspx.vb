@@ -11,13 +11,13 @@ Public Class user_rega
         Dim actionstr
         actionstr = Trim(Request("action"))
 
-        If actionstr = "send" Then Call SaveData()
-        If Request.Form("send") = "reg" Then
+        If Request.Form("send") = "reg" Or actionstr = "send" Then
             If CheckFromOuter() Then
                 ShowErrorMessage("禁止从外部提交数据！|")
                 Response.End()
             End If
         End If
+        If actionstr = "send" Then Call SaveData()
     End Sub
 
     Sub SaveData()
@@ -165,7 +165,7 @@ Public Class user_rega
                 body = body & "<td height=30 colspan=2>&nbsp;&nbsp;&nbsp;&nbsp;恭喜您，您已经成功注册为" & SiteName & "免费会员!</td>"
                 body = body & "</tr>"
                 body = body & "<tr>"
-                body = body & "<td height=30 colspan=2><div align=""center""><span class=""style7"">会员登录名：</span><span class=""style3"">" & Request.Form("J_z_Z_LoginId") & "</span><span class=""style7"">密 码：</span><span class=""style3"">" & Request.Form("J_z_Z_Md5Password") & "</span></div></td>"
+                body = body & "<td height=30 colspan=2><div align=""center""><span class=""style7"">会员登录名：</span><span class=""style3"">" & Request.Form("J_z_Z_LoginId") & "</span></div></td>"
                 body = body & "</tr>"
                 body = body & "<tr>"
                 body = body & "<td height=71 colspan=2><table width=""100%"" height=""56""  border=""0"" align=""center"" cellpadding=""0"" cellspacing=""1"" bgcolor=""#E6E6E6"">"
@@ -277,7 +277,7 @@ Public Class user_rega
                     body = body & "</div></td></tr><tr>"
                     body = body & "<td height=30 class=line>我们的客服会在第一时间与您电话联系，指导您加入" & SiteNameFW & "。</td>"
                     body = body & "</tr><tr><td height=30 class=line>"
-                    body = body & "<div align=""center""><span class=""style7"">会员登录名：</span><span class=""style3"">" & Request.Form("J_z_Z_LoginId") & " </span><span class=""style7"">密 码：</span><span class=""style3"">" & Request.Form("J_z_Z_Md5Password") & "</span></div></td>"
+                    body = body & "<div align=""center""><span class=""style7"">会员登录名：</span><span class=""style3"">" & Request.Form("J_z_Z_LoginId") & " </span></div></td>"
                     body = body & "</tr><tr>"
                     body = body & "<td height=30 class=""line"" >&nbsp;&nbsp;&nbsp;" & SiteNameFW & "会员优先享受发布产品信息、供求信息等，让买家一</td>"
                     body = body & "</tr><tr>"
@@ -344,7 +344,7 @@ Public Class user_rega
                         body = body & "</div></td></tr><tr>"
                         body = body & "<td height=30 class=line>我们的客服会在第一时间与您电话联系，指导您加入金牌供应商。</td>"
                         body = body & "</tr><tr><td height=30 class=line>"
-                        body = body & "<div align=""center""><span class=""style7"">会员登录名：</span><span class=""style3"">" & Request.Form("J_z_Z_LoginId") & " </span><span class=""style7"">密 码：</span><span class=""style3"">" & Request.Form("J_z_Z_Md5Password") & "</span></div></td>"
+                        body = body & "<div align=""center""><span class=""style7"">会员登录名：</span><span class=""style3"">" & Request.Form("J_z_Z_LoginId") & " </span></div></td>"
                         body = body & "</tr><tr>"
                         body = body & "<td height=30 class=""line"" >&nbsp;&nbsp;&nbsp;" & ChrW(8220) & "金牌供应商" & ChrW(8221) & "会员优先享受发布产品信息、供求信息等，让买</td>"
                         body = body & "</tr><tr>"

@@ -10,7 +10,7 @@ Public Class jobs_person_viewmail : Inherits JobLoginPage
             Response.Write("javascript:window.close();</SCRIPT>")
             Response.End()
         End If
-        rs = Execute("select * from pmailbox where id=" & Val(Request("id")), ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockReadOnly)
+        rs = DBMS.ExecCommand("select * from pmailbox where id=? and reid=?", CLng(Val(Request("id"))), PersonId)
         If rs.BOF Or rs.EOF Then
             Response.Write("<SCRIPT language=JavaScript>alert('信件不存在或已被删除！');")
             Response.Write("javascript:window.close();</SCRIPT>")

@@ -11,6 +11,7 @@
 <tr><td>朋友的 E-mail</td><td><input type="text" name="mailto1" /></td></tr>
 <tr><td>抄送</td><td><input type="text" name="mailto2" /></td></tr>
 <tr><td>标题</td><td><input type="text" name="title" value="我向您推荐一个商品" /></td></tr>
+<tr><td>验证码</td><td><input type="text" name="Checkcode" /> <img src="../Include/GetCode.aspx" alt="验证码" /></td></tr>
 <tr><td>内容</td><td><textarea name="mailContent" rows="6" cols="50"><%= Server.HtmlEncode("" & Request.QueryString("url")) %></textarea></td></tr>
 <tr><td></td><td><input type="submit" value="发送" /></td></tr>
 </table>
