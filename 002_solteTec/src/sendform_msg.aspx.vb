@@ -12,8 +12,9 @@ Public Class shopping_sendform_msg
 
 
 		Dim mailto2 As String
-		Dim code = Session("GetCode") : Session.Remove("GetCode") '验证码只用一次
-		If AppFun.IsNull(code) OrElse LCase(code) <> LCase(Trim(Request.Form("Checkcode"))) Then AppFun.ShowErrorMessage("验证码不正确！|")
+		Dim savedCode As String = LCase(Session("GetCode"))
+		Session.Remove("GetCode") '验证码只用一次
+		If savedCode = "" OrElse savedCode <> LCase(Trim(Request.Form("Checkcode"))) Then AppFun.ShowErrorMessage("验证码不正确！|")
 
 		Dim fromname, frommail, mailto1, title, mailContent, strurl, msg
 		fromname = Request.Form("fromname")

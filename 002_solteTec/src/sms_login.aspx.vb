@@ -24,11 +24,12 @@ Public Class SMS_login
     Function login() As Object
         login = ""   '消息
 
-        Dim Checkcode, After_B_Code
+        Dim Checkcode
         Checkcode = Request.Form("Checkcode")
-        After_B_Code = Session("GetCode") : Session.Remove("GetCode") '验证码只用一次
+        Dim savedCode As String = LCase(Session("GetCode"))
+        Session.Remove("GetCode") '验证码只用一次
         '------------------验证码检验--------------------
-        If IsNull(After_B_Code) OrElse LCase(CStr(After_B_Code)) <> LCase(Trim(CStr(Checkcode))) Then
+        If savedCode = "" OrElse savedCode <> LCase(Trim(CStr(Checkcode))) Then
             login = LoginMessage("验证码不正确！")
             Exit Function
         Else

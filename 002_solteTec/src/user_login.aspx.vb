@@ -18,11 +18,12 @@ Public Class user_login
     '------------------------------用户登录开始-----------------------
     Sub login()
         Dim Userid, Password, rs, Url
-        Dim Checkcode, B_code
+        Dim Checkcode
 
         Checkcode = Request.Form("Checkcode")
-        B_code = Session("GetCode") : Session.Remove("GetCode") '验证码只用一次
-        If IsNull(B_code) OrElse LCase(B_code) <> LCase(Trim(Checkcode)) Then '判断输入的验证码是不是和系统生成的验证码一样
+        Dim savedCode As String = LCase(Session("GetCode"))
+        Session.Remove("GetCode") '验证码只用一次
+        If savedCode = "" OrElse savedCode <> LCase(Trim(Checkcode)) Then '判断输入的验证码是不是和系统生成的验证码一样
             errmsg = LoginMessage("验证码不正确！")
             Exit Sub
         End If
