@@ -212,9 +212,8 @@ Public Class MemberCentre2Tests
         Dim id = MemberCentreTests.RegisterMember(site)
         site.AsMember(id)
         Dim slot = Unique("Slot")
-        AddAdSlot(slot, 30)
+        Dim sortid = AddAdSlot(site, slot, 30)
         AddPoints(id, 50)
-        Dim sortid = Regex.Match(site.GetPage("/user/user_adv_site.aspx"), slot & "</td><td>30</td>\s*<td><a href=""user_adv_sendphoto.aspx\?sortid=(\d+)").Groups(1).Value
         Dim form = site.GetPage("/user/user_adv_sendphoto.aspx?sortid=" & sortid)
         Dim typeid = Regex.Match(form, "name=""typeid"" value=""(\d*)""").Groups(1).Value
         Assert.Contains("广告投放成功", site.PostFrom("/user/user_adv_sendphoto.aspx?action=add", "sortid", sortid, "typeid", typeid,
@@ -251,9 +250,7 @@ Public Class MemberCentre2Tests
         site.AsMember(id)
         AddPoints(id, 5)
         Assert.Contains("积分不够", BuyKeyword(site, Unique("kw"), "6"))
-        Dim slot = Unique("Slot")
-        AddAdSlot(slot, 30)
-        Dim sortid = Regex.Match(site.GetPage("/user/user_adv_site.aspx"), slot & "</td><td>30</td>\s*<td><a href=""user_adv_sendphoto.aspx\?sortid=(\d+)").Groups(1).Value
+        Dim sortid = AddAdSlot(site, Unique("Slot"), 30)
         Assert.Contains("积分不够", site.PostFrom("/user/user_adv_sendphoto.aspx?action=add", "sortid", sortid, "typeid", "0", "A_jifen", "3", "A_rebate", "1"))
         Assert.DoesNotContain("<td><a href=""user_adv_list.aspx?action=del", site.GetPage("/user/user_adv_list.aspx"))
     End Sub
@@ -433,13 +430,14 @@ Public Class MemberCentre2Tests
         Assert.Contains("充点成功", New Site().AsAdmin().PostFrom("/Admin/Member_jifeng.aspx", "strsend", "isok", "D_userid", userid, "D_num", CStr(points)))
     End Sub
 
-    ''' <summary>The administrator adds a picture-ad slot (Admin/Admin_adv_siteadd.aspx) of the first ad type.</summary>
-    Private Shared Sub AddAdSlot(ByVal name As String, ByVal points As Integer)
+    ''' <summary>The administrator adds a picture-ad slot (Admin/Admin_adv_siteadd.aspx) of the first ad type; its id as the member's slot list links it.</summary>
+    Private Shared Function AddAdSlot(ByVal member As Site, ByVal name As String, ByVal points As Integer) As String
         Dim admin = New Site().AsAdmin()
         Dim typeid = Regex.Match(admin.GetPage("/Admin/Admin_adv_siteadd.aspx"), "<option value=""(\d+)""").Groups(1).Value
         Assert.Contains("添加成功", admin.PostFrom("/Admin/Admin_adv_siteadd.aspx?action=add", "typeid", typeid, "S_sortname", name,
             "S_jifeng", CStr(points), "S_rebate", "1", "S_w", "468", "S_H", "60", "S_num", "1", "S_remark", ""))
-    End Sub
+        Return Regex.Match(member.GetPage("/user/user_adv_site.aspx"), name & "</td><td>" & points & "</td>\s*<td><a href=""user_adv_sendphoto.aspx\?sortid=(\d+)").Groups(1).Value
+    End Function
 
     ''' <summary>Signs a job seeker up on the jobs channel and fills in the three résumé steps; returns the seeker's user name.</summary>
     Private Shared Function NewJobSeeker(ByVal seeker As Site, ByVal name As String) As String
