@@ -240,6 +240,10 @@ Public Class MemberCentreTests
             "I_ThreeClassId", "0", "I_Type", "1", "I_title", name & "i", "I_Keyword", name, "I_KeywordB", "", "I_KeywordC", "", "I_JzTime", "30",
             "I_specification", "", "I_CountNumber", "", "I_packageexplain", "", "I_price", "9", "I_Pic", "", "I_smallPic", "", "I_explain", ""))
         Assert.Contains(name & "i", site.GetPage("/user/User_info_list.aspx"))
+        ' at the quota (5 for a free member) a product is still edited, but no new one is added
+        For i = 2 To 5 : SaveProduct(site, "", Unique("Q"), "1") : Next
+        Assert.Contains(name & "x", site.GetPage("/user/User_products_edit.aspx?Id=" & id))
+        Assert.Contains("产品已达到", site.GetPage("/user/User_products_edit.aspx?Id="))
         Assert.Contains("删除成功", site.GetPage("/user/User_products_action.aspx?Action=3&Id=" & id))
         Assert.DoesNotContain(name, site.GetPage("/user/User_products_list.aspx"))
         Assert.Contains("参数错误", site.GetPage("/user/User_products_action.aspx?Action=0"))

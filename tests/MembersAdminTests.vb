@@ -147,6 +147,7 @@ Public Class MembersAdminTests
         Dim member = New Site()
         Dim uid = MemberCentreTests.RegisterMember(member)
         Dim cid = CompanyId(member, uid)
+        Assert.Contains("General", admin.GetPage("/Admin/Company_edit.aspx?id=" & cid)) ' the industry chosen at sign-up
         Dim name = "企业" & uid
         Assert.Contains("修改成功", admin.Post("/Admin/Company_edit.aspx?id=" & cid, "send", "ok", "C_name", name, "C_cy", "私营",
             "C_mode", "生产型", "C_PurveyProducts", "水泵", "C_buyProducts", "", "C_PeopleCount", "50", "C_Turnover", "", "C_ceo", "王总",
@@ -234,6 +235,8 @@ Public Class MembersAdminTests
 
         admin.Post("/Admin/info_manage.aspx?send=delall", "id", id, "page", "1", "keyword", "", "I_type", "", "M_user", "")
         Assert.Equal("", LeadRow(admin, "求购" & uid))
+        ' nothing ticked: the list comes back
+        Assert.Contains("<title>供求信息管理</title>", admin.Post("/Admin/info_manage.aspx?send=delall", "page", "1", "keyword", "", "I_type", "", "M_user", ""))
     End Sub
 
     <Fact>

@@ -370,7 +370,12 @@ Public Class MiniSiteJobsTests
         Dim idA = MemberCentreTests.RegisterMember(New Site()), idB = MemberCentreTests.RegisterMember(New Site())
         SmsLogin(a, idA, MemberCentreTests.Password)
         SmsLogin(b, idB, MemberCentreTests.Password)
-        Assert.Contains("addfriend.aspx?id=" & idB, a.GetPage("/SMS/fresiult.aspx?find=2&M_userid=" & idB))
+        Dim found = a.GetPage("/SMS/fresiult.aspx?find=2&M_userid=" & idB)
+        Assert.Contains("addfriend.aspx?id=" & idB, found)
+        ' the page links keep the search, and a company name left empty matches no one
+        Assert.Contains("fresiult.aspx?find=2&M_userid=" & idB & "&amp;page=1", found)
+        Assert.Contains("find=3&M_sex=先生&amp;page=1", a.GetPage("/SMS/fresiult.aspx?find=3&M_sex=先生"))
+        Assert.DoesNotContain("addfriend.aspx?id=" & idA, a.GetPage("/SMS/fresiult.aspx?find=2&M_userid=" & idB & "&M_email=" & idB & "@example.com"))
         Assert.Contains("验证信息发送成功", a.Post("/SMS/addfriend.aspx?id=" & idB, "action", "message", "recvnmb", idB, "saytext", "你好" & idA))
         Assert.Contains(idA & " 说：你好" & idA, b.GetPage("/SMS/checkinfo.aspx"))
         Assert.Contains("添加成功", b.Post("/SMS/checkinfo.aspx", "action", "yes", "sendnmb", idB, "recvnmb", idA, "F_friendclass", "1", "saytext", "已通过"))

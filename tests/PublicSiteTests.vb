@@ -164,6 +164,7 @@ Public Class PublicSiteTests
         Dim found = New Site().GetPage("/Company/search.aspx?keyword=" & Uri.EscapeDataString("水泵" & s.Tag))
         Assert.Contains(s.Company, found)
         Assert.Contains("src=""Logo/pump.png&quot; title=&quot;x""", found) ' the logo's name stays inside its attribute
+        Assert.DoesNotContain("LK_CUrl_", found)
         Assert.Contains("找到 0 家", New Site().GetPage("/Company/search.aspx?keyword=nothing" & s.Tag))
     End Sub
 
@@ -177,6 +178,17 @@ Public Class PublicSiteTests
                                    "A_appraise", "1", "A_man", "老客户", "A_content", "很好")
         Assert.Contains("评论发布成功", html)
         Assert.Contains("好评：<font color=""#009900""><b>1</b>", html)
+        ' eleven leads: page 2 shows the oldest, past the newest ten
+        Dim uid = MemberCentreTests.RegisterMember(New Site())
+        For i = 1 To 11
+            Call New Site().AsAdmin().Post("/Admin/Info_manage_add.aspx?u=" & uid, "send", "isok", "I_userid", uid, "I_Type", "1", "I_title", uid & "-" & i,
+                "s1", "1", "s2", "1", "I_Keyword", "", "I_KeywordB", "", "I_KeywordC", "", "I_JzTime", "30", "I_explain", "", "I_specification", "",
+                "I_CountNumber", "", "I_packageexplain", "", "I_price", "", "I_Pic", "", "I_smallPic", "")
+        Next
+        Dim cid = Regex.Match(New Site().AsMember(uid).GetPage("/user/user_company_modi.aspx"), "detail\.aspx\?Id=(\d+)").Groups(1).Value
+        Dim page2 = New Site().GetPage("/Company/detail.aspx?Id=" & cid & "&page=2")
+        Assert.Contains(uid & "-1</a>", page2)
+        Assert.DoesNotContain(uid & "-11</a>", page2)
     End Sub
 
     ' ---------- 3. showroom products ----------

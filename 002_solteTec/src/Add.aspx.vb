@@ -116,9 +116,13 @@ Partial Public Class Admin_PageTags_Add
                 paramSuffixhtml = summaryNode.InnerXml
 
                 If summaryNode.HasAttribute("default") Then
-                    ' The default text is converted to the parameter type. Text that cannot be
-                    ' converted makes Convert.ChangeType throw.
-                    paramDefault = Convert.ChangeType(summaryNode.GetAttribute("default"), param.ParameterType)
+                    ' The default text is converted to the parameter type, an enum by its name or
+                    ' number. Text that cannot be converted throws.
+                    If param.ParameterType.IsEnum Then
+                        paramDefault = [Enum].Parse(param.ParameterType, summaryNode.GetAttribute("default"))
+                    Else
+                        paramDefault = Convert.ChangeType(summaryNode.GetAttribute("default"), param.ParameterType)
+                    End If
                 End If
 
             End If

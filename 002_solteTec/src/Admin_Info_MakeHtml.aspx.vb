@@ -74,7 +74,7 @@ Public Class Admin_Info_MakeHtml
         keyword = Request.Form("keyword")
         M_user = Request.Form("M_user")
         id = Request.Form("id")        '获得本次提交的表单信息
-        idch = Split(id, ",")
+        idch = (id & "").Split(New Char() {","c}, StringSplitOptions.RemoveEmptyEntries)
         For n = 0 To UBound(idch)
             DBMS.Execute("delete from Asean_info where id=" & CLng(idch(n)), ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockReadOnly)
             MakeHtml.DeleteHtmlPage("Info", "detail", CLng(idch(n)), Nothing)
@@ -91,7 +91,7 @@ Public Class Admin_Info_MakeHtml
         M_user = Request.Form("M_user")
         id = Request.Form("id")        '获得本次提交的表单信息
         Response.Write(Server.HtmlEncode(id))
-        idch = Split(id, ",")
+        idch = (id & "").Split(New Char() {","c}, StringSplitOptions.RemoveEmptyEntries)
         For n = 0 To UBound(idch)
             DBMS.Execute("update Asean_info set I_unit=1 where id=" & CLng(idch(n)), ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockReadOnly)
         Next
@@ -106,7 +106,7 @@ Public Class Admin_Info_MakeHtml
         M_user = Request.Form("M_user")
         id = Request.Form("id")        '获得本次提交的表单信息
         Response.Write(Server.HtmlEncode(id))
-        idch = Split(id, ",")
+        idch = (id & "").Split(New Char() {","c}, StringSplitOptions.RemoveEmptyEntries)
         For n = 0 To UBound(idch)
             DBMS.Execute("update Asean_info set I_unit=0 where id=" & CLng(idch(n)), ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockReadOnly)
         Next
@@ -121,7 +121,7 @@ Public Class Admin_Info_MakeHtml
         M_user = Request.Form("M_user")
         id = Request.Form("id")        '获得本次提交的表单信息
         Response.Write(Server.HtmlEncode(id))
-        idch = Split(id, ",")
+        idch = (id & "").Split(New Char() {","c}, StringSplitOptions.RemoveEmptyEntries)
         For n = 0 To UBound(idch)
             DBMS.Execute("update Asean_info set I_unit=2 where id=" & CLng(idch(n)), ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockReadOnly)
         Next
@@ -136,7 +136,7 @@ Public Class Admin_Info_MakeHtml
         M_user = Request.Form("M_user")
         id = Request.Form("id")        '获得本次提交的表单信息
         Response.Write(Server.HtmlEncode(id))
-        idch = Split(id, ",")
+        idch = (id & "").Split(New Char() {","c}, StringSplitOptions.RemoveEmptyEntries)
         For n = 0 To UBound(idch)
             DBMS.Execute("update Asean_info set I_unit=3 where id=" & CLng(idch(n)), ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockReadOnly)
         Next

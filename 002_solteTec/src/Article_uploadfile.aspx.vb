@@ -11,7 +11,7 @@ Public Class Admin_Article_uploadfile : Inherits AdminPurviewPage
     Protected theFolder() As System.IO.FileInfo ' 所有文件 
     Protected isUsed() As Boolean
     Protected UploadDir As String
-    Protected fileCount, allSizeCount, pageSizeCount As Integer
+    Protected fileCount, allSizeCount, pageSizeCount As Long
 
     Public Overrides ReadOnly Property PurviewLevel() As String
         Get

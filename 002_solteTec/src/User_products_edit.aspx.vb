@@ -16,6 +16,8 @@ Public Class user_User_products_edit
         StrM_Name = myRs("M_name").value
         P_M_Habitus = myRs("M_Habitus").Value
         i = P_M_Habitus
+        ' The quota only stops a new product; an existing one stays editable.
+        If pRs.EOF Then
         Select Case i
             Case 11
                 If P_Classnum >= AppConst.Productsnum03 Then
@@ -33,6 +35,7 @@ Public Class user_User_products_edit
                     Response.End()
                 End If
         End Select
+        End If
         If Request.Form("send") = "isok" Then Add() '添加产品
     End Sub
 

@@ -21,16 +21,16 @@ Public Class SMS_fresiult
                 cname = Request("cname")
                 If fnmb <> "" And mail = "" And cname = "" Then
                     sqlstr = "select M_userid,M_name,M_face,M_Province,M_City,M_old,M_sex,M_online,C_name from Asean_Member left join Asean_Company on(Asean_Member.M_userid=Asean_Company.C_userid) where M_userid='" & SqlText(fnmb) & "'"
-                    url = "find=2&fnmb=" & fnmb
+                    url = "find=2&M_userid=" & fnmb
                 ElseIf fnmb = "" And mail <> "" And cname = "" Then
                     sqlstr = "select M_userid,M_name,M_face,M_Province,M_City,M_old,M_sex,M_online,C_name from Asean_Member left join Asean_Company on(Asean_Member.M_userid=Asean_Company.C_userid) where M_email='" & SqlText(mail) & "'"
-                    url = "find=2&mail=" & mail
+                    url = "find=2&M_email=" & mail
                 ElseIf fnmb = "" And mail = "" And cname <> "" Then
                     sqlstr = "select M_userid,M_name,M_face,M_Province,M_City,M_old,M_sex,M_online,C_name from Asean_Member left join Asean_Company on(Asean_Member.M_userid=Asean_Company.C_userid) where C_name like '%" & SqlText(cname) & "%'"
                     url = "find=2&cname=" & cname
                 Else
-                    sqlstr = "select M_userid,M_name,M_face,M_Province,M_City,M_old,M_sex,M_online,C_name from Asean_Member left join Asean_Company on(Asean_Member.M_userid=Asean_Company.C_userid) where (M_userid='" & SqlText(fnmb) & "' or M_email='" & SqlText(mail) & "' or C_name like '%" & SqlText(cname) & "%')"
-                    url = "find=2&fnmb=" & fnmb & "&mail=" & mail & "&cname=" & cname
+                    sqlstr = "select M_userid,M_name,M_face,M_Province,M_City,M_old,M_sex,M_online,C_name from Asean_Member left join Asean_Company on(Asean_Member.M_userid=Asean_Company.C_userid) where (M_userid='" & SqlText(fnmb) & "' or M_email='" & SqlText(mail) & "'" & IIf(cname = "", "", " or C_name like '%" & SqlText(cname) & "%'") & ")"
+                    url = "find=2&M_userid=" & fnmb & "&M_email=" & mail & "&cname=" & cname
                 End If
             Case 3
                 Dim nmb, sex, prov, city
@@ -40,10 +40,10 @@ Public Class SMS_fresiult
                 city = Request("city")
                 If nmb <> "" And sex = "" And prov = "" And city = "" Then
                     sqlstr = "select M_userid,M_name,M_face,M_Province,M_City,M_old,M_sex,M_online,C_name from Asean_Member left join Asean_Company on(Asean_Member.M_userid=Asean_Company.C_userid) where M_usertype='" & SqlText(nmb) & "' and M_online=1"
-                    url = "find=3&sex=" & nmb
+                    url = "find=3&M_usertype=" & nmb
                 ElseIf nmb = "" And sex <> "" And prov = "" And city = "" Then
                     sqlstr = "select M_userid,M_name,M_face,M_Province,M_City,M_old,M_sex,M_online,C_name from Asean_Member left join Asean_Company on(Asean_Member.M_userid=Asean_Company.C_userid) where M_sex='" & SqlText(sex) & "' and M_online=1"
-                    url = "find=3&age=" & sex
+                    url = "find=3&M_sex=" & sex
                 ElseIf nmb = "" And sex = "" And prov <> "" And city = "" Then
                     sqlstr = "select M_userid,M_name,M_face,M_Province,M_City,M_old,M_sex,M_online,C_name from Asean_Member left join Asean_Company on(Asean_Member.M_userid=Asean_Company.C_userid) where M_Province='" & SqlText(prov) & "' and M_online=1"
                     url = "find=3&prov=" & prov
@@ -52,7 +52,7 @@ Public Class SMS_fresiult
                     url = "find=3&prov=" & prov & "&city=" & city
                 Else
                     sqlstr = "select M_userid,M_name,M_face,M_Province,M_City,M_old,M_sex,M_online,C_name from Asean_Member left join Asean_Company on(Asean_Member.M_userid=Asean_Company.C_userid) where (M_usertype='" & SqlText(nmb) & "' or M_sex='" & SqlText(sex) & "' or M_Province='" & SqlText(prov) & "') and M_City='" & SqlText(city) & "' and M_online=1"
-                    url = "find=3&&sex=" & nmb & "&age=" & sex & "&prov=" & prov & "&city=" & city
+                    url = "find=3&M_usertype=" & nmb & "&M_sex=" & sex & "&prov=" & prov & "&city=" & city
                 End If
         End Select
         rs = Execute(sqlstr, 1, 1)

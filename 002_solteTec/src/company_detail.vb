@@ -23,6 +23,8 @@ Public Class company_detail : Inherits TempletPage
         End If
         sqlstr = sqlstr & " order by id desc"
         Rsp = Execute(sqlstr, ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockReadOnly)
+        Rsp.PageSize = 10
+        If Not Rsp.EOF Then Rsp.AbsolutePage = IsNull(Request("page"), 1)
 
         '全局信用评价
         Appraise = New AppraiseEntity(userid)

@@ -92,7 +92,7 @@ Inherits TempletPage
             t &= vbCrLf & "<td>"
             t &= vbCrLf & "<div style=""padding-left:1px;"">"
             t &= vbCrLf & "<div style=""float:left;"" class=""Font14b"">"
-            t &= vbCrLf & "<img  alt=""+LK_Cname_+"" src="" onclick=window.open(""LK_CUrl_"",""_blank"") style=""cursor:hand""  border=0><span style=""cursor:hand"" onclick=window.open(""+LK_CUrl_+"",""_blank"")>" & GetCompanyLink(rslist.Fields("M_Habitus").Value, rslist.Fields("id").Value, rslist.Fields("C_userid").Value, rslist.Fields("C_name").Value, 24, Keyword) & "</span>"
+            t &= vbCrLf & GetCompanyLink(rslist.Fields("M_Habitus").Value, rslist.Fields("id").Value, rslist.Fields("C_userid").Value, rslist.Fields("C_name").Value, 24, Keyword)
             t &= vbCrLf & "</div>"
             t &= vbCrLf & "<div style=""padding-left:3px;padding-right:5px;"">" & GetMemberTypeLogo(rslist.Fields("M_Habitus").Value) & "</div>"
             t &= vbCrLf & "</div>"

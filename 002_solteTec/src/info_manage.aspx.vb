@@ -112,9 +112,9 @@ Public Class Admin_Info_manage
         keyword = Request.Form("keyword")
         M_user = Request.Form("M_user")
         id = Request.Form("id")
-        b = Split(id, ",")
-        ' Ids are processed one by one with no transaction. CLng throws at the first non-numeric
-        ' entry, an empty selection included, and rows handled before it stay changed.
+        b = (id & "").Split(New Char() {","c}, StringSplitOptions.RemoveEmptyEntries)
+        ' Ids are processed one by one with no transaction; an empty selection changes nothing.
+        ' CLng throws at the first non-numeric entry, and rows handled before it stay changed.
         For num = 0 To UBound(b) Step 1
             DBMS.Execute("delete from Asean_info where id=" & CLng(b(num)), CursorTypeEnum.adOpenKeyset, LockTypeEnum.adLockReadOnly)
             MakeHtml.DeleteHtmlPage("Info", "detail", CLng(b(num)), Nothing)
@@ -132,7 +132,7 @@ Public Class Admin_Info_manage
         M_user = Request.Form("M_user")
         id = Request.Form("id")
         Response.Write(Server.HtmlEncode(id))
-        b = Split(id, ",")
+        b = (id & "").Split(New Char() {","c}, StringSplitOptions.RemoveEmptyEntries)
         For num = 0 To UBound(b) Step 1
             ' 1 marks a notice approved. The sibling actions set 0 (withdrawn), 2 (recommended)
             ' and 3 (urgent).
@@ -149,7 +149,7 @@ Public Class Admin_Info_manage
         M_user = Request.Form("M_user")
         id = Request.Form("id")
         Response.Write(Server.HtmlEncode(id))
-        b = Split(id, ",")
+        b = (id & "").Split(New Char() {","c}, StringSplitOptions.RemoveEmptyEntries)
         For num = 0 To UBound(b) Step 1
             DBMS.Execute("update Asean_info set I_unit=0 where id=" & CLng(b(num)), CursorTypeEnum.adOpenKeyset, LockTypeEnum.adLockReadOnly)
         Next
@@ -164,7 +164,7 @@ Public Class Admin_Info_manage
         M_user = Request.Form("M_user")
         id = Request.Form("id")
         Response.Write(Server.HtmlEncode(id))
-        b = Split(id, ",")
+        b = (id & "").Split(New Char() {","c}, StringSplitOptions.RemoveEmptyEntries)
         For num = 0 To UBound(b) Step 1
             DBMS.Execute("update Asean_info set I_unit=2 where id=" & CLng(b(num)), CursorTypeEnum.adOpenKeyset, LockTypeEnum.adLockReadOnly)
         Next
@@ -180,7 +180,7 @@ Public Class Admin_Info_manage
 
         id = Request.Form("id")
         Response.Write(Server.HtmlEncode(id))
-        b = Split(id, ",")
+        b = (id & "").Split(New Char() {","c}, StringSplitOptions.RemoveEmptyEntries)
         For num = 0 To UBound(b) Step 1
             DBMS.Execute("update Asean_info set I_unit=3 where id=" & CLng(b(num)), CursorTypeEnum.adOpenKeyset, LockTypeEnum.adLockReadOnly)
         Next

@@ -13,7 +13,6 @@ Public Class Admin_shopping_manage_tuijian
     End Property
 
     Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
-        On Error Resume Next
         Dim P_id As String
         Dim Action As String
         P_id = Request.QueryString("id")

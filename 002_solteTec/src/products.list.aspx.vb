@@ -242,7 +242,7 @@ Public Class Producsts_list
             html &= "<td valign='top'>" & vbCrLf
 
             '公司名称
-            html &= AppFun.GetCompanyHyperlink(CInt(rshots("C_id").Value), CStr(rshots("p_userid").Value), CStr(rshots("C_Name").Value), 28, False).Replace("<a href", "<a style='color:#999999' href")
+            html &= AppFun.GetCompanyHyperlink(AppFun.IsNull(rshots("C_id").Value, 0), CStr(rshots("p_userid").Value), AppFun.IsNull(rshots("C_Name").Value, ""), 28, False).Replace("<a href", "<a style='color:#999999' href")
             html &= vbCrLf
             html &= "</td>" & vbCrLf
             html &= "</tr>" & vbCrLf
@@ -276,7 +276,7 @@ Public Class Producsts_list
             html += "<td style='width:95%' class='Font14b'>" & vbCrLf
 
             '公司名称
-            html += AppFun.GetCompanyHyperlink(CInt(recommended("M_Habitus").Value), CInt(recommended("id").Value), CStr(recommended("C_userid").Value), CStr(recommended("C_Name").Value), 24, False) & vbCrLf
+            html += AppFun.GetCompanyHyperlink(AppFun.IsNull(recommended("M_Habitus").Value, 0), CInt(recommended("id").Value), CStr(recommended("C_userid").Value), CStr(recommended("C_Name").Value), 24, False) & vbCrLf
             html += "</td>" & vbCrLf
             html += "</tr>" & vbCrLf
 
@@ -303,7 +303,7 @@ Public Class Producsts_list
     ''' after RecordList has run it to EOF.
     ''' </summary>
     Public Function GetCompUrl()
-        Return AppFun.GetCompanyUrl(CInt(rslist("M_Habitus").Value), CInt(rslist("c_id").Value), CStr(rslist("p_userid").Value), CBool(rslist("C_name").Value))
+        Return AppFun.GetCompanyHyperlink(CInt(rslist("M_Habitus").Value), CInt(rslist("c_id").Value), CStr(rslist("p_userid").Value), CStr(rslist("C_name").Value))
     End Function
 #End Region
 

@@ -109,7 +109,7 @@ Public Class shopping_list
             str = str & vbCrLf & "<td><div align=""center"">" & HtmlText(rslist("M_Province").Value) & "·" & HtmlText(rslist("M_city").Value) & "</div></td>"
             ' The description is cut to 40 characters before encoding, so an HTML entity is never
             ' split in half.
-            str = str & vbCrLf & "<td style=""width:25%"">" & HtmlText(Left(rslist("P_Explain").Value, 40)) & "<a href=""member.aspx?id=" & rslist("id").Value & """ target=""_blank"" class=""Font14b""></a></td>"
+            str = str & vbCrLf & "<td style=""width:25%"">" & HtmlText(Left(IsNull(rslist("P_Explain").Value, ""), 40)) & "<a href=""member.aspx?id=" & rslist("id").Value & """ target=""_blank"" class=""Font14b""></a></td>"
             str = str & vbCrLf & "<td><script type=""Text/JavaScript"" src=""../Include/online.aspx?Dallerio_userid=" & rslist("P_userid").Value & """></script></td>"
             str = str & vbCrLf & "</tr>"
             i = i + 1
@@ -175,7 +175,7 @@ Public Class shopping_list
             str = str & vbCrLf & "<td valign='top'>"
             ' Greys the company link by rewriting the opening of each anchor; this only takes
             ' effect where the markup contains exactly "<a href".
-            str = str & vbCrLf & GetCompanyHyperlink(rs("C_id").value, rs("p_userid").value, rs("C_Name").value, 28, False).Replace("<a href", "<a style='color:#999999' href")
+            str = str & vbCrLf & GetCompanyHyperlink(IsNull(rs("C_id").value, 0), rs("p_userid").value, IsNull(rs("C_Name").value, ""), 28, False).Replace("<a href", "<a style='color:#999999' href")
             str = str & vbCrLf & "</td>"
             str = str & vbCrLf & "</tr>"
             rs.Movenext()

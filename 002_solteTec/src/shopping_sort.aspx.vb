@@ -164,7 +164,7 @@ Public Class shopping_sort
             Html = Html & vbCrLf & "<tr>"
             Html = Html & vbCrLf & "<td style='height:21'>&nbsp;</td>"
             Html = Html & vbCrLf & "<td valign='top'>"
-            Html = Html & vbCrLf & AppFun.GetCompanyHyperlink(rs2("C_id").Value, rs2("p_userid").Value, rs2("C_Name").Value, 28, False).Replace("<a href", "<a style='color:#999999' href")
+            Html = Html & vbCrLf & AppFun.GetCompanyHyperlink(AppFun.IsNull(rs2("C_id").Value, 0), rs2("p_userid").Value, AppFun.IsNull(rs2("C_Name").Value, ""), 28, False).Replace("<a href", "<a style='color:#999999' href")
             Html = Html & vbCrLf & "</td>"
             Html = Html & vbCrLf & "</tr>"
             rs2.Movenext

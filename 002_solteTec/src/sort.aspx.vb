@@ -152,7 +152,7 @@ Public Class Products_sort
             z += "<tr>" & vbCrLf
             z += "<td style='height:21'>&nbsp;</td>" & vbCrLf
             z += "<td valign='top'>" & vbCrLf
-            z += "" & AppFun.GetCompanyHyperlink(rs("C_id").Value, rs("p_userid").Value, rs("C_Name").Value, 28, False).Replace("<a href", "<a style='color:#999999' href") & vbCrLf
+            z += "" & AppFun.GetCompanyHyperlink(AppFun.IsNull(rs("C_id").Value, 0), rs("p_userid").Value, AppFun.IsNull(rs("C_Name").Value, ""), 28, False).Replace("<a href", "<a style='color:#999999' href") & vbCrLf
             z += "</td>" & vbCrLf
             z += "</tr>" & vbCrLf
             rs.Movenext()
@@ -181,7 +181,7 @@ Public Class Products_sort
 
     Public Function GetCompUrl()
         Dim memType = rslist.Fields("M_Habitus").Value
-        Return AppFun.GetCompanyUrl(rslist.Fields("M_Habitus").Value, rslist.Fields("c_id").Value, rslist.Fields("p_userid").Value, rslist.Fields("C_name").Value)
+        Return AppFun.GetCompanyHyperlink(rslist.Fields("M_Habitus").Value, rslist.Fields("c_id").Value, rslist.Fields("p_userid").Value, rslist.Fields("C_name").Value)
     End Function
 
     Public Function FunCheckProducts(ByVal LngProductID)

@@ -18,7 +18,6 @@ Public Class Admin_products_manage_tuijian
     End Property
 
     Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
-        On Error Resume Next
         Dim id, action
 
         id = Request.QueryString("id")
