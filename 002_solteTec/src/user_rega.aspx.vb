@@ -86,7 +86,7 @@ Public Class user_rega
         Con1("C_jobs").Value = Request.Form("J_z_Z_JobTitle") '职位
         Con1("C_cy").Value = Request.Form("J_z_Z_BizType") '行业 
         Con1("C_name").Value = J_z_Z_Company '公司名称
-        Con1("C_ProductsBClas").Value = "," & Request.Form("J_z_Z_CategoryId") & ","  '主营产品行业
+        Con1("C_ProductsBClas").Value = "," & AppFun.IsNull(Request.Form("J_z_Z_CategoryId"), "0") & ","  '主营产品行业
         Con1("C_PurveyProducts").Value = Request.Form("J_z_Z_SaleKeywords") '主营产品
         Con1("C_BuyProducts").Value = Request.Form("J_z_Z_BuyKeywords") '采购产品
         Con1("C_userid").Value = J_z_Z_LoginId '登录名
