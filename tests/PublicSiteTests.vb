@@ -180,8 +180,9 @@ Public Class PublicSiteTests
         Assert.Contains("好评：<font color=""#009900""><b>1</b>", html)
         ' eleven leads: page 2 shows the oldest, past the newest ten
         Dim uid = MemberCentreTests.RegisterMember(New Site())
+        Dim admin = New Site().AsAdmin()
         For i = 1 To 11
-            Call New Site().AsAdmin().Post("/Admin/Info_manage_add.aspx?u=" & uid, "send", "isok", "I_userid", uid, "I_Type", "1", "I_title", uid & "-" & i,
+            admin.Post("/Admin/Info_manage_add.aspx?u=" & uid, "send", "isok", "I_userid", uid, "I_Type", "1", "I_title", uid & "-" & i,
                 "s1", "1", "s2", "1", "I_Keyword", "", "I_KeywordB", "", "I_KeywordC", "", "I_JzTime", "30", "I_explain", "", "I_specification", "",
                 "I_CountNumber", "", "I_packageexplain", "", "I_price", "", "I_Pic", "", "I_smallPic", "")
         Next
